@@ -690,9 +690,9 @@ Partial Public Class Form1
         'first, adjust the x positions of the memory data if they are outside the current
         'limits of the graph and there is an obvious overlap point
         strdisplay = "X scale of remembered data has been shifted to match"
-        ' _lineWidth holds the last shift reported; the message below appears only when the shift
+        ' LineWidth holds the last shift reported; the message below appears only when the shift
         ' changes and is nonzero.
-        dXt = _lineWidth
+        dXt = LineWidth
         ' A shift is applied only when the remembered X range lies wholly outside the current
         ' axis.
         If Xr(nxyr) < CSng(xmin) Or Xr(0) > CSng(xmax) Then
@@ -772,11 +772,11 @@ Partial Public Class Form1
         ' The clip set for the plot area is replaced with the full graphics area after drawing.
         Graphics.SetClip(g_area)
 
-        If dXt <> _lineWidth And Math.Abs(dXt) > 0.0F Then
+        If dXt <> LineWidth And Math.Abs(dXt) > 0.0F Then
             strdisplay = strdisplay & vbCrLf & vbCrLf & _
             "See View Menu in Help for more details"
             MsgBox(strdisplay)
-            _lineWidth = dXt
+            LineWidth = dXt
         End If
 
     End Sub

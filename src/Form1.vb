@@ -171,6 +171,7 @@ Partial Public Class Form1
     Private outpath As String
     Private FBpath As String
     Private LogPath As String
+    Private _statusText As String ' log file path
     'main menu Open controls
     Private ofmc(4) As MenuItem
     'identity layout variables
@@ -192,6 +193,8 @@ Partial Public Class Form1
     Private iformhl As Integer
     Private idcount As Integer
     Private StatusMessage As String
+    Private _displayLabel As String
+    Private _formatString As String
     'graphic variables
     Private Graphics, grphg, grphb As System.Drawing.Graphics
     Private grphc As System.Drawing.Color
@@ -219,6 +222,7 @@ Partial Public Class Form1
     ''' Shared, so one location serves every Form1 instance.
     ''' </summary>
     Public Shared pdlgloc As Point
+    Public Shared nxh As Integer
     ' y values
     Private dpt() As Point
     ' cached temporary plot points - values on screen
@@ -390,6 +394,7 @@ Partial Public Class Form1
     Public Shared errorrestart As Boolean
     Public Shared keepifc As Boolean      ' should the IFC list be kept?
     Public Shared crestart As Boolean
+    Private _lastMessage, _exportPath, _captionText As String ' TEST dialog entries
     Public DXTRI As Single
     Public UDXTRI As Single
     Public ETA As Single
@@ -464,6 +469,7 @@ Partial Public Class Form1
     Private nowrite As Boolean
     Private nprec(4) As Integer
     Private unstable As Boolean
+    Private _showGrid As Boolean
     Private estype(4) As String
     Private istrlo As Integer
     Private istrhi As Integer
