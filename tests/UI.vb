@@ -36,7 +36,7 @@ Friend Module UI
             Dim x = xo - 5 * d0 + 10 * d0 * i / (n - 1)
             Dim r = (x - xo) / (2 * d0)
             Dim y = a / (1 + Math.Exp(r)) + b / (1 + Math.Exp(-r)) + noise * Math.Sin(7.3 * i)
-            sb.AppendLine(x.ToString("R", Globalization.CultureInfo.InvariantCulture) & " " & y.ToString("R", Globalization.CultureInfo.InvariantCulture))
+            sb.AppendLine(x.ToString("0.0###", Globalization.CultureInfo.InvariantCulture) & " " & y.ToString("0.0####", Globalization.CultureInfo.InvariantCulture))
         Next
         Return sb.ToString()
     End Function
