@@ -11,12 +11,6 @@ Public Class AnalysisOptionsDialog
     Friend RadioButton1 As New RadioButton, RadioButton2 As New RadioButton, RadioButton3 As New RadioButton
 End Class
 Partial Public Class Form1
-    Private Sub fmtwndw() 'Placeholder for issue 3
-    End Sub
-    Private Sub Grafit() 'Placeholder for issue 3
-    End Sub
-    Private Sub G3d() 'Placeholder for issue 3
-    End Sub
     Private Sub selectbox() 'Placeholder for issue 4
     End Sub
     Private Sub selboxdraw() 'Placeholder for issue 4
