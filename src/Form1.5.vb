@@ -485,7 +485,7 @@ Partial Public Class Form1
                 '2) for ofmc()))
 
                 'add latest to stack (menu items) = ofmc()
-                ofmc(0).Text = Trim(dfname) 'add latest to stack (menu items) = ofmc()
+                ofmc(0).Text = Trim(dfname) : ofmc(0).Visible = True : ofmc(0).Enabled = True 'add latest to stack (menu items) = ofmc()
                 'dfname= path(Microsoft name of latest file, idcol(0), ol(0)
                 Try
                     myfile2 = New FileStream(lflist, FileMode.Open, FileAccess.Write) 'existing stream info not lost

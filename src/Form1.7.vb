@@ -605,7 +605,7 @@ Partial Public Class Form1
 
         If TextBox1.Tag = "N" Then
             dftype = 2
-            Me.Text = "DATA FROM TEXT BOX"
+            Me.Text = "Data from text box"
             outpath = FBpath
             curdf = "TALDEMEX Data."
             dfname = FBpath + curdf + "txt"
