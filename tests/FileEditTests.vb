@@ -25,7 +25,7 @@ Public Class FileEditTests
     Private Shared Function Folder() As String
         Dim d = Path.Combine(Path.GetTempPath(), "cf-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(d)
-        Dim lines = UI.Sigmoid(40, 1, 5, 10, 1, 0.05).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim lines = UI.Sigmoid(40, 1, 5, 10, 1, 0.05).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
         File.WriteAllText(Path.Combine(d, "sig.txt"), "Sigmoid run 7" & vbCrLf & String.Join(vbCrLf, lines.Take(20)) & vbCrLf & "NaN NaN" & vbCrLf & String.Join(vbCrLf, lines.Skip(20)) & vbCrLf)
         File.WriteAllText(Path.Combine(d, "sigw.txt"), String.Join(vbCrLf, lines.Select(Function(l, i) l.Replace(" ", vbTab) & vbTab & (1 + i Mod 3) & ".0")) & vbCrLf)
         Return d
@@ -93,6 +93,160 @@ Public Class FileEditTests
             Assert.Equal(New Double() {0.5, 1.5, 2.5, 3.5}, UI.GetField(f, "Weights"))
         Finally
             f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ARecentFileOpensWithItsColumnChoice()
+        Dim d = Folder()
+        Dim sigw = Path.Combine(d, "sigw.txt")
+        RecentList("1" & vbTab & "2" & vbTab & "3" & vbCrLf & "1" & vbTab & "2" & vbTab & "3" & vbTab & sigw & vbCrLf)
+        Dim f = UI.Start()
+        Try
+            Assert.Equal(sigw, f.MenuLastOpen1.Text)
+            f.MenuLastOpen1.PerformClick()
+            Assert.True(f.RBtnW3.Checked)
+            f.DataOKBtn.PerformClick()
+            Application.DoEvents()
+            Assert.Equal(40, f.DataLV.Items.Count)
+            Assert.Equal("3.00", f.DataLV.Items(2).SubItems(3).Text)
+        Finally
+            f.Dispose()
+            RecentList("")
+            Directory.Delete(d, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheDataShown()
+        Dim d = Folder()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, "1 2.5" & vbCrLf & "2 4.0" & vbCrLf & "3 5.5" & vbCrLf & "4 7.0")
+            UI.Answering(Sub() f.MenuFileSave.PerformClick(), FileName(Path.Combine(d, "out.txt"), "Save"), "OK")
+            Assert.Equal({"1 2.50", "2 4.00", "3 5.50", "4 7.00"}, File.ReadAllLines(Path.Combine(d, "out.txt")))
+            Assert.Equal(Path.Combine(d, "out.txt"), f.Text)
+        Finally
+            f.Dispose()
+            RecentList("")
+            Directory.Delete(d, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NewOffersToSaveTypedDataAndShowsAnEmptyInputBox()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, UI.Sigmoid(30, 1, 5, 10, 1, 0.05))
+            UI.Answering(Sub() f.MenuFileNew.PerformClick(), "No")
+            Assert.Equal(1, UI.Seen.Count)
+            Assert.True(f.TextBox1.Visible)
+            Assert.Equal("", f.TextBox1.Text)
+            Assert.False(f.DataLV.Visible)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClosingWithNormalizedDataOffersToSaveThem()
+        Dim d = Folder()
+        RecentList("1" & vbTab & "2" & vbTab & "0" & vbCrLf & "1" & vbTab & "2" & vbTab & "0" & vbTab & Path.Combine(d, "sig.txt") & vbCrLf)
+        Dim f = UI.Start()
+        Try
+            f.MenuLastOpen1.PerformClick()
+            f.DataOKBtn.PerformClick()
+            Application.DoEvents()
+            f.MenuEditNormY.PerformClick()
+            UI.Answering(Sub() f.Close(), "No")
+            Assert.Equal(1, UI.Seen.Count)
+        Finally
+            f.Dispose()
+            RecentList("")
+            Directory.Delete(d, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EditDataPutsTheDataBackInTheInputBox()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, "1 2" & vbCrLf & "2 4" & vbCrLf & "3 5" & vbCrLf & "4 7")
+            f.MenuEditReedit.PerformClick()
+            Assert.Equal("Edit data in text box below", f.InputLabel.Text)
+            Assert.Equal("4" & vbTab & "7", f.TextBox1.Lines(3))
+            UI.Enter(f, f.TextBox1.Text.Replace("7", "8"))
+            Assert.Equal(8.0, UI.GetField(f, "YData")(3))
+            Assert.Equal(4, f.DataLV.Items.Count)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub InterchangeMakesYTheX()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, "1 2" & vbCrLf & "2 4" & vbCrLf & "3 5" & vbCrLf & "4 7")
+            UI.Answering(Sub() f.MenuEditIXY.PerformClick(), "Yes")
+            Assert.Equal(New Double() {2, 4, 5, 7}, UI.GetField(f, "XData"))
+            Assert.Equal("2", f.DataLV.Items(0).SubItems(1).Text)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReassignChoosesTheColumnsAgain()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, "1 2 0.5" & vbCrLf & "2 4 1.5" & vbCrLf & "3 5 2.5" & vbCrLf & "4 7 3.5")
+            Assert.True(f.MenuEditReassign.Visible)
+            f.MenuEditReassign.PerformClick()
+            f.RBtnY3.PerformClick()
+            f.DataOKBtn.PerformClick()
+            Application.DoEvents()
+            Assert.Equal(New Double() {0.5, 1.5, 2.5, 3.5}, UI.GetField(f, "YData"))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NormalizeYScalesYFromZeroToOne()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, "1 2" & vbCrLf & "2 4" & vbCrLf & "3 5" & vbCrLf & "4 6")
+            f.MenuEditNormY.PerformClick()
+            Assert.Equal(New Double() {0, 0.5, 0.75, 1}, UI.GetField(f, "YData"))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CopyDataPutsTheDataShownOnTheClipboard()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, "1 2.5" & vbCrLf & "2 4.0" & vbCrLf & "3 5.5" & vbCrLf & "4 7.0")
+            UI.Answering(Sub() f.MenuCopyData.PerformClick(), "OK")
+            Assert.Equal("1" & vbTab & "2.50" & vbCrLf & "2" & vbTab & "4.00" & vbCrLf & "3" & vbTab & "5.50" & vbCrLf & "4" & vbTab & "7.00" & vbCrLf, Clipboard.GetText())
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HelpFindsItsFileInTheWorkingDirectory()
+        Dim here = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Path.Combine(Path.GetDirectoryName(GetType(FileEditTests).Assembly.Location), "../../../../src/bin/Debug/net48")
+        Dim f = UI.Start()
+        Try
+            Assert.True(File.Exists(Path.Combine(UI.GetField(f, "LFPFpath"), "lfpfhelp.chm")))
+            UI.Answering(Sub() f.MenuHelp.PerformClick())
+        Finally
+            f.Dispose()
+            Environment.CurrentDirectory = here
         End Try
     End Sub
 End Class
