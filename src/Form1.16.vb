@@ -240,7 +240,9 @@ Partial Public Class Form1
 			logctrl = 0
 			logresults(99)
 		End If
-		End
+		' Under Mono, End with the form alive lets the finalizers of the message boxes it owned
+		' fail on its disposed font; disposing it first ends the program cleanly.
+		Dispose() : End
 	End Sub
 	
 	Private Sub MenuToolsSmooth_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuToolsSmooth.Click
