@@ -1,0 +1,102 @@
+Imports System.Reflection
+
+''' <summary>The parameter value dialog and the statistics options dialog, opened as a user opens them.</summary>
+Public Class DialogTests
+    ''' <summary>
+    ''' Form1 does not dispose its dialogs, and Mono's finalizer of a dialog once shown touches its
+    ''' disposed owner, which can break the test run; so they go first.
+    ''' </summary>
+    Private Sub Close(f As Form1)
+        f.pdlg1.Dispose()
+        f.tdlg1.Dispose()
+        f.Dispose()
+    End Sub
+
+    ''' <summary>Double-clicks row i of the parameter list as the list itself raises it.</summary>
+    Private Sub DoubleClickRow(f As Form1, i As Integer)
+        f.ParListView.Items(i).Selected = True
+        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.ParListView, {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickingARowSetsTheTypedValue()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, UI.Sigmoid(30, 10, 2, 5, 0.5, 0.01))
+            Dim at As Point
+            UI.Answering(Sub() DoubleClickRow(f, 0), New Action(Of Form)(Sub(w)
+                                                                            at = w.Location
+                                                                            CType(w, ValueInputDialog).TextBox1.Text = "7.25"
+                                                                            UI.Click(w, "OK")
+                                                                        End Sub))
+            Assert.Equal("A", Trim(UI.Seen.Single()))
+            Assert.Equal(Form1.pdlgloc, at)
+            Assert.Equal(7.25, CDbl(CType(UI.GetField(f, "Coefficients"), Array).GetValue(0)), 5)
+            Assert.Equal(7.25, Val(f.ParListView.Items(0).SubItems(2).Text))
+            Assert.False(f.ParListView.Items(0).Checked)
+        Finally
+            Close(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CancelKeepsTheValue()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, UI.Sigmoid(30, 10, 2, 5, 0.5, 0.01))
+            Dim before = f.ParListView.Items(1).SubItems(2).Text
+            UI.Answering(Sub() DoubleClickRow(f, 1), "Cancel")
+            Assert.Equal(before, f.ParListView.Items(1).SubItems(2).Text)
+        Finally
+            Close(f)
+        End Try
+    End Sub
+
+    ''' <summary>Fills the statistics dialog with n sets and a target deviation, then clicks button.</summary>
+    Private Function Options(n As String, std As String, button As String) As Action(Of Form)
+        Return Sub(w)
+                   Dim d = CType(w, AnalysisOptionsDialog)
+                   d.TextBox1.Text = n
+                   d.TextBox2.Text = std
+                   d.TextBox3.Text = "0"
+                   UI.Click(w, button)
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub StatisticsCancelLeavesAllAsItWas()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, UI.Sigmoid(30, 10, 2, 5, 0.5, 0.05))
+            Dim notes = f.TrendTextBox.Text
+            Dim y = CType(CType(UI.GetField(f, "YData"), Array).Clone(), Array)
+            Form1.nsetstr = "7"
+            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), Options("5", "0.05", "Cancel"))
+            Assert.Equal(notes, f.TrendTextBox.Text)
+            Assert.Equal(y, CType(UI.GetField(f, "YData"), Array))
+            Assert.Equal("7", Form1.nsetstr)
+        Finally
+            Close(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StatisticsRefusesFewerThanOneSet()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, UI.Sigmoid(30, 10, 2, 5, 0.5, 0.05))
+            Dim stillOpen As Boolean
+            ' Clicked after the timer's tick, so that the tick can answer the message box.
+            Dim answer As Action(Of Form) = Sub(w) w.BeginInvoke(New MethodInvoker(Sub()
+                                                                            Options("0", "0.05", "Run")(w)
+                                                                            stillOpen = w.Visible And w.DialogResult = DialogResult.None
+                                                                            UI.Click(w, "Cancel")
+                                                                        End Sub))
+            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), answer, "OK")
+            Assert.True(stillOpen)
+            Assert.Equal(2, UI.Seen.Count)
+        Finally
+            Close(f)
+        End Try
+    End Sub
+End Class
