@@ -351,7 +351,7 @@ Partial Public Class Form1
         '(Xin(isbxlo),Yin(isbxlo)) determines the x-axis intercept for the first line
 
         If isbxlo = 0 Then
-            a = CSng(YData(0))
+            a = CSng(YInput(0))
             b = 0.0#
         Else
             xyline(0, isbxlo, ds, a, b)
@@ -364,7 +364,7 @@ Partial Public Class Form1
 
         If rptest Then
             ScratchPoint.X = CInt(PlotOriginX + (XInput(0) - xmin) * XScale)
-            ScratchPoint.Y = CInt(PlotOriginY - (a + b * XInput(LowIndex) - ymin) * YScale)
+            ScratchPoint.Y = CInt(PlotOriginY - (a + b * XInput(0) - ymin) * YScale)
             pt2.X = CInt(PlotOriginX + (XInput(isbxlo) - xmin) * XScale)
             pt2.Y = CInt(PlotOriginY - (a + b * XInput(isbxlo) - ymin) * YScale)
             Graphics.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
@@ -377,8 +377,8 @@ Partial Public Class Form1
         'estimates for asymptotes C0 and C1 and center of displacement curve, C2.
         'isbxhi, Yin(isbxhi) determines the x-axis intercept for the first line
 
-        If isbxhi = HighIndex Then
-            a = CSng(YData(HighIndex))
+        If isbxhi = nxyin Then
+            a = CSng(YInput(nxyin))
             b = 0.0#
         Else
             xyline(isbxhi, nxyin, ds, a, b)
@@ -392,9 +392,9 @@ Partial Public Class Form1
 
         If rptest Then
             ScratchPoint.X = CInt(PlotOriginX + (XInput(isbxhi) - xmin) * XScale)
-            ScratchPoint.Y = CInt(PlotOriginY - (a + b * XData(isbxhi) - ymin) * YScale)
+            ScratchPoint.Y = CInt(PlotOriginY - (a + b * XInput(isbxhi) - ymin) * YScale)
             pt2.X = CInt(PlotOriginX + (XInput(nxyin) - xmin) * XScale)
-            pt2.Y = CInt(PlotOriginY - (a + b * XData(nxyin) - ymin) * YScale)
+            pt2.Y = CInt(PlotOriginY - (a + b * XInput(nxyin) - ymin) * YScale)
             Graphics.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
             TrendTextBox.Text = TrendTextBox.Text + Chr(13) + Chr(10) + "C0 = " + Str(a) + "  C1 = " + Str(b)
         End If

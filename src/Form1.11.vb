@@ -61,7 +61,7 @@ Partial Public Class Form1
         ' settle on it.
         If nrepeat < 0 Then
             'Step the parameters back to the values of the previous iteration
-            For ii = 1 To npar
+            For ii = 0 To npar
                 Coefficients(ii) = _sampleValues(ii)
                 _sampleValues(ii) = _residualValues(ii)
                 _residualValues(ii) = _weightValues(ii)
