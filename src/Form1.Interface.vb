@@ -104,4 +104,59 @@ Partial Public Class Form1
     Private Sub C3Max()
         Coefficients(3) = D0max
     End Sub
+
+    ''' <summary>
+    ''' Draws the interval XTransitionMin to XTransitionMax as a box whose corners lie on the model
+    ''' curve at its two ends, clipped to the plot, and labels it with the estimate method. Values
+    ''' that cannot be drawn leave the graph as it is.
+    ''' </summary>
+    Private Sub estimdraw()
+        Dim x1, x2, y1, y2 As Single
+        Try
+            XVAL = XTransitionMin
+            DERIV(-1)
+            y1 = CSng(PlotOriginY - (YCalculated - ymin) * YScale)
+            XVAL = XTransitionMax
+            DERIV(-1)
+            y2 = CSng(PlotOriginY - (YCalculated - ymin) * YScale)
+            x1 = CSng(PlotOriginX + (XTransitionMin - xmin) * XScale)
+            x2 = CSng(PlotOriginX + (XTransitionMax - xmin) * XScale)
+            Graphics.SetClip(xyarea)
+            Graphics.DrawRectangle(New Pen(colordr, 1), Min(x1, x2), Min(y1, y2), Abs(x2 - x1), Abs(y2 - y1))
+            Graphics.SetClip(g_area)
+            Graphics.FillRectangle(Brushes.White, Titlerec)
+            Graphics.DrawString("Initial estimate from the " & estype(indestype), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Draws the interval between the TPBox percentage and its complement, with its bounds and width.
+    ''' </summary>
+    Private Sub drawtr()
+        DELX(CSng(Val(TPBox.Text) / 100), 0)
+        estimdraw()
+        Try
+            Graphics.FillRectangle(Brushes.White, Titlerec)
+            Graphics.DrawString("Interface from " & Trim(TPBox.Text) & "% to " & Trim(Str(100 - Val(TPBox.Text))) & "% complete:  X = " & FormatParameter(XTransitionMin, 0, 4, nex) & _
+                " to " & FormatParameter(XTransitionMax, 0, 4, nex) & ", width = " & FormatParameter(DXTRI, 0, 4, nex), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Draws the statistically significant interface found by IterFit, xstattrm to xstattrp, and
+    ''' makes it the interval that DrawDvalue and rmsSel describe.
+    ''' </summary>
+    Private Sub drawstr()
+        XTransitionMin = xstattrm
+        XTransitionMax = xstattrp
+        estimdraw()
+        Try
+            Graphics.FillRectangle(Brushes.White, Titlerec)
+            Graphics.DrawString("Statistically significant interface:  X = " & FormatParameter(xstattrm, 0, 4, nex) & " to " & FormatParameter(xstattrp, 0, 4, nex) & _
+                ", width = " & FormatParameter(statwdth, 0, 4, nex), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+        Catch
+        End Try
+    End Sub
 End Class

@@ -21,10 +21,4 @@ Partial Public Class Form1
     End Sub
     Private Sub selboxdraw() 'Placeholder for issue 4
     End Sub
-    Private Sub estimdraw() 'Placeholder for issue 5
-    End Sub
-    Private Sub drawtr() 'Placeholder for issue 5
-    End Sub
-    Private Sub drawstr() 'Placeholder for issue 5
-    End Sub
 End Class
