@@ -8,23 +8,11 @@ Public Class InterfaceTests
         Return CType(UI.GetField(f, "Coefficients"), Double())
     End Function
 
-    ' Until the graph layout (issue 3) is merged, this stands in for fmtwndw so the graph fields
-    ' are not zero.
-    Private Shared Sub Graph(f As Form1)
-        UI.SetField(f, "PlotHeight", 400) : UI.SetField(f, "PlotLastIndex", 600)
-        UI.SetField(f, "PlotOriginX", 300) : UI.SetField(f, "PlotOriginY", 900)
-        UI.SetField(f, "xyarea", New Rectangle(300, 500, 600, 400)) : UI.SetField(f, "g_area", New Rectangle(0, 0, 1200, 1000))
-        UI.SetField(f, "Graphics", f.CreateGraphics())
-        UI.SetField(f, "cpts", New Point(600) {}) : UI.SetField(f, "ucpts", New Integer(600) {}) : UI.SetField(f, "dpt", New Point(100) {})
-        UI.Run(f, "setxaxis")
-    End Sub
-
     <Fact>
     Public Sub EstimateThenConvergeReturnsTheKnownSigmoid()
         Dim f = UI.Start()
         Try
             UI.Enter(f, Data)
-            Graph(f)
             UI.Answering(Sub() f.StartBtn.PerformClick())
             Assert.NotEqual("", f.ParListView.Items(3).SubItems(2).Text)
             Assert.InRange(C(f)(2), 4.5, 5.5)
@@ -73,7 +61,6 @@ Public Class InterfaceTests
         Dim f = UI.Start()
         Try
             UI.Enter(f, Data)
-            Graph(f)
             UI.Answering(Sub() f.StartBtn.PerformClick())
             Dim before = CType(C(f).Clone(), Double())
             UI.Answering(Sub() f.StepBtn.PerformClick())
@@ -107,7 +94,6 @@ Public Class InterfaceTests
         Dim f = UI.Start()
         Try
             UI.Enter(f, Data)
-            Graph(f)
             ' Zoom in on points 10 to 100, then a box from the first to the last of them.
             UI.SetField(f, "isbxlo", 10) : UI.SetField(f, "isbxhi", 100)
             UI.SetField(f, "xsbx1", 2.99F) : UI.SetField(f, "xsbx2", 7.51F)
