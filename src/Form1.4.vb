@@ -147,7 +147,7 @@ Partial Public Class Form1
         Me.StartBtn.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.StartBtn.Location = New System.Drawing.Point(180, 0)
         Me.StartBtn.Name = "StartBtn"
-        Me.StartBtn.Size = New System.Drawing.Size(107, 24)
+        Me.StartBtn.Size = New System.Drawing.Size(107, 27)
         Me.StartBtn.TabIndex = 6
         Me.StartBtn.TabStop = False
         Me.StartBtn.Text = "Initial Estimate"
@@ -190,7 +190,7 @@ Partial Public Class Form1
         Me.ContinueBtn.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.ContinueBtn.Location = New System.Drawing.Point(0, 0)
         Me.ContinueBtn.Name = "ContinueBtn"
-        Me.ContinueBtn.Size = New System.Drawing.Size(108, 24)
+        Me.ContinueBtn.Size = New System.Drawing.Size(108, 27)
         Me.ContinueBtn.TabIndex = 5
         Me.ContinueBtn.TabStop = False
         Me.ContinueBtn.Text = "FIT (Converge)"
@@ -301,7 +301,7 @@ Partial Public Class Form1
         Me.StepBtn.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.StepBtn.Location = New System.Drawing.Point(108, 0)
         Me.StepBtn.Name = "StepBtn"
-        Me.StepBtn.Size = New System.Drawing.Size(74, 24)
+        Me.StepBtn.Size = New System.Drawing.Size(74, 27)
         Me.StepBtn.TabIndex = 7
         Me.StepBtn.Text = "FIT (Step)"
         Me.StepBtn.Visible = False
