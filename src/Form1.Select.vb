@@ -14,9 +14,6 @@ Partial Public Class Form1
         If sbx1.X = 0 And sbx2.X = 0 Then
             xsbx1 = xmin : xsbx2 = xmax : isbxlo = LowIndex : isbxhi = HighIndex
         End If
-        ' The sides are set again from their X values, since zoom and resize change the scale.
-        sbx1.X = CInt(PlotOriginX + (xsbx1 - xmin) * XScale)
-        sbx2.X = CInt(PlotOriginX + (xsbx2 - xmin) * XScale)
         SelBoxHelp()
         MenuViewZoomin.Enabled = True
         selboxdraw()
@@ -30,10 +27,12 @@ Partial Public Class Form1
         drawdata()
         If lcalc Then drawcalc()
         ScratchPoint = sp
-        selbox = Rectangle.Intersect(New Rectangle(sbx1.X, xyarea.Top, sbx2.X - sbx1.X, xyarea.Height - 1), xyarea)
-        Graphics.SetClip(xyarea)
+        ' The sides are set again from their X values, since zoom and resize change the scale.
+        sbx1.X = CInt(PlotOriginX + (xsbx1 - xmin) * XScale)
+        sbx2.X = CInt(PlotOriginX + (xsbx2 - xmin) * XScale)
+        ' The box keeps one pixel inside the frame of xyarea, so erasing it leaves the frame.
+        selbox = Rectangle.Intersect(New Rectangle(sbx1.X, xyarea.Top, sbx2.X - sbx1.X, xyarea.Height), Rectangle.Inflate(xyarea, -1, -1))
         Graphics.DrawRectangle(sbxp, selbox)
-        Graphics.SetClip(g_area)
     End Sub
 
 #End Region

@@ -65,4 +65,20 @@ Public Class SelectBoxTests
             f.Dispose()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AResizedGraphDrawsTheBoxAtItsDataValues()
+        Dim f = Plotted()
+        Try
+            f.MenuViewSelectBox.PerformClick()
+            Mouse(f, "OnMouseDown", Pixel(f, 4.0))
+            Mouse(f, "OnMouseUp", Pixel(f, 4.0))
+            f.Width += 100
+            Application.DoEvents()
+            Dim box = CType(UI.GetField(f, "selbox"), Rectangle)
+            Assert.InRange(box.Left, Pixel(f, 4.0).X - 1, Pixel(f, 4.0).X + 1)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
 End Class
