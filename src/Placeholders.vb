@@ -11,8 +11,4 @@ Public Class AnalysisOptionsDialog
     Friend RadioButton1 As New RadioButton, RadioButton2 As New RadioButton, RadioButton3 As New RadioButton
 End Class
 Partial Public Class Form1
-    Private Sub selectbox() 'Placeholder for issue 4
-    End Sub
-    Private Sub selboxdraw() 'Placeholder for issue 4
-    End Sub
 End Class
