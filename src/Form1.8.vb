@@ -141,6 +141,96 @@ Partial Public Class Form1
 
     End Sub
 
+    Private Sub MenuCopyGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCopyGraph.Click
+
+        Dim saveit As Boolean = False
+        Dim iftype As ImageFormat = Nothing
+        Dim gfname As String = ""
+        Dim lbfont As Font
+        Dim sf As New StringFormat
+        Dim i, j, k, h As Integer
+
+        If gcpy.ShowDialog() = DialogResult.Cancel Then Exit Sub
+        ' A file format asks for the file name first; Cancel there ends here.
+        If Not gcpy.RBCopy.Checked Then
+            SaveGrph(saveit, iftype, gfname)
+            If Not saveit Then Exit Sub
+        End If
+
+        ' An empty or zero font size keeps the size of the axis values.
+        lbfont = New Font(Axfont.FontFamily, IIf(Val(gcpy.TBFontSize.Text) > 0, Val(gcpy.TBFontSize.Text), Axfont.Size))
+        ' The bitmap holds the framed graph area with one line of label height at its left for the
+        ' Y label and two below it for the X label and the caption.
+        h = lbfont.Height + 4
+        mycanvas = New Bitmap(gaw + 3 + h, gah + 3 + 2 * h)
+        grphb = System.Drawing.Graphics.FromImage(mycanvas)
+        grphb.Clear(Color.White)
+        ' The graph is drawn in form coordinates shifted so that its frame starts at (h, 0).
+        grphb.TranslateTransform(h - gax + 1, 1 - gay)
+        ' gtype 1 keeps paint from drawing on the form while Graphics is the bitmap's.
+        grphg = Graphics : gtype = 1
+        Try
+            Graphics = grphb
+            ' The drawing sequence of form1_paint.
+            If MenuViewScatter.Checked Then
+                G3d()
+                If MenuToolsXYLine.Checked Then drawxyline()
+            Else
+                Grafit()
+                If MenuViewTrends.Checked Then
+                    drawtrnd()
+                ElseIf lcalc Then
+                    drawcalc()
+                End If
+                If MenuViewSelectBox.Checked Then selboxdraw()
+                If MenuViewInterval.Checked Then drawtr()
+                If MenuViewMSI.Checked Then drawstr()
+                If MenuViewBaseline.Checked Then BaselineDraw()
+                If MenuViewMemD.Checked Then DrawMemData()
+                If MenuViewMemC.Checked Then DrawMemCalc()
+                If drawDon Then DrawDvalue()
+                If derivon Then DerivDraw(iparsel)
+                If Estimon And Not MenuViewResiduals.Checked Then estimdraw()
+                If xylineon Then drawxyline()
+            End If
+            Graphics.ResetClip()
+            If Not gcpy.ChkBoxHdr.Checked Then Graphics.FillRectangle(Brushes.White, Titlerec)
+            If gcpy.ChkBoxBdr.Checked Then Graphics.DrawRectangle(Pens.Black, New Rectangle(gax - 1, gay - 1, gaw + 2, gah + 2))
+        Finally
+            Graphics = grphg : gtype = 0
+        End Try
+
+        grphb.ResetTransform()
+        sf.Alignment = StringAlignment.Center
+        grphb.DrawString(gcpy.XAXISLabelTB.Text, lbfont, Brushes.Black, New RectangleF(h, gah + 5, gaw + 3, h), sf)
+        If gcpy.ChkBoxCap.Checked Then grphb.DrawString(dfname & "  " & Now, Axfont, Brushes.Black, 2, gah + 5 + h)
+        ' The Y label reads upward, centred on the height of the graph.
+        grphb.TranslateTransform(0, gah + 3)
+        grphb.RotateTransform(-90)
+        grphb.DrawString(gcpy.YAXISLabelTB.Text, lbfont, Brushes.Black, New RectangleF(0, 2, gah + 3, h), sf)
+        grphb.Dispose()
+
+        If gcpy.RBBW.Checked Then
+            ' Each pixel takes the grey of its luminance.
+            For i = 0 To mycanvas.Width - 1
+                For j = 0 To mycanvas.Height - 1
+                    grphc = mycanvas.GetPixel(i, j)
+                    k = (30 * grphc.R + 59 * grphc.G + 11 * grphc.B) \ 100
+                    mycanvas.SetPixel(i, j, Color.FromArgb(k, k, k))
+                Next j
+            Next i
+        End If
+
+        If gcpy.RBCopy.Checked Then
+            System.Windows.Forms.Clipboard.SetDataObject(mycanvas)
+            MsgBox("The graph has been copied to the clipboard.")
+        Else
+            mycanvas.Save(gfname, iftype)
+            MsgBox("The graph has been saved as" & ControlChars.Cr & gfname)
+        End If
+
+    End Sub
+
     Private Sub Tick()
 
         Dim i, j, loint, nstp, lyplaces, lxplaces, wdth As Integer
@@ -153,6 +243,8 @@ Partial Public Class Form1
         Dim r As RectangleF
         Dim s As SizeF
 
+        ' A graph copied without tick marks and axis values (gtype 1) skips them.
+        If gtype = 1 And Not gcpy.ChkBoxTck.Checked Then Exit Sub
         xi = Convert.ToSingle(ymax - ymin)
         ' Scientific format exposes the power of ten of one tenth of the range, e.g. a range of 37
         ' gives 3.7 and exponent 0, so steps are tried as 1, 2 and 5 times that power.
