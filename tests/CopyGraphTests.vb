@@ -41,10 +41,15 @@ Public Class CopyGraphTests
             Dim dx = b.Width - UI.GetField(f, "gaw") - 2 - UI.GetField(f, "gax")
             Dim dy = 1 - UI.GetField(f, "gay")
             Dim dpt As Point() = UI.GetField(f, "dpt")
-            ' Each point is a black dot, whose centre the red curve may cross.
+            ' Each point is a black dot, which the red curve may cross.
             For i = 0 To 39
-                Assert.True(b.GetPixel(dpt(i).X + dx - 1, dpt(i).Y + dy).GetBrightness() < 0.3 Or
-                            b.GetPixel(dpt(i).X + dx + 1, dpt(i).Y + dy).GetBrightness() < 0.3, "point " & i)
+                Dim dark = 0
+                For x = -2 To 2
+                    For y = -2 To 2
+                        If b.GetPixel(dpt(i).X + dx + x, dpt(i).Y + dy + y).GetBrightness() < 0.3 Then dark += 1
+                    Next
+                Next
+                Assert.True(dark > 5, "point " & i)
             Next
             Dim red = 0
             For x = 0 To b.Width - 1
