@@ -64,6 +64,20 @@ Public Class DialogTests
     End Function
 
     <Fact>
+    Public Sub StatisticsRunsTheSetsToItsSummary()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, UI.Sigmoid(30, 10, 2, 5, 0.5, 0.05))
+            UI.Answering(Sub() f.StartBtn.PerformClick())
+            UI.Answering(Sub() f.ContinueBtn.PerformClick())
+            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), Options("5", "0.05", "Run"))
+            Assert.Contains("Summary of the analysis of 5 sets", f.TrendTextBox.Text)
+        Finally
+            Close(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StatisticsCancelLeavesAllAsItWas()
         Dim f = UI.Start()
         Try
