@@ -172,7 +172,6 @@ Partial Class AnalysisOptionsDialog
         Me.AcceptButton = Me.RunBtn
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.CancelButton = Me.CancelBtn
-        Me.ClientSize = New System.Drawing.Size(480, 337)
         Me.ControlBox = False
         Me.Controls.Add(Me.CancelBtn)
         Me.Controls.Add(Me.SaveBtn)
@@ -193,6 +192,9 @@ Partial Class AnalysisOptionsDialog
         Me.Name = "AnalysisOptionsDialog"
         Me.ShowInTaskbar = False
         Me.Text = "Analysis Options"
+        ' Set after Text: Mono adds the title bar when Text is set and keeps Size, so the
+        ' client area would lose the title bar's height.
+        Me.ClientSize = New System.Drawing.Size(480, 337)
         Me.GroupBox1.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()

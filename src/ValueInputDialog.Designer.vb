@@ -61,7 +61,6 @@ Partial Class ValueInputDialog
         Me.AcceptButton = Me.OK_Button
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.CancelButton = Me.Cancel_Button
-        Me.ClientSize = New System.Drawing.Size(200, 96)
         Me.ControlBox = False
         Me.Controls.Add(Me.Cancel_Button)
         Me.Controls.Add(Me.OK_Button)
@@ -74,6 +73,9 @@ Partial Class ValueInputDialog
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "Parameter Value"
+        ' Set after Text: Mono adds the title bar when Text is set and keeps Size, so the
+        ' client area would lose the title bar's height.
+        Me.ClientSize = New System.Drawing.Size(200, 96)
         Me.ResumeLayout(False)
         Me.PerformLayout()
 

@@ -24,13 +24,16 @@ Public Class DialogTests
         Try
             UI.Enter(f, UI.Sigmoid(30, 10, 2, 5, 0.5, 0.01))
             Dim at As Point
+            Dim fits As Boolean
             UI.Answering(Sub() DoubleClickRow(f, 0), New Action(Of Form)(Sub(w)
                                                                             at = w.Location
+                                                                            fits = CType(w, ValueInputDialog).OK_Button.Bottom <= w.ClientSize.Height
                                                                             CType(w, ValueInputDialog).TextBox1.Text = "7.25"
                                                                             UI.Click(w, "OK")
                                                                         End Sub))
             Assert.Equal("A", Trim(UI.Seen.Single()))
             Assert.Equal(Form1.pdlgloc, at)
+            Assert.True(fits)
             Assert.Equal(7.25, CDbl(CType(UI.GetField(f, "Coefficients"), Array).GetValue(0)), 5)
             Assert.Equal(7.25, Val(f.ParListView.Items(0).SubItems(2).Text))
             Assert.False(f.ParListView.Items(0).Checked)
