@@ -1,2 +1,0 @@
-Partial Public Class Form1
-End Class
