@@ -249,4 +249,24 @@ Public Class FileEditTests
             Environment.CurrentDirectory = here
         End Try
     End Sub
+
+    <Fact>
+    Public Sub CopyResultsPutsTheFitOnTheClipboard()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, UI.Sigmoid(40, 1, 5, 10, 1, 0.05))
+            UI.Answering(Sub() f.StartBtn.PerformClick())
+            UI.Answering(Sub() f.ContinueBtn.PerformClick())
+            Assert.True(f.MenuCopyResults.Enabled)
+            UI.Answering(Sub() f.MenuCopyResults.PerformClick(), "OK")
+            Dim s = Clipboard.GetText()
+            Assert.Contains("least squares fit of" & vbCrLf & "TALDEMEX Version 1.21  Untitled Data", s)
+            Assert.Contains("Xo" & vbTab & "=" & vbTab & f.ParListView.Items(2).SubItems(2).Text & vbTab & "±", s)
+            Dim table = s.Substring(s.IndexOf("X" & vbTab & "Y(obs)" & vbTab & "Y(calc)")).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+            Assert.Equal(41, table.Length)
+            Assert.StartsWith("15.000000" & vbTab & "4.742890" & vbTab & "4.71", table(40))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
 End Class
