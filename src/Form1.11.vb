@@ -290,8 +290,10 @@ Partial Public Class Form1
                 If jhi < HighIndex Then jhi = jhi + 1
             End If
 
-            ' nctr - 1 falls below the window when nctr is the first point.
+            ' nctr - 1 falls below the window when nctr is the first point, nctr + 1 above it
+            ' when nctr is the last.
             If jlo < LowIndex Then jlo = LowIndex
+            If jhi > HighIndex Then jhi = HighIndex
 
             'Take statistically significant interface = 1 data before and after range where slopes changed
             istrlo = jlo + 1
@@ -867,10 +869,13 @@ Partial Public Class Form1
             Next
         End If
 
-        ' With maxitr = 0 the report below is skipped whether or not logging is on.
+        ' With maxitr = 0 the report below is skipped whether or not logging is on. The log
+        ' stays open for the restart, and _showGrid, as on the Q restart path, keeps the next
+        ' call from opening it again.
         If maxitr = 0 Then
             If MenuToolsLog.Checked Then
                 LFW.WriteLine("Restarting the fit holding A', B' or Q = 0")
+                _showGrid = True
                 Exit Sub
             End If
         Else

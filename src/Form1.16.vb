@@ -340,6 +340,9 @@ Partial Public Class Form1
 		Dim j As Integer
 		
 		nval = nvalkeep
+		' The graph points are sized for all the data again before setup, whose layout may
+		' repaint the graph.
+		ReDim dpt(nval)
 		' fitvalid is read before RebuildDataColumns and setup so its earlier value can be
 		' reinstated after them.
 		fiv = fitvalid

@@ -1,0 +1,163 @@
+Imports System.Reflection
+
+Public Class ViewToolsTests
+    Private Shared ReadOnly Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+    Private Shared ReadOnly Black As Func(Of Color, Boolean) = Function(p) p.GetBrightness() < 0.3
+
+    ''' <summary>Starts the form, enters the data and fits them with Initial Estimate and FIT (Converge).</summary>
+    Private Shared Function Fitted(data As String) As Form1
+        Dim f = UI.Start()
+        UI.Enter(f, data)
+        UI.Answering(Sub() f.StartBtn.PerformClick())
+        UI.Answering(Sub() f.ContinueBtn.PerformClick())
+        Return f
+    End Function
+
+    ''' <summary>Clicks a menu item, answers the windows that open, and lets the form repaint.</summary>
+    Private Shared Sub Click(m As MenuItem, ParamArray answers() As Object)
+        UI.Answering(Sub() m.PerformClick(), answers)
+        For i = 1 To 3 : Application.DoEvents() : Next
+    End Sub
+
+    ''' <summary>Clicks a row of a list, or double-clicks it, as the mouse does.</summary>
+    Private Shared Sub ClickRow(lv As ListView, row As Integer, Optional ev As String = "OnClick")
+        For Each i As ListViewItem In lv.Items
+            i.Selected = i.Index = row
+        Next
+        GetType(Control).GetMethod(ev, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(lv, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>The pixels of the plot area, or of r, that match the test, as the screen shows them.</summary>
+    Private Shared Function Count(f As Form1, test As Func(Of Color, Boolean), Optional r As Rectangle = Nothing) As Integer
+        Application.DoEvents()
+        If r.IsEmpty Then r = UI.GetField(f, "xyarea")
+        Dim n = 0
+        Using b As New Bitmap(r.Width, r.Height), g = Graphics.FromImage(b)
+            g.CopyFromScreen(f.PointToScreen(r.Location), Point.Empty, r.Size)
+            For x = 0 To r.Width - 1
+                For y = 0 To r.Height - 1
+                    If test(b.GetPixel(x, y)) Then n += 1
+                Next
+            Next
+        End Using
+        Return n
+    End Function
+
+    Private Shared Function Rgb(c As Color) As Func(Of Color, Boolean)
+        Return Function(p) p.ToArgb() = c.ToArgb()
+    End Function
+
+    ''' <summary>A sigmoid from 1 to 5 at X = 5 to 15, centred at 10 with Do = 2, plus a wave of the given size.</summary>
+    Private Shared Function Data(n As Integer, wave As Double) As String
+        Dim sb As New Text.StringBuilder
+        For i = 0 To n - 1
+            Dim x = 5 + 10 * i / (n - 1)
+            Dim y = 1 + 4 / (1 + Math.Exp(-(x - 10) / 2)) + wave * Math.Sin(2 * Math.PI * (x - 10) / 2.5) + 0.02 * Math.Sin(7.3 * i)
+            sb.AppendLine(x.ToString("0.0###", Inv) & " " & y.ToString("0.0####", Inv))
+        Next
+        Return sb.ToString()
+    End Function
+
+    <Fact>
+    Public Sub ResidualsAndTrendsShowTheWaveLeftByTheFit()
+        Dim f = Fitted(Data(50, 0.15))
+        Try
+            Dim notes = f.TrendTextBox.Text
+            Click(f.MenuViewResiduals)
+            ' The axis now spans the residuals around 0, not the data from 1 to 5.
+            Assert.InRange(CSng(UI.GetField(f, "ymin")), -0.5, 0)
+            Assert.InRange(CSng(UI.GetField(f, "ymax")), 0, 0.5)
+            Click(f.MenuViewTrends)
+            Assert.Contains("were significant", f.TrendTextBox.Text)
+            Assert.True(Count(f, Rgb(Color.FromArgb(0, 0, 224))) > 100)
+            ' Unchecking Trends fits again and brings the notes back.
+            Click(f.MenuViewTrends)
+            Assert.Equal(notes.Substring(0, 30), f.TrendTextBox.Text.Substring(0, 30))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConnectErrorBarsAndConfidenceLimitsDrawOnTheGraph()
+        Dim f = Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
+        Try
+            Dim dots = Count(f, Black)
+            Click(f.MenuViewConnect)
+            Assert.True(Count(f, Black) > dots + 200)
+            Click(f.MenuViewConnect)
+            Assert.Equal(0, Count(f, Rgb(Color.DarkGray)))
+            Click(f.MenuViewErrorBars)
+            Assert.True(Count(f, Rgb(Color.DarkGray)) > 40)
+            Click(f.MenuViewErrorBars)
+            Click(f.MenuViewCLimits)
+            Assert.True(Count(f, Rgb(Color.FromArgb(240, 224, 224))) > 100)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub IdentifyOutliersFindsTheOnePointMovedAway()
+        Dim lines = Data(40, 0).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim xy = lines(20).Split(" "c)
+        lines(20) = xy(0) & " " & (Double.Parse(xy(1), Inv) + 1).ToString(Inv)
+        Dim f = Fitted(String.Join(vbLf, lines))
+        Try
+            Click(f.MenuViewOutliers)
+            Assert.Equal(0, CType(UI.GetField(f, "ifout"), Integer())(20))
+            Assert.StartsWith("Excluding 1 possible outlier,", f.StdDev2Box.Text)
+            Assert.True(f.OutRptBox.Visible)
+            Click(f.MenuViewOutliers)
+            Assert.False(f.OutRptBox.Visible)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AsymptotesDerivativeAndDDrawTheirCurves()
+        Dim f = Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
+        Try
+            Click(f.MenuViewBaseline)
+            Assert.True(Count(f, Rgb(Color.DarkGray)) > 300)
+            Click(f.MenuViewBaseline)
+            ' The parameter picked in the list names the derivative; Do offers D when Q is not 0.
+            ClickRow(f.ParListView, 0)
+            Assert.Equal("Draw dY/dA", f.MenuViewDrawDYDC.Text)
+            Click(f.MenuViewDrawDYDC)
+            Assert.True(Count(f, Rgb(Color.DarkRed)) > 300)
+            Click(f.MenuViewDrawDYDC)
+            ClickRow(f.ParListView, 3)
+            Assert.True(f.MenuViewDrawD.Visible)
+            Click(f.MenuViewDrawD)
+            Assert.True(Count(f, Rgb(Color.Blue)) > 300)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickedPointIsIgnoredAndDrawnDimAsAnXOrAPixel()
+        Dim f = Fitted(Data(40, 0))
+        Try
+            ClickRow(f.DataLV, 5, "OnDoubleClick")
+            Assert.Equal(0, CType(UI.GetField(f, "infit"), Integer())(5))
+            Assert.Equal(Color.LightGray, f.DataLV.Items(5).ForeColor)
+            ' The point alone, in a box as wide as the X drawn over it.
+            Dim p As Point = CType(UI.GetField(f, "dpt"), Point())(5)
+            Dim w As Integer = UI.GetField(f, "idw")
+            Dim box As New Rectangle(p.X - w, p.Y - w, 2 * w + 1, 2 * w + 1)
+            For i = 1 To 3 : Application.DoEvents() : Next
+            Assert.True(Count(f, Rgb(Color.LightGray), box) > 4)
+            Click(f.MenuViewIgX)
+            Assert.True(Count(f, Black, box) > 2 * w)
+            Click(f.MenuViewIgPixel)
+            Assert.InRange(Count(f, Black, box), 1, 4)
+            Click(f.MenuViewIgDim)
+            Assert.True(Count(f, Rgb(Color.LightGray), box) > 4)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+End Class
