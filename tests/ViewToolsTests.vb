@@ -160,4 +160,126 @@ Public Class ViewToolsTests
             f.Dispose()
         End Try
     End Sub
+    <Fact>
+    Public Sub AnalysisNotesShowTheNotesAndCopyThem()
+        Dim f = Fitted(Data(40, 0))
+        Try
+            Click(f.MenuViewANotes, "OK")
+            Assert.Equal({"Analysis Notes"}, UI.Seen)
+            Dim notes = f.TrendTextBox.Text
+            Assert.Equal(notes.Substring(0, notes.IndexOf("Parameter values")), Clipboard.GetText())
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RememberedDataAndCurveAreDrawnOverTheNextData()
+        Dim f = Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
+        Try
+            Click(f.MenuToolsRmbr)
+            Assert.True(f.MenuViewMemD.Visible And f.MenuViewMemC.Visible)
+            Click(f.MenuFileNew)
+            UI.Enter(f, UI.Sigmoid(40, 1, 6, 11, 1.5, 0.1))
+            UI.Answering(Sub() f.StartBtn.PerformClick())
+            UI.Answering(Sub() f.ContinueBtn.PerformClick())
+            Dim red = Count(f, Rgb(Color.Red))
+            Click(f.MenuViewMemD)
+            Assert.True(Count(f, Rgb(Color.Red)) > red + 200)
+            Click(f.MenuViewMemC)
+            Assert.True(Count(f, Rgb(Color.Blue)) > 300)
+            Assert.Empty(UI.Seen)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LogResultsKeepsEachFitAndClosesWhenUnchecked()
+        Dim f = UI.Start()
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "log" & Guid.NewGuid().ToString("N")) & "/"
+        IO.Directory.CreateDirectory(dir)
+        Try
+            UI.Enter(f, UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
+            UI.SetField(f, "outpath", dir)
+            Click(f.MenuToolsLog)
+            Dim log = dir & "TALDEMEX Data.log"
+            Assert.True(IO.File.Exists(log))
+            UI.Answering(Sub() f.StartBtn.PerformClick())
+            ' With A' and B' the fit finds them not significant and restarts without them.
+            f.ABStartbox.Checked = True
+            UI.Answering(Sub() f.ContinueBtn.PerformClick())
+            Assert.Empty(UI.Seen)
+            Dim size = New IO.FileInfo(log).Length
+            UI.Answering(Sub() f.ContinueBtn.PerformClick())
+            Assert.True(New IO.FileInfo(log).Length > size)
+            Click(f.MenuToolsLog)
+            Dim text = IO.File.ReadAllText(log)
+            Assert.Contains("Restarting the fit holding A', B' or Q = 0", text)
+            Assert.Equal(3, text.Split({"Analysis notes follow"}, StringSplitOptions.None).Length)
+            ' Nothing holds the file open any more.
+            Using New IO.FileStream(log, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
+            End Using
+        Finally
+            f.Dispose()
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SmoothedDataCanBeFittedAndRestored()
+        Dim f = Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
+        Try
+            Dim y0 = CType(CType(UI.GetField(f, "YData"), Double()).Clone(), Double())
+            Click(f.MenuToolsSmooth, "Yes")
+            ' Each point is the centre of a quadratic fitted to 9 points, 4 being dropped at each end.
+            Assert.Equal(31, UI.GetField(f, "nval"))
+            Dim c() As Integer = {-21, 14, 39, 54, 59, 54, 39, 14, -21}
+            For i = 0 To 31
+                Dim sg = 0.0
+                For k = 0 To 8
+                    sg += c(k) * y0(i + k) / 231
+                Next
+                Assert.Equal(sg, CType(UI.GetField(f, "YData"), Double())(i), 3)
+            Next
+            UI.Answering(Sub() f.ContinueBtn.PerformClick())
+            Assert.StartsWith("Smoothed data being analyzed", f.TrendTextBox.Text)
+            Click(f.MenuToolsRestore)
+            Assert.Equal(39, UI.GetField(f, "nval"))
+            Assert.Equal(y0, UI.GetField(f, "YData"))
+            Assert.Equal(40, f.DataLV.Items.Count)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StraightLineFitsTheDataAndShowsItsEquation()
+        Dim f = UI.Start()
+        Try
+            UI.Enter(f, "1 2" & vbLf & "2 2.5" & vbLf & "3 3" & vbLf & "4 3.5" & vbLf & "5 4" & vbLf & "6 4.5")
+            Click(f.MenuToolsXYLine)
+            Assert.Equal("Y =  2 +  .5 (X -  1)", UI.GetField(f, "XYL_lbl"))
+            Assert.True(Count(f, Rgb(Color.DarkGray)) > 100)
+            Click(f.MenuToolsXYLine)
+            Assert.Equal(0, Count(f, Rgb(Color.DarkGray)))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FitOfAStepEndingAtTheLastPointCompletes()
+        ' Only the last point lies inside the step, so the interface found by the fit ends there.
+        Dim sb As New Text.StringBuilder
+        For i = 0 To 29
+            sb.AppendLine(i + 1 & " " & (10 / (1 + Math.Exp(-(i - 28.98) / 0.15)) + 0.02 * Math.Sin(7.3 * i)).ToString("0.0###", Inv))
+        Next
+        Dim f = Fitted(sb.ToString())
+        Try
+            Assert.Contains("converged", f.TrendTextBox.Text)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
 End Class
