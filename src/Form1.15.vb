@@ -283,12 +283,12 @@ Partial Public Class Form1
                 If ienter Then
                     For JFI = LowIndex To HighIndex
                         ' Insertion sort of point indices by jittered X. istrid(k) ends up holding
-                        ' the index of the k-th smallest dataf, so X stays ascending after the
-                        ' shift. When the inner loop runs out without Exit For, JFB is left at 0
-                        ' and the point goes to the front.
+                        ' the index of the k-th smallest dataf from LowIndex on, so X stays
+                        ' ascending after the shift. When the inner loop runs out without Exit
+                        ' For, JFB is left at LowIndex and the point goes to the front.
                         dataf(JFI) = dataXsorted(JFI) + ds * GASDEV(_errorCode)
                         'New code to sort 
-                        For JFB = JFI To 1 Step -1
+                        For JFB = JFI To LowIndex + 1 Step -1
                             If dataf(JFI) <= dataf(istrid(JFB - 1)) Then
                                 istrid(JFB) = istrid(JFB - 1)
                             Else
@@ -445,13 +445,13 @@ Partial Public Class Form1
                 If isetno > 0 Then
                     For JFI = LowIndex To HighIndex
                         ' infitSign is +1 when infit is 0 and -1 when it is 1. The uncertainty of
-                        ' the calculated Y is then added to, or removed from, the weighted s² to
-                        ' give the residual variance.
+                        ' the calculated Y is then added to, or removed from, s²/w, the variance
+                        ' of the point, to give the residual variance.
                         infitSign = 1 - 2 * infit(JFI)
                         XVAL = XData(JFI)
                         DERIV(1)
                         YERR = YData(JFI) - YCalculated
-                        Ttemp2 = Weights(JFI) * StandardDeviation * StandardDeviation + infitSign * uyc * uyc
+                        Ttemp2 = StandardDeviation * StandardDeviation / Weights(JFI) + infitSign * uyc * uyc
                         ' A variance that is not positive falls back to 1000·YERR/s. This makes
                         ' the residual count as an outlier at every level instead of dividing by
                         ' zero.

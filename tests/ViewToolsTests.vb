@@ -282,4 +282,51 @@ Public Class ViewToolsTests
             f.Dispose()
         End Try
     End Sub
+
+    ''' <summary>Fills the statistics dialog with n sets, a target deviation and an X scatter, and clicks Run.</summary>
+    Private Shared Function Options(n As String, std As String, scatter As String) As Action(Of Form)
+        Return Sub(w)
+                   Dim d = CType(w, AnalysisOptionsDialog)
+                   d.TextBox1.Text = n : d.TextBox2.Text = std : d.TextBox3.Text = scatter
+                   UI.Click(w, "Run")
+               End Sub
+    End Function
+
+    ''' <summary>The form's own mouse event at data value x on the middle line of the plot.</summary>
+    Private Shared Sub Mouse(f As Form1, name As String, x As Double)
+        Dim area As Rectangle = UI.GetField(f, "xyarea")
+        Dim px = CInt(UI.GetField(f, "PlotOriginX")) + (x - CDec(UI.GetField(f, "xmin"))) * CDec(UI.GetField(f, "XScale"))
+        GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {New MouseEventArgs(MouseButtons.Left, 1, CInt(px), area.Top + area.Height \ 2, 0)})
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub StatisticsOfWeightedDataInAZoomedRangeWithXScatter()
+        Dim f = UI.Start()
+        Try
+            ' X runs from -15 to -5, each point with weight 4; the range is zoomed to points 5 to 39.
+            UI.Answering(Sub()
+                             f.TextBox1.Text = UI.Sigmoid(40, 1, 5, -10, 1, 0.05).Replace(vbLf, " 4" & vbLf)
+                             f.DataOKBtn.PerformClick()
+                             f.RBtnW3.PerformClick()
+                             f.DataOKBtn.PerformClick()
+                         End Sub)
+            f.MenuViewSelectBox.PerformClick()
+            Mouse(f, "OnMouseDown", -15.05)
+            Mouse(f, "OnMouseUp", -13.85)
+            f.MenuViewZoomin.PerformClick()
+            Assert.Equal(5, UI.GetField(f, "LowIndex"))
+            UI.Answering(Sub() f.StartBtn.PerformClick())
+            UI.Answering(Sub() f.ContinueBtn.PerformClick())
+            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), Options("5", "0.05", "0.3"), "No")
+            ' At the 80% level about a fifth of the residuals lie outside, as of the added errors.
+            Dim line = f.TrendTextBox.Lines.First(Function(l) l.StartsWith(vbTab & "Outliers"))
+            Assert.InRange(Double.Parse(line.Split(CChar(vbTab)).First(Function(c) c.EndsWith("%")).TrimEnd("%"c), Inv), 10, 30)
+            ' No keeps the last data set, the 35 points of the range with their scattered X.
+            Assert.Equal(34, UI.GetField(f, "nval"))
+            Assert.Equal(35, CType(UI.GetField(f, "XData"), Double()).Take(35).Distinct().Count())
+        Finally
+            f.pdlg1.Dispose() : f.tdlg1.Dispose() : f.Dispose()
+        End Try
+    End Sub
 End Class
