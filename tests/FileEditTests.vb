@@ -25,6 +25,8 @@ Public Class FileEditTests
     Private Shared Function Folder() As String
         Dim d = Path.Combine(Path.GetTempPath(), "cf-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(d)
+        ' Mono's file dialog, reopened in a Desktop folder that does not exist, opens nothing.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Dim lines = UI.Sigmoid(40, 1, 5, 10, 1, 0.05).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
         File.WriteAllText(Path.Combine(d, "sig.txt"), "Sigmoid run 7" & vbCrLf & String.Join(vbCrLf, lines.Take(20)) & vbCrLf & "NaN NaN" & vbCrLf & String.Join(vbCrLf, lines.Skip(20)) & vbCrLf)
         File.WriteAllText(Path.Combine(d, "sigw.txt"), String.Join(vbCrLf, lines.Select(Function(l, i) l.Replace(" ", vbTab) & vbTab & (1 + i Mod 3) & ".0")) & vbCrLf)
