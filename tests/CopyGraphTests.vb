@@ -4,10 +4,7 @@ Public Class CopyGraphTests
     ''' options and clicks their button, the rest answers the windows that follow.
     ''' </summary>
     Private Function Copy(answer As Action(Of CopyOptionsForm), ParamArray more() As Object) As Form1
-        Dim f = UI.Start()
-        UI.Enter(f, UI.Sigmoid(40, 1, 5, 10, 1, 0.05))
-        UI.Answering(Sub() f.StartBtn.PerformClick())
-        UI.Answering(Sub() f.ContinueBtn.PerformClick())
+        Dim f = UI.Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.05))
         Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "copygraph" & Guid.NewGuid().ToString("N")) & "/"
         IO.Directory.CreateDirectory(dir)
         UI.SetField(f, "FBpath", dir)

@@ -1,23 +1,5 @@
-Imports System.Reflection
-
 ''' <summary>The parameter value dialog and the statistics options dialog, opened as a user opens them.</summary>
 Public Class DialogTests
-    ''' <summary>
-    ''' Form1 does not dispose its dialogs, and Mono's finalizer of a dialog once shown touches its
-    ''' disposed owner, which can break the test run; so they go first.
-    ''' </summary>
-    Private Sub Close(f As Form1)
-        f.pdlg1.Dispose()
-        f.tdlg1.Dispose()
-        f.Dispose()
-    End Sub
-
-    ''' <summary>Double-clicks row i of the parameter list as the list itself raises it.</summary>
-    Private Sub DoubleClickRow(f As Form1, i As Integer)
-        f.ParListView.Items(i).Selected = True
-        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.ParListView, {EventArgs.Empty})
-    End Sub
-
     <Fact>
     Public Sub DoubleClickingARowSetsTheTypedValue()
         Dim f = UI.Start()
@@ -25,7 +7,7 @@ Public Class DialogTests
             UI.Enter(f, UI.Sigmoid(30, 10, 2, 5, 0.5, 0.01))
             Dim at As Point
             Dim fits As Boolean
-            UI.Answering(Sub() DoubleClickRow(f, 0), New Action(Of Form)(Sub(w)
+            UI.Answering(Sub() UI.ClickRow(f.ParListView, 0, "OnDoubleClick"), New Action(Of Form)(Sub(w)
                                                                             at = w.Location
                                                                             fits = CType(w, ValueInputDialog).OK_Button.Bottom <= w.ClientSize.Height
                                                                             CType(w, ValueInputDialog).TextBox1.Text = "7.25"
@@ -38,7 +20,7 @@ Public Class DialogTests
             Assert.Equal(7.25, Val(f.ParListView.Items(0).SubItems(2).Text))
             Assert.False(f.ParListView.Items(0).Checked)
         Finally
-            Close(f)
+            UI.Close(f)
         End Try
     End Sub
 
@@ -48,35 +30,21 @@ Public Class DialogTests
         Try
             UI.Enter(f, UI.Sigmoid(30, 10, 2, 5, 0.5, 0.01))
             Dim before = f.ParListView.Items(1).SubItems(2).Text
-            UI.Answering(Sub() DoubleClickRow(f, 1), "Cancel")
+            UI.Answering(Sub() UI.ClickRow(f.ParListView, 1, "OnDoubleClick"), "Cancel")
             Assert.Equal(before, f.ParListView.Items(1).SubItems(2).Text)
         Finally
-            Close(f)
+            UI.Close(f)
         End Try
     End Sub
 
-    ''' <summary>Fills the statistics dialog with n sets and a target deviation, then clicks button.</summary>
-    Private Function Options(n As String, std As String, button As String) As Action(Of Form)
-        Return Sub(w)
-                   Dim d = CType(w, AnalysisOptionsDialog)
-                   d.TextBox1.Text = n
-                   d.TextBox2.Text = std
-                   d.TextBox3.Text = "0"
-                   UI.Click(w, button)
-               End Sub
-    End Function
-
     <Fact>
     Public Sub StatisticsRunsTheSetsToItsSummary()
-        Dim f = UI.Start()
+        Dim f = UI.Fitted(UI.Sigmoid(30, 10, 2, 5, 0.5, 0.05))
         Try
-            UI.Enter(f, UI.Sigmoid(30, 10, 2, 5, 0.5, 0.05))
-            UI.Answering(Sub() f.StartBtn.PerformClick())
-            UI.Answering(Sub() f.ContinueBtn.PerformClick())
-            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), Options("5", "0.05", "Run"))
+            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), UI.Options("5", "0.05", "0", "Run"))
             Assert.Contains("Summary of the analysis of 5 sets", f.TrendTextBox.Text)
         Finally
-            Close(f)
+            UI.Close(f)
         End Try
     End Sub
 
@@ -88,12 +56,12 @@ Public Class DialogTests
             Dim notes = f.TrendTextBox.Text
             Dim y = CType(CType(UI.GetField(f, "YData"), Array).Clone(), Array)
             Form1.nsetstr = "7"
-            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), Options("5", "0.05", "Cancel"))
+            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), UI.Options("5", "0.05", "0", "Cancel"))
             Assert.Equal(notes, f.TrendTextBox.Text)
             Assert.Equal(y, CType(UI.GetField(f, "YData"), Array))
             Assert.Equal("7", Form1.nsetstr)
         Finally
-            Close(f)
+            UI.Close(f)
         End Try
     End Sub
 
@@ -105,7 +73,7 @@ Public Class DialogTests
             Dim stillOpen As Boolean
             ' Clicked after the timer's tick, so that the tick can answer the message box.
             Dim answer As Action(Of Form) = Sub(w) w.BeginInvoke(New MethodInvoker(Sub()
-                                                                            Options("0", "0.05", "Run")(w)
+                                                                            UI.Options("0", "0.05", "0", "Run")(w)
                                                                             stillOpen = w.Visible And w.DialogResult = DialogResult.None
                                                                             UI.Click(w, "Cancel")
                                                                         End Sub))
@@ -113,7 +81,7 @@ Public Class DialogTests
             Assert.True(stillOpen)
             Assert.Equal(2, UI.Seen.Count)
         Finally
-            Close(f)
+            UI.Close(f)
         End Try
     End Sub
 End Class

@@ -254,11 +254,8 @@ Public Class FileEditTests
 
     <Fact>
     Public Sub CopyResultsPutsTheFitOnTheClipboard()
-        Dim f = UI.Start()
+        Dim f = UI.Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.05))
         Try
-            UI.Enter(f, UI.Sigmoid(40, 1, 5, 10, 1, 0.05))
-            UI.Answering(Sub() f.StartBtn.PerformClick())
-            UI.Answering(Sub() f.ContinueBtn.PerformClick())
             Assert.True(f.MenuCopyResults.Enabled)
             UI.Answering(Sub() f.MenuCopyResults.PerformClick(), "OK")
             Dim s = Clipboard.GetText()

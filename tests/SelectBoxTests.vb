@@ -8,19 +8,6 @@ Public Class SelectBoxTests
         Return f
     End Function
 
-    ' Raises the form's own mouse event, as a press or release on the form does.
-    Private Sub Mouse(f As Form1, name As String, p As Point, Optional button As MouseButtons = MouseButtons.Left)
-        GetType(Control).GetMethod(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {New MouseEventArgs(button, 1, p.X, p.Y, 0)})
-        Application.DoEvents()
-    End Sub
-
-    ' The pixel on the middle line of the plot at data value x.
-    Private Function Pixel(f As Form1, x As Double) As Point
-        Dim area = CType(UI.GetField(f, "xyarea"), Rectangle)
-        Dim px = CInt(UI.GetField(f, "PlotOriginX")) + (x - CDec(UI.GetField(f, "xmin"))) * CDec(UI.GetField(f, "XScale"))
-        Return New Point(CInt(px), area.Top + area.Height \ 2)
-    End Function
-
     <Fact>
     Public Sub DraggingBothSidesSelectsThePointsInsideAndZoomInShowsJustThem()
         Dim f = Plotted()
@@ -28,10 +15,10 @@ Public Class SelectBoxTests
             f.MenuViewSelectBox.PerformClick()
             Assert.True(f.MenuViewZoomin.Enabled)
             ' The box starts as the whole range: each side is dragged in from its end.
-            Mouse(f, "OnMouseDown", Pixel(f, 2.45))
-            Mouse(f, "OnMouseUp", Pixel(f, 4.0625))
-            Mouse(f, "OnMouseDown", Pixel(f, 7.55))
-            Mouse(f, "OnMouseUp", Pixel(f, 6.0625))
+            UI.Mouse(f, "OnMouseDown", UI.Pixel(f, 2.45))
+            UI.Mouse(f, "OnMouseUp", UI.Pixel(f, 4.0625))
+            UI.Mouse(f, "OnMouseDown", UI.Pixel(f, 7.55))
+            UI.Mouse(f, "OnMouseUp", UI.Pixel(f, 6.0625))
             Assert.Equal(13, UI.GetField(f, "isbxlo"))
             Assert.Equal(28, UI.GetField(f, "isbxhi"))
             f.MenuViewZoomin.PerformClick()
@@ -50,15 +37,15 @@ Public Class SelectBoxTests
         Dim f = Plotted()
         Try
             f.MenuViewSelectBox.PerformClick()
-            Mouse(f, "OnMouseDown", Pixel(f, 5.3))
-            Mouse(f, "OnMouseUp", Pixel(f, 5.3))
+            UI.Mouse(f, "OnMouseDown", UI.Pixel(f, 5.3))
+            UI.Mouse(f, "OnMouseUp", UI.Pixel(f, 5.3))
             Dim area = CType(UI.GetField(f, "xyarea"), Rectangle)
-            Mouse(f, "OnMouseDown", New Point(area.Left - 10, area.Top + 10))
-            Mouse(f, "OnMouseUp", New Point(area.Left - 10, area.Top + 10))
+            UI.Mouse(f, "OnMouseDown", New Point(area.Left - 10, area.Top + 10))
+            UI.Mouse(f, "OnMouseUp", New Point(area.Left - 10, area.Top + 10))
             Assert.False(f.MenuViewSelectBox.Checked)
             Assert.False(f.MenuViewZoomin.Enabled)
-            Mouse(f, "OnMouseDown", Pixel(f, 3.0), MouseButtons.Right)
-            Mouse(f, "OnMouseUp", Pixel(f, 3.0), MouseButtons.Right)
+            UI.Mouse(f, "OnMouseDown", UI.Pixel(f, 3.0), MouseButtons.Right)
+            UI.Mouse(f, "OnMouseUp", UI.Pixel(f, 3.0), MouseButtons.Right)
             Assert.True(f.MenuViewSelectBox.Checked)
             Assert.InRange(CSng(UI.GetField(f, "xsbx2")), 5.25F, 5.35F)
         Finally
@@ -71,12 +58,12 @@ Public Class SelectBoxTests
         Dim f = Plotted()
         Try
             f.MenuViewSelectBox.PerformClick()
-            Mouse(f, "OnMouseDown", Pixel(f, 4.0))
-            Mouse(f, "OnMouseUp", Pixel(f, 4.0))
+            UI.Mouse(f, "OnMouseDown", UI.Pixel(f, 4.0))
+            UI.Mouse(f, "OnMouseUp", UI.Pixel(f, 4.0))
             f.Width += 100
             Application.DoEvents()
             Dim box = CType(UI.GetField(f, "selbox"), Rectangle)
-            Assert.InRange(box.Left, Pixel(f, 4.0).X - 1, Pixel(f, 4.0).X + 1)
+            Assert.InRange(box.Left, UI.Pixel(f, 4.0).X - 1, UI.Pixel(f, 4.0).X + 1)
         Finally
             f.Dispose()
         End Try

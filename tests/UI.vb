@@ -102,4 +102,53 @@ Friend Module UI
         Next
         Return False
     End Function
+
+    ''' <summary>Starts the form, enters the data and fits them with Initial Estimate and FIT (Converge).</summary>
+    Function Fitted(data As String) As Form1
+        Dim f = Start()
+        Enter(f, data)
+        Answering(Sub() f.StartBtn.PerformClick())
+        Answering(Sub() f.ContinueBtn.PerformClick())
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' Disposes the form after its dialogs: Form1 does not dispose them, and Mono's finalizer of a
+    ''' dialog once shown touches its disposed owner, which can break the test run.
+    ''' </summary>
+    Sub Close(f As Form1)
+        f.pdlg1.Dispose()
+        f.tdlg1.Dispose()
+        f.Dispose()
+    End Sub
+
+    ''' <summary>Raises the form's own mouse event, as a press or release on the form does.</summary>
+    Sub Mouse(f As Form1, name As String, p As Point, Optional button As MouseButtons = MouseButtons.Left)
+        GetType(Control).GetMethod(name, Flags).Invoke(f, {New MouseEventArgs(button, 1, p.X, p.Y, 0)})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The pixel on the middle line of the plot at data value x.</summary>
+    Function Pixel(f As Form1, x As Double) As Point
+        Dim area = CType(GetField(f, "xyarea"), Rectangle)
+        Dim px = CInt(GetField(f, "PlotOriginX")) + (x - CDec(GetField(f, "xmin"))) * CDec(GetField(f, "XScale"))
+        Return New Point(CInt(px), area.Top + area.Height \ 2)
+    End Function
+
+    ''' <summary>Fills the statistics dialog with n sets, a target deviation and an X scatter, then clicks button.</summary>
+    Function Options(n As String, std As String, scatter As String, button As String) As Action(Of Form)
+        Return Sub(w)
+                   Dim d = CType(w, AnalysisOptionsDialog)
+                   d.TextBox1.Text = n : d.TextBox2.Text = std : d.TextBox3.Text = scatter
+                   Click(w, button)
+               End Sub
+    End Function
+
+    ''' <summary>Clicks a row of a list, or double-clicks it, as the mouse does.</summary>
+    Sub ClickRow(lv As ListView, row As Integer, Optional ev As String = "OnClick")
+        For Each i As ListViewItem In lv.Items
+            i.Selected = i.Index = row
+        Next
+        GetType(Control).GetMethod(ev, Flags).Invoke(lv, {EventArgs.Empty})
+    End Sub
 End Module

@@ -1,30 +1,11 @@
-Imports System.Reflection
-
 Public Class ViewToolsTests
     Private Shared ReadOnly Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
     Private Shared ReadOnly Black As Func(Of Color, Boolean) = Function(p) p.GetBrightness() < 0.3
-
-    ''' <summary>Starts the form, enters the data and fits them with Initial Estimate and FIT (Converge).</summary>
-    Private Shared Function Fitted(data As String) As Form1
-        Dim f = UI.Start()
-        UI.Enter(f, data)
-        UI.Answering(Sub() f.StartBtn.PerformClick())
-        UI.Answering(Sub() f.ContinueBtn.PerformClick())
-        Return f
-    End Function
 
     ''' <summary>Clicks a menu item, answers the windows that open, and lets the form repaint.</summary>
     Private Shared Sub Click(m As MenuItem, ParamArray answers() As Object)
         UI.Answering(Sub() m.PerformClick(), answers)
         For i = 1 To 3 : Application.DoEvents() : Next
-    End Sub
-
-    ''' <summary>Clicks a row of a list, or double-clicks it, as the mouse does.</summary>
-    Private Shared Sub ClickRow(lv As ListView, row As Integer, Optional ev As String = "OnClick")
-        For Each i As ListViewItem In lv.Items
-            i.Selected = i.Index = row
-        Next
-        GetType(Control).GetMethod(ev, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(lv, {EventArgs.Empty})
     End Sub
 
     ''' <summary>The pixels of the plot area, or of r, that match the test, as the screen shows them.</summary>
@@ -60,7 +41,7 @@ Public Class ViewToolsTests
 
     <Fact>
     Public Sub ResidualsAndTrendsShowTheWaveLeftByTheFit()
-        Dim f = Fitted(Data(50, 0.15))
+        Dim f = UI.Fitted(Data(50, 0.15))
         Try
             Dim notes = f.TrendTextBox.Text
             Click(f.MenuViewResiduals)
@@ -80,7 +61,7 @@ Public Class ViewToolsTests
 
     <Fact>
     Public Sub ConnectErrorBarsAndConfidenceLimitsDrawOnTheGraph()
-        Dim f = Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
+        Dim f = UI.Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
         Try
             Dim dots = Count(f, Black)
             Click(f.MenuViewConnect)
@@ -102,7 +83,7 @@ Public Class ViewToolsTests
         Dim lines = Data(40, 0).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
         Dim xy = lines(20).Split(" "c)
         lines(20) = xy(0) & " " & (Double.Parse(xy(1), Inv) + 1).ToString(Inv)
-        Dim f = Fitted(String.Join(vbLf, lines))
+        Dim f = UI.Fitted(String.Join(vbLf, lines))
         Try
             Click(f.MenuViewOutliers)
             Assert.Equal(0, CType(UI.GetField(f, "ifout"), Integer())(20))
@@ -117,18 +98,18 @@ Public Class ViewToolsTests
 
     <Fact>
     Public Sub AsymptotesDerivativeAndDDrawTheirCurves()
-        Dim f = Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
+        Dim f = UI.Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
         Try
             Click(f.MenuViewBaseline)
             Assert.True(Count(f, Rgb(Color.DarkGray)) > 300)
             Click(f.MenuViewBaseline)
             ' The parameter picked in the list names the derivative; Do offers D when Q is not 0.
-            ClickRow(f.ParListView, 0)
+            UI.ClickRow(f.ParListView, 0)
             Assert.Equal("Draw dY/dA", f.MenuViewDrawDYDC.Text)
             Click(f.MenuViewDrawDYDC)
             Assert.True(Count(f, Rgb(Color.DarkRed)) > 300)
             Click(f.MenuViewDrawDYDC)
-            ClickRow(f.ParListView, 3)
+            UI.ClickRow(f.ParListView, 3)
             Assert.True(f.MenuViewDrawD.Visible)
             Click(f.MenuViewDrawD)
             Assert.True(Count(f, Rgb(Color.Blue)) > 300)
@@ -139,9 +120,9 @@ Public Class ViewToolsTests
 
     <Fact>
     Public Sub DoubleClickedPointIsIgnoredAndDrawnDimAsAnXOrAPixel()
-        Dim f = Fitted(Data(40, 0))
+        Dim f = UI.Fitted(Data(40, 0))
         Try
-            ClickRow(f.DataLV, 5, "OnDoubleClick")
+            UI.ClickRow(f.DataLV, 5, "OnDoubleClick")
             Assert.Equal(0, CType(UI.GetField(f, "infit"), Integer())(5))
             Assert.Equal(Color.LightGray, f.DataLV.Items(5).ForeColor)
             ' The point alone, in a box as wide as the X drawn over it.
@@ -162,7 +143,7 @@ Public Class ViewToolsTests
     End Sub
     <Fact>
     Public Sub AnalysisNotesShowTheNotesAndCopyThem()
-        Dim f = Fitted(Data(40, 0))
+        Dim f = UI.Fitted(Data(40, 0))
         Try
             Click(f.MenuViewANotes, "OK")
             Assert.Equal({"Analysis Notes"}, UI.Seen)
@@ -175,7 +156,7 @@ Public Class ViewToolsTests
 
     <Fact>
     Public Sub RememberedDataAndCurveAreDrawnOverTheNextData()
-        Dim f = Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
+        Dim f = UI.Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
         Try
             Click(f.MenuToolsRmbr)
             Assert.True(f.MenuViewMemD.Visible And f.MenuViewMemC.Visible)
@@ -228,7 +209,7 @@ Public Class ViewToolsTests
 
     <Fact>
     Public Sub SmoothedDataCanBeFittedAndRestored()
-        Dim f = Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
+        Dim f = UI.Fitted(UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
         Try
             Dim y0 = CType(CType(UI.GetField(f, "YData"), Double()).Clone(), Double())
             Click(f.MenuToolsSmooth, "Yes")
@@ -275,29 +256,12 @@ Public Class ViewToolsTests
         For i = 0 To 29
             sb.AppendLine(i + 1 & " " & (10 / (1 + Math.Exp(-(i - 28.98) / 0.15)) + 0.02 * Math.Sin(7.3 * i)).ToString("0.0###", Inv))
         Next
-        Dim f = Fitted(sb.ToString())
+        Dim f = UI.Fitted(sb.ToString())
         Try
             Assert.Contains("converged", f.TrendTextBox.Text)
         Finally
             f.Dispose()
         End Try
-    End Sub
-
-    ''' <summary>Fills the statistics dialog with n sets, a target deviation and an X scatter, and clicks Run.</summary>
-    Private Shared Function Options(n As String, std As String, scatter As String) As Action(Of Form)
-        Return Sub(w)
-                   Dim d = CType(w, AnalysisOptionsDialog)
-                   d.TextBox1.Text = n : d.TextBox2.Text = std : d.TextBox3.Text = scatter
-                   UI.Click(w, "Run")
-               End Sub
-    End Function
-
-    ''' <summary>The form's own mouse event at data value x on the middle line of the plot.</summary>
-    Private Shared Sub Mouse(f As Form1, name As String, x As Double)
-        Dim area As Rectangle = UI.GetField(f, "xyarea")
-        Dim px = CInt(UI.GetField(f, "PlotOriginX")) + (x - CDec(UI.GetField(f, "xmin"))) * CDec(UI.GetField(f, "XScale"))
-        GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {New MouseEventArgs(MouseButtons.Left, 1, CInt(px), area.Top + area.Height \ 2, 0)})
-        Application.DoEvents()
     End Sub
 
     <Fact>
@@ -312,13 +276,13 @@ Public Class ViewToolsTests
                              f.DataOKBtn.PerformClick()
                          End Sub)
             f.MenuViewSelectBox.PerformClick()
-            Mouse(f, "OnMouseDown", -15.05)
-            Mouse(f, "OnMouseUp", -13.85)
+            UI.Mouse(f, "OnMouseDown", UI.Pixel(f, -15.05))
+            UI.Mouse(f, "OnMouseUp", UI.Pixel(f, -13.85))
             f.MenuViewZoomin.PerformClick()
             Assert.Equal(5, UI.GetField(f, "LowIndex"))
             UI.Answering(Sub() f.StartBtn.PerformClick())
             UI.Answering(Sub() f.ContinueBtn.PerformClick())
-            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), Options("5", "0.05", "0.3"), "No")
+            UI.Answering(Sub() f.MenuToolsStatistics.PerformClick(), UI.Options("5", "0.05", "0.3", "Run"), "No")
             ' At the 80% level about a fifth of the residuals lie outside, as of the added errors.
             Dim line = f.TrendTextBox.Lines.First(Function(l) l.StartsWith(vbTab & "Outliers"))
             Assert.InRange(Double.Parse(line.Split(CChar(vbTab)).First(Function(c) c.EndsWith("%")).TrimEnd("%"c), Inv), 10, 30)
@@ -326,7 +290,7 @@ Public Class ViewToolsTests
             Assert.Equal(34, UI.GetField(f, "nval"))
             Assert.Equal(35, CType(UI.GetField(f, "XData"), Double()).Take(35).Distinct().Count())
         Finally
-            f.pdlg1.Dispose() : f.tdlg1.Dispose() : f.Dispose()
+            UI.Close(f)
         End Try
     End Sub
 End Class
