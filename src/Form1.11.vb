@@ -1229,7 +1229,7 @@ Partial Public Class Form1
             msgtxt = msgtxt & ChiSqBox.Text & vbCrLf
             msgtxt = msgtxt & EstSTDBox.Text & vbCrLf
 
-            If nfit < HighIndex - LowIndex + 1 Then
+            If nfit + 1 < HighIndex - LowIndex + 1 Then
                 msgtxt = msgtxt & "NOTE:  The following data were EXCLUDED from the fit." & vbCrLf
                 For ii = LowIndex To HighIndex
                     If infit(ii) = 0 Then

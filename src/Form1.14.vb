@@ -103,8 +103,9 @@ Partial Public Class Form1
             iparsel = i
         Else
             iparsel = -1
-            MenuViewDrawDYDC.Visible = False
-            MenuViewDrawD.Visible = False
+            MenuViewDrawDYDC.Visible = False : MenuViewDrawDYDC.Checked = False
+            MenuViewDrawD.Visible = False : MenuViewDrawD.Checked = False
+            Me.Invalidate()
         End If
 
     End Sub

@@ -257,7 +257,7 @@ Partial Public Class Form1
             ' idcolY is 1-based, so the active Y column in datacol is idcolY - 1.
             datacol(idcolY - 1, i) = YData(i)
         Next
-        nsfY = 8
+        nsfcol(idcolY - 1) = 8 : HasDecimalPoint(idcolY - 1) = True
         fitvalid = False 'Y is new, therefore previous fits are invalid
         lcalc = False 'changed normalization of active array, come in with linecalculated = F
         ' Sets bit 4 and keeps the other dftype flags.

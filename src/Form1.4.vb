@@ -201,7 +201,7 @@ Partial Public Class Form1
         Me.CILbl.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.CILbl.Location = New System.Drawing.Point(272, 552)
         Me.CILbl.Name = "CILbl"
-        Me.CILbl.Size = New System.Drawing.Size(230, 15)
+        Me.CILbl.Size = New System.Drawing.Size(230, 18)
         Me.CILbl.TabIndex = 29
         Me.CILbl.Text = "Confidence Level:  "
         Me.CILbl.TextAlign = System.Drawing.ContentAlignment.MiddleRight
@@ -352,7 +352,7 @@ Partial Public Class Form1
         Me.TValLbl.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.TValLbl.Location = New System.Drawing.Point(256, 528)
         Me.TValLbl.Name = "TValLbl"
-        Me.TValLbl.Size = New System.Drawing.Size(248, 15)
+        Me.TValLbl.Size = New System.Drawing.Size(248, 18)
         Me.TValLbl.TabIndex = 60
         Me.TValLbl.Text = "t distribution confidence limit ="
         Me.TValLbl.TextAlign = System.Drawing.ContentAlignment.MiddleRight
@@ -401,7 +401,7 @@ Partial Public Class Form1
         Me.NValLbl.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.NValLbl.Location = New System.Drawing.Point(256, 576)
         Me.NValLbl.Name = "NValLbl"
-        Me.NValLbl.Size = New System.Drawing.Size(248, 16)
+        Me.NValLbl.Size = New System.Drawing.Size(248, 18)
         Me.NValLbl.TabIndex = 87
         Me.NValLbl.Text = "Normal distribution confidence limit ="
         Me.NValLbl.TextAlign = System.Drawing.ContentAlignment.MiddleRight

@@ -366,7 +366,8 @@ Partial Public Class Form1
         DataLV.Visible = False
         UnparsedLV.Visible = False
         ToolTip1.SetToolTip(TPLbl, "Click this label for more information")
-        ' A non-empty message makes the paint started by Invalidate clear the overlay flags.
+        ' lgrph is False, so the paint started by Invalidate skips the overlays: their flags are cleared here.
+        drawDon = False : MenuViewDrawD.Checked = False : derivon = False : MenuViewDrawDYDC.Checked = False : xylineon = False : MenuToolsXYLine.Checked = False : Estimon = False
         StatusMessage = "from clrwndw"
         Invalidate()
     End Sub
@@ -549,7 +550,7 @@ Partial Public Class Form1
         TextBox1.Focus()
     End Sub
     Private Sub MenuEditPaste_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MenuEditPaste.Click
-        TextBox1.Paste()
+        TextBox1.SelectedText = Clipboard.GetText()
     End Sub
     Private Sub TextBox1_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TextBox1.TextChanged
         ' Bit 1 is set on the first edit, so the buttons are positioned only once.
@@ -562,11 +563,11 @@ Partial Public Class Form1
         cnclinpt()
     End Sub
     Private Sub cnclinpt()
-        TextBox1.Text = "" : TextBox1.Tag = ""
+        TextBox1.Text = ""
         'input not cleared-beeps if changes not in first box
         DataOKBtn.Visible = False
         XGroupBox.Visible = False : YGroupBox.Visible = False : WGroupBox.Visible = False
-        DataCancelBtn.Visible = False
+        DataCancelBtn.Visible = False : dftype = dftype And Not 1
         ' Only when earlier data were parsed (nval > 0) does cancelling return to the data list.
         ' Otherwise the input box stays.
         If nval > 0 Then

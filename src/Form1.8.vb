@@ -39,7 +39,7 @@ Partial Public Class Form1
 
         ' Degrees of freedom are the fitted points less the fitted parameters.
         s = s & "The Student's t value for " & Str(100 * CIVal.Text) & "% confidence limits and " _
-            & Str(nfit - nparfit) & " degrees of freedom was " & Trim(TVALBox.Text) & ControlChars.CrLf
+            & Str(nfit + 1 - nparfit) & " degrees of freedom was " & Trim(TVALBox.Text) & ControlChars.CrLf
 
         s = s & ControlChars.CrLf & TrendTextBox.Text
 
