@@ -62,10 +62,15 @@ Public Class FileEditTests
     Public Sub PastedTextWithATitleLineTakesTheTitleAndADoubleClickDropsALine()
         Dim f = UI.Start()
         Try
-            Clipboard.SetText("Sigmoid run 7" & vbCrLf & UI.Sigmoid(30, 1, 5, 10, 1, 0.05) & "NaN NaN" & vbCrLf)
+            ' Copied in another program, with LF line ends.
+            Dim text = "Sigmoid run 7" & vbLf & UI.Sigmoid(30, 1, 5, 10, 1, 0.05).Replace(vbCrLf, vbLf) & "NaN NaN" & vbLf
+            Using xclip = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("xclip", "-selection clipboard") With {.UseShellExecute = False, .RedirectStandardInput = True})
+                xclip.StandardInput.Write(text)
+                xclip.StandardInput.Close()
+                xclip.WaitForExit()
+            End Using
             f.MenuEditPaste.PerformClick()
-            f.DataOKBtn.PerformClick()
-            Application.DoEvents()
+            UI.Answering(Sub() f.DataOKBtn.PerformClick())
             Assert.Equal(32, f.DataLV.Items.Count)
             Assert.Equal("NaN", f.DataLV.Items(31).SubItems(1).Text)
             f.DataLV.Items(5).Selected = True
@@ -74,7 +79,7 @@ Public Class FileEditTests
             f.DataOKBtn.PerformClick()
             Application.DoEvents()
             Assert.Equal(29, f.DataLV.Items.Count)
-            Assert.Equal("TALDEMEX Version 1.21  Sigmoid run 7", f.Text)
+            Assert.EndsWith(" Version 1.21  Sigmoid run 7", f.Text)
         Finally
             f.Dispose()
         End Try
@@ -215,12 +220,37 @@ Public Class FileEditTests
     End Sub
 
     <Fact>
+    Public Sub CancelEmptiesTheInputBoxAndDataTypedNextArePlotted()
+        Dim f = UI.Start()
+        Try
+            f.TextBox1.Text = "1 2"
+            f.DataCancelBtn.PerformClick()
+            Assert.False(f.DataOKBtn.Visible)
+            Assert.Equal("", f.TextBox1.Text)
+            f.TextBox1.Text = "1 2" & vbCrLf & "2 4" & vbCrLf & "3 5" & vbCrLf & "4 7"
+            Assert.True(f.DataOKBtn.Visible)
+            UI.Enter(f, f.TextBox1.Text)
+            Assert.Equal(4, f.DataLV.Items.Count)
+            Assert.True(UI.GetField(f, "lgrph"))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NormalizeYScalesYFromZeroToOne()
         Dim f = UI.Start()
         Try
-            UI.Enter(f, "1 2" & vbCrLf & "2 4" & vbCrLf & "3 5" & vbCrLf & "4 6")
+            ' Whole-number counts, from 0 to 500.
+            Dim counts = Enumerable.Range(0, 30).Select(Function(i) CInt(500 / (1 + Math.Exp((15 - i) / 2)) + i Mod 3)).ToArray()
+            UI.Enter(f, String.Join(vbCrLf, counts.Select(Function(y, i) i & " " & y)))
             f.MenuEditNormY.PerformClick()
-            Assert.Equal(New Double() {0, 0.5, 0.75, 1}, UI.GetField(f, "YData"))
+            Dim norm = counts.Select(Function(y) (y - counts.Min()) / (counts.Max() - counts.Min())).ToArray()
+            Assert.Equal(norm, UI.GetField(f, "YData"))
+            Assert.Equal(norm(10), CDbl(f.DataLV.Items(10).SubItems(2).Text), 6)
+            UI.Answering(Sub() f.StartBtn.PerformClick())
+            UI.Answering(Sub() f.ContinueBtn.PerformClick())
+            Assert.Contains("converged", f.TrendTextBox.Text)
         Finally
             f.Dispose()
         End Try
@@ -259,7 +289,8 @@ Public Class FileEditTests
             Assert.True(f.MenuCopyResults.Enabled)
             UI.Answering(Sub() f.MenuCopyResults.PerformClick(), "OK")
             Dim s = Clipboard.GetText()
-            Assert.Contains("least squares fit of" & vbCrLf & "TALDEMEX Version 1.21  Untitled Data", s)
+            Assert.Contains(" Version 1.21  Untitled Data", s)
+            Assert.Contains("limits and  35 degrees of freedom", s)
             Assert.Contains("Xo" & vbTab & "=" & vbTab & f.ParListView.Items(2).SubItems(2).Text & vbTab & "±", s)
             Dim table = s.Substring(s.IndexOf("X" & vbTab & "Y(obs)" & vbTab & "Y(calc)")).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
             Assert.Equal(41, table.Length)

@@ -73,6 +73,9 @@ Public Class ViewToolsTests
             Click(f.MenuViewErrorBars)
             Click(f.MenuViewCLimits)
             Assert.True(Count(f, Rgb(Color.FromArgb(240, 224, 224))) > 100)
+            For Each l In {f.CILbl, f.TValLbl, f.NValLbl}
+                Assert.True(Count(f, Black, l.Bounds) > 20, l.Text)
+            Next
         Finally
             f.Dispose()
         End Try
@@ -108,7 +111,10 @@ Public Class ViewToolsTests
             Assert.Equal("Draw dY/dA", f.MenuViewDrawDYDC.Text)
             Click(f.MenuViewDrawDYDC)
             Assert.True(Count(f, Rgb(Color.DarkRed)) > 300)
-            Click(f.MenuViewDrawDYDC)
+            ' Deselecting the row takes the curve away, and the next paint goes on without it.
+            UI.ClickRow(f.ParListView, -1)
+            Click(f.MenuViewConnect)
+            Assert.Equal(0, Count(f, Rgb(Color.DarkRed)))
             UI.ClickRow(f.ParListView, 3)
             Assert.True(f.MenuViewDrawD.Visible)
             Click(f.MenuViewDrawD)
@@ -122,8 +128,12 @@ Public Class ViewToolsTests
     Public Sub DoubleClickedPointIsIgnoredAndDrawnDimAsAnXOrAPixel()
         Dim f = UI.Fitted(Data(40, 0))
         Try
+            ' The summary of a fit, put on the clipboard, lists excluded data only when there are some.
+            Assert.DoesNotContain("EXCLUDED", Clipboard.GetText())
             UI.ClickRow(f.DataLV, 5, "OnDoubleClick")
             Assert.Equal(0, CType(UI.GetField(f, "infit"), Integer())(5))
+            UI.Answering(Sub() f.ContinueBtn.PerformClick())
+            Assert.Contains("EXCLUDED from the fit." & vbCrLf & vbTab & "X = " & UI.GetField(f, "XStrings")(5) & "  Y", Clipboard.GetText())
             Assert.Equal(Color.LightGray, f.DataLV.Items(5).ForeColor)
             ' The point alone, in a box as wide as the X drawn over it.
             Dim p As Point = CType(UI.GetField(f, "dpt"), Point())(5)
@@ -184,7 +194,7 @@ Public Class ViewToolsTests
             UI.Enter(f, UI.Sigmoid(40, 1, 5, 10, 1, 0.1))
             UI.SetField(f, "outpath", dir)
             Click(f.MenuToolsLog)
-            Dim log = dir & "TALDEMEX Data.log"
+            Dim log = dir & UI.GetField(f, "curdf") & "log"
             Assert.True(IO.File.Exists(log))
             UI.Answering(Sub() f.StartBtn.PerformClick())
             ' With A' and B' the fit finds them not significant and restarts without them.
@@ -243,6 +253,11 @@ Public Class ViewToolsTests
             Assert.Equal("Y =  2 +  .5 (X -  1)", UI.GetField(f, "XYL_lbl"))
             Assert.True(Count(f, Rgb(Color.DarkGray)) > 100)
             Click(f.MenuToolsXYLine)
+            Assert.Equal(0, Count(f, Rgb(Color.DarkGray)))
+            ' New data do not show the line drawn over the old.
+            Click(f.MenuToolsXYLine)
+            UI.Answering(Sub() f.MenuFileNew.PerformClick(), "No")
+            UI.Enter(f, "1 6" & vbLf & "2 5" & vbLf & "3 3" & vbLf & "4 2")
             Assert.Equal(0, Count(f, Rgb(Color.DarkGray)))
         Finally
             f.Dispose()
