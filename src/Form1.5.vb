@@ -265,9 +265,8 @@ Partial Public Class Form1
                 If MenuViewMemD.Checked Then DrawMemData()
                 If MenuViewMemC.Checked Then DrawMemCalc()
                 ' Overlays are drawn only when no routine left a StatusMessage. Otherwise their
-                ' flags and menu checks are switched off. Clrwndw sets a message before
-                ' Invalidate, so clearing the window also turns off the D, dY/dX and XY-line
-                ' overlays.
+                ' flags and menu checks are switched off (ClearOverlays). Clrwndw, whose lgrph = False
+                ' skips this branch, calls ClearOverlays itself.
                 If Len(Trim(StatusMessage)) = 0 Then
                     ' In a one-line If, both statements before Else run together. drawDon
                     ' therefore records whether D was actually drawn on this paint.
@@ -277,7 +276,7 @@ Partial Public Class Form1
                     If Estimon And Not MenuViewResiduals.Checked Then estimdraw()
                     If MenuToolsXYLine.Checked Then drawxyline() : xylineon = True Else xylineon = False
                 Else
-                    drawDon = False : MenuViewDrawD.Checked = False : derivon = False : MenuViewDrawDYDC.Checked = False : xylineon = False : MenuToolsXYLine.Checked = False
+                    ClearOverlays()
 
                 End If
             End If
@@ -287,6 +286,10 @@ Partial Public Class Form1
             ' Invalidate loses its overlays.
             StatusMessage = "" 'reset message associated with subroutine that caused Form1 to invalidate
         End If
+    End Sub
+    ''' <summary>Turns the D, dY/dX and XY-line overlays off, with their flags and menu checks.</summary>
+    Private Sub ClearOverlays()
+        drawDon = False : MenuViewDrawD.Checked = False : derivon = False : MenuViewDrawDYDC.Checked = False : xylineon = False : MenuToolsXYLine.Checked = False
     End Sub
     Private Sub FMTInput()
         'Formats X,Y,and W option boxes and the tabular data box window
@@ -367,7 +370,7 @@ Partial Public Class Form1
         UnparsedLV.Visible = False
         ToolTip1.SetToolTip(TPLbl, "Click this label for more information")
         ' lgrph is False, so the paint started by Invalidate skips the overlays: their flags are cleared here.
-        drawDon = False : MenuViewDrawD.Checked = False : derivon = False : MenuViewDrawDYDC.Checked = False : xylineon = False : MenuToolsXYLine.Checked = False : Estimon = False
+        ClearOverlays() : Estimon = False
         StatusMessage = "from clrwndw"
         Invalidate()
     End Sub
