@@ -1056,7 +1056,7 @@ Partial Public Class Form1
                 StdDevBox.Text = "Residual Standard Deviation, s = " & FormatParameter(StandardDeviation, 0, 4, PrecisionDigits)
                 StdDevBox.Visible = True
                 'Recalculate Chi squared boundaries
-                CHISQ(ndf, CSng(Val(CIVal.Text)), btest0, b0)
+                CHISQ(ndf, CSng(0.5# + Val(CIVal.Text) / 2.0#), btest0, b0)
                 ScatCL2 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / b0)), 0, 4, PrecisionDigits)
                 ScatCL1 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / btest0)), 0, 4, PrecisionDigits)
                 ChiSqBox.Text = ScatCL2 & " < σ < " & ScatCL1

@@ -120,8 +120,8 @@ Partial Public Class Form1
 			TrendTextBox.Text = TrendTextBox.Text & sintrnd
 			TrendTextBox.Text += "where T = " & tlim & " at the " & lowlim & vbCrLf
 			nlim = nfit - 2 * nparfittot
-			' A negative degree-of-freedom count is replaced by 1 before it reaches CHISQ.
-			If nlim < 0 Then nlim = 1
+			' A degree-of-freedom count below 1 is replaced by 1 before it reaches CHISQ.
+			If nlim < 1 Then nlim = 1
 			' 0.5 + CI/2 makes the limits two-sided: CI = 0.95 searches at 0.975 and 0.025.
 			' CHISQ's third argument receives the lower chi-square value, so sig2H holds the lower
 			' value and sig2L the upper.
@@ -147,8 +147,8 @@ Partial Public Class Form1
 		Dim psin As System.Drawing.Pen
 		Dim ptrend() As System.Drawing.Point
 		colors = System.Drawing.Color.FromArgb(0, 0, 224)
-		psin = New Pen(colors, 1)
 		If Not MenuViewTrends.Checked Then Exit Sub
+		psin = New Pen(colors, 1)
 		ReDim ptrend(PlotLastIndex)
 		For n = 0 To PlotLastIndex
 			ptrend(n).X = PlotOriginX + n
@@ -156,6 +156,7 @@ Partial Public Class Form1
             ptrend(n).Y = CInt(PlotOriginY - (ytrend(n) - CSng(ymin)) * CSng(YScale))
         Next n
 		Graphics.DrawLines(psin, ptrend)
+		psin.Dispose()
 	End Sub
 	Private Sub resetfit()
 		Dim sigLO, sigHI As Single
@@ -212,7 +213,7 @@ Partial Public Class Form1
             floold = flo
             ci = ci + fstep
             f = ndf / (ndf + ci * ci)
-            flo = 1.0! - betai(A, X, CSng(f))
+            flo = 1.0! - betai(A, X, f)
             If f = 0.0# Then MsgBox("Continued Fraction evaluation of the incomplete" & vbCrLf & "Beta function did not converge when calculating the" & vbCrLf & "value of t for the selected confidence limit")
             fstep = fstep * (target - flo) / (flo - floold)
             m = m + 1
@@ -328,7 +329,7 @@ Partial Public Class Form1
         End If
         BETACF = APP
     End Function
-    Public Function betai(ByVal a As Single, ByVal b As Single, ByVal xx As Single) As Single
+    Public Function betai(ByVal a As Single, ByVal b As Single, ByRef xx As Single) As Single
         Dim BT, BI As Single
         'Note:  it is an error to call betai with xx > 1 or xx < 0.
         If xx = 0.0! Or xx = 1.0! Then 'check for special cases
@@ -341,7 +342,10 @@ Partial Public Class Form1
         If xx < (a + 1.0!) / (a + b + 2.0!) Then 'calculates the incomplete beta function
             BI = BT * BETACF(a, b, xx) / a
         Else
-            BI = 1.0! - BT * Me.BETACF(b, a, 1.0! - xx) / b
+            Dim xc As Single = 1.0! - xx
+            BI = 1.0! - BT * Me.BETACF(b, a, xc) / b
+            ' BETACF sets xc to 0 when the fraction does not converge; the caller sees it in xx.
+            If xc = 0.0! And xx < 1.0! Then xx = 0.0!
         End If
         betai = BI
     End Function
@@ -538,8 +542,8 @@ Partial Public Class Form1
         sh2 = CSng(level)
         sl2 = CSng(level)
         ' sh2 receives the lower chi-square value and sl2 the upper, so slow, which divides by
-        ' sl2, is the lower σ limit.
-        CHISQ(level, CSng(Val(CIVal.Text)), sh2, sl2)
+        ' sl2, is the lower σ limit. 0.5 + CI/2 makes the limits two-sided.
+        CHISQ(level, CSng(0.5# + Val(CIVal.Text) / 2.0#), sh2, sl2)
         slow = CType(FormatParameter(CSng(StandardDeviation * Sqrt(level / sl2)), 0.0!, 4, PrecisionDigits), Single)
         shi = CType(FormatParameter(CSng(StandardDeviation * Sqrt(level / sh2)), 0.0!, 4, PrecisionDigits), Single)
         ChiSqBox.Text = slow & " < σ < " & shi
@@ -619,6 +623,7 @@ Partial Public Class Form1
         Catch
             TrendTextBox.Text = "Calculated curve drawing bombed on ix = " & Str(ix)
         End Try
+        pen.Dispose()
         If Not idpton Then
             ' A parameter must be selected in ParListView, otherwise Item(0) throws.
             isel = ParListView.SelectedIndices.Item(0)
@@ -669,6 +674,7 @@ Partial Public Class Form1
         Catch
             TrendTextBox.Text = "Calculated curve drawing bombed on ix = " & Str(ix)
         End Try
+        pn.Dispose()
         Graphics.FillRectangle(Brushes.White, Titlerec)
         titlefinal = "In the graph below, D ranges from "
         If MenuViewInterval.Checked Or MenuViewMSI.Checked Then

@@ -81,6 +81,7 @@ Partial Public Class Form1
         Catch
             TrendTextBox.Text = "Calculated baseline drawing bombed on i = " & Str(i)
         End Try
+        gdp.Dispose()
 
     End Sub
 

@@ -386,7 +386,7 @@ Partial Public Class Form1
             nitr = 0
 
             ' On an exception the failing set's points are written to LFW and the loop is left.
-            ' isetno then stays below nsets, which the check after the loop relies on.
+            ' setIndex then stays at most nsets, which the check after the loop relies on.
             Try
                 IterFit(0)
             Catch ex As Exception
@@ -550,10 +550,10 @@ Partial Public Class Form1
                     XOCINT(indestype) += 1
                     nisuse += 1
                     NITRT += iterend
-                    ' Set 1 seeds every min and max so the baseline set 0 is excluded from the
-                    ' ranges. This also replaces the seeds taken from Coefficients before the
-                    ' loop.
-                    If isetno = 1 Then
+                    ' The first perturbed set that did not diverge seeds every min and max so the
+                    ' baseline set 0 is excluded from the ranges. This also replaces the seeds
+                    ' taken from Coefficients before the loop.
+                    If nisuse = 1 Then
                         For JPAR = 0 To npar
                             ParMin(JPAR) = Coefficients(JPAR)
                             ParMax(JPAR) = Coefficients(JPAR)
@@ -701,9 +701,10 @@ Partial Public Class Form1
             End If
         Next setIndex
 
-        ' A normal finish leaves isetno equal to nsets. A smaller value means the loop was left by
+        ' A normal finish leaves setIndex at nsets + 1. A smaller value means the loop was left by
         ' the exception path, with YData still holding the failing set.
-        If (isetno < nsets) Then
+        If (setIndex <= nsets) Then
+            If bplane Then DR.Close()
             MsgBox("Analysis failed with data set" + Str(isetno) + vbCrLf + "Replacing data with failed data" + vbCrLf + "Failed data also stored in " + LogPath + "\LFPFlog.txt" + vbCrLf + "Progam very likely will now abort.")
             Exit Sub
         End If
@@ -879,7 +880,8 @@ Partial Public Class Form1
         Next JPAR
         ' Overall rms of every deviate added. For example, a sum of 5.0 over 100 sets of 50 points
         ' gives sqrt(0.001) ≈ 0.0316.
-        sumdifsq = Math.Sqrt(sumdifsq / (nisuse * (HighIndex - LowIndex + 1)))
+        ' sumdifsq holds the deviates of every perturbed set, diverged or not.
+        sumdifsq = Math.Sqrt(sumdifsq / (nsets * (HighIndex - LowIndex + 1)))
         TrendTextBox.Text = TrendTextBox.Text & vbTab & "Std. Dev." & vbTab + FormatParameter(sumdifsq, 0, 7, PrecisionDigits) + vbTab + FormatParameter(SUMDO / nisuse, 0, 7, PrecisionDigits) + vbTab & vbTab + FormatParameter(SII, 0, 7, PrecisionDigits) + vbTab + FormatParameter(SAS, 0, 7, PrecisionDigits)
         For JFB = 0 To 3
             TrendTextBox.Text += vbTab + Trim(Format(Fails(JFB) / nisuse, "##.00%"))
@@ -1109,7 +1111,7 @@ Partial Public Class Form1
         TrendTextBox.Text += vbCrLf
         TrendTextBox.Text = TrendTextBox.Text + vbCrLf + "The rms deviations added was " + FormatParameter(sumdifsq, 0, 4, PrecisionDigits) + " and the rms deviations returned by the fits of the data was " + FormatParameter(sumerror4, 0, 4, PrecisionDigits) + vbCrLf
         ' The combined degrees of freedom over all sets is nsets × nfit.
-        CHISQ(nsets * nfit, Val(CIVal.Text), CHISQLO, CHISQHI)
+        CHISQ(nsets * nfit, (1 + Val(CIVal.Text)) / 2, CHISQLO, CHISQHI)
         TrendTextBox.Text = TrendTextBox.Text + "The true standard deviation based on the rms of the deviations added should fall in the range " + FormatParameter(sumdifsq * Math.Sqrt(nsets * nfit / CHISQHI), 0, 3, PrecisionDigits) + " < s < " + FormatParameter(sumdifsq * Math.Sqrt(nsets * nfit / CHISQLO), 0, 3, PrecisionDigits)
         TrendTextBox.Text += vbCrLf
         TrendTextBox.Text = TrendTextBox.Text + "The true standard deviation based on the rms of the standard deviations from fits of all data sets should fall in the range " + FormatParameter(sumerror4 * Math.Sqrt(nsets * nfit / CHISQHI), 0, 3, PrecisionDigits) + " < s < " + FormatParameter(sumerror4 * Math.Sqrt(nsets * nfit / CHISQLO), 0, 3, PrecisionDigits)

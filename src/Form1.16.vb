@@ -193,7 +193,7 @@ Partial Public Class Form1
                 LogMsg = LogMsg & "The value of X closest to (A+B)/2 = " & Str(XData(nctr))
                 ' At either end of the data only one neighbor exists.
                 If nctr = LowIndex Then
-                    LogMsg = LogMsg & " below X = " & Str(XData(nctr + 1))
+                    LogMsg = LogMsg & " below X = " & Str(XData(nctr + 1)) & vbCrLf
                 ElseIf nctr = HighIndex Then
                     LogMsg = LogMsg & " above X = " & Str(XData(nctr - 1)) & vbCrLf
                 Else
@@ -526,8 +526,8 @@ Partial Public Class Form1
                     Exit For
                 End If
             Next i
-            ' If no point reaches XTransitionMax, i2 stays 0, so nothing is summed unless i1 is
-            ' also 0.
+            ' If no point reaches XTransitionMax, i2 stays at HighIndex.
+            i2 = HighIndex
             For i = i1 + 1 To HighIndex
                 If XData(i) >= XTransitionMax Then
                     i2 = i - 1
@@ -687,11 +687,11 @@ Partial Public Class Form1
         Dim dYt As Single
         Dim strdisplay As String
 
+        If nxyr = 0 Then Exit Sub '\\\\\ Avoids possible divide by zero errors if there are no remembered data after an MSI
         dwidth = 2
         Dim curpen As New Pen(colorr, dwidth)
         Dim lpen As New Pen(colorr, 1)
 
-        If nxyr = 0 Then Exit Sub '\\\\\ Avoids possible divide by zero errors if there are no remembered data after an MSI
         'first, adjust the x positions of the memory data if they are outside the current
         'limits of the graph and there is an obvious overlap point
         strdisplay = "X scale of remembered data has been shifted to match"
@@ -776,6 +776,7 @@ Partial Public Class Form1
         End Try
         ' The clip set for the plot area is replaced with the full graphics area after drawing.
         Graphics.SetClip(g_area)
+        curpen.Dispose() : lpen.Dispose()
 
         If dXt <> LineWidth And Math.Abs(dXt) > 0.0F Then
             strdisplay = strdisplay & vbCrLf & vbCrLf & _

@@ -18,9 +18,9 @@ Partial Public Class Form1
         Dim msg As String, Cof() As Point, dt, x1, ex1, a, b, ncoff As Double
         Dim evy, y1 As Double, i, ns As Integer, offset, Aoff As Single, nfny As Integer
         Dim achsign, ichsign, lnsign As Double
-        Dim memPen As New Pen(colorb, 1)
         'Do not draw memcalc when xresids are drawn
         If MenuViewResiduals.Checked Then Exit Sub
+        Dim memPen As New Pen(colorb, 1)
         msg = "X scale of remembered function has been shifted to match"
         offset = MemShift
         ' The remembered curve is shifted only when its midpoint Cmem(2) lies outside the
@@ -85,6 +85,7 @@ Partial Public Class Form1
         Graphics.SetClip(xyarea)
         Graphics.DrawLines(memPen, Cof)
         Graphics.SetClip(g_area)
+        memPen.Dispose()
 
         'There may be a problem with the X scaling. Alert user.
         If offset <> MemShift And Math.Abs(offset) > 0 Then
@@ -177,7 +178,7 @@ Partial Public Class Form1
             'FYI: PlotOriginX & PlotOriginY is the pt. X = xmin & Y = ymin, ymin is the lowest Y for the xyarea
             'ymax is the highest Y, y3ds is pixels per unit Y, XScale is pixels per unit X
             If B = 0 Then
-                XYLpt1.Y = CInt(PlotOriginY + ((A - Ynl) * y3s))
+                XYLpt1.Y = CInt(PlotOriginY - ((A - Ynl) * y3s))
                 XYLpt1.X = PlotOriginX
                 XYLpt2.Y = XYLpt1.Y
                 XYLpt2.X = PlotOriginX + PlotLastIndex
@@ -251,6 +252,8 @@ Partial Public Class Form1
             ymin = Math.Min(ymin, YData(i))
         Next
         range = ymax - ymin
+        ' Equal values have no range to scale, so Y is left as it is.
+        If range = 0 Then Exit Sub
         For i = 0 To nval
             ' This maps Y to 0..1. For Y from 2 to 6, a value of 5 becomes 0.75.
             YData(i) = (YData(i) - ymin) / range

@@ -414,7 +414,7 @@ Partial Public Class Form1
                         len1 = Len(c1) 'locate next tab
                         idcolY = Val(Microsoft.VisualBasic.Strings.Left(c1, i - 1)) 'extract idcolY from column one (column 2)
                         'truncate, len1 = idcolW
-                        idcolW = CInt(Microsoft.VisualBasic.Strings.Right(c1, 1))
+                        idcolW = CInt(Microsoft.VisualBasic.Strings.Right(c1, len1 - i))
                     Else 'no second tab, only had X and Y columns
                         ' With only X and Y stored, Y is the other of columns 0 and 1. X=0 gives
                         ' Y=1, and X=1 gives Y=0.
@@ -492,7 +492,7 @@ Partial Public Class Form1
                 ofmc(0).Text = Trim(dfname) : ofmc(0).Visible = True : ofmc(0).Enabled = True 'add latest to stack (menu items) = ofmc()
                 'dfname= path(Microsoft name of latest file, idcol(0), ol(0)
                 Try
-                    myfile2 = New FileStream(lflist, FileMode.Open, FileAccess.Write) 'existing stream info not lost
+                    myfile2 = New FileStream(lflist, FileMode.Truncate, FileAccess.Write) 'existing file is emptied, then rewritten below
                 Catch e As System.IO.IOException
                     Try
                         myfile2 = New FileStream(lflist, FileMode.Create, FileAccess.Write)

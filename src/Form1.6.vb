@@ -318,12 +318,12 @@ Partial Public Class Form1
             semipos = InStr(strtext, Chr(9)) 'Position of end of first column data
             If semipos > 0 Then
                 UnparsedLV.Items.Add(Microsoft.VisualBasic.Left(strtext, semipos - 1))
-                lparse = Len(Trim(strtext))
+                lparse = Len(strtext)
                 strtext = Microsoft.VisualBasic.Right(strtext, lparse - semipos)
                 semipos = InStr(strtext, Chr(9))
                 posnumber = 1
                 Do While (semipos > 0)
-                    lparse = Len(Trim(strtext))
+                    lparse = Len(strtext)
                     UnparsedLV.Items(last).SubItems.Add(Microsoft.VisualBasic.Left(strtext, semipos - 1))
                     strtext = Microsoft.VisualBasic.Right(strtext, lparse - semipos)
                     semipos = InStr(strtext, Chr(9))
@@ -485,7 +485,8 @@ Partial Public Class Form1
                         'Handle a column of data in the file with entries of up to seven digits but only up
                         ' to two prior to the decimal point.
                         If perpos = 0 Then
-                            fsfcols = lastvld - frstvld + 1
+                            ' With no decimal point the precision below is zero.
+                            fsfcols = lastvld - frstvld + 1 : pos = lastvld
                         ElseIf pos < frstvld Then
                             fsfcols = lastvld - frstvld + 1
                         Else
@@ -531,7 +532,7 @@ gofigr:
                     datacol(0, last) = last
                 Next last
                 nsfcol(1) = nsfcol(0)
-                nsfcol(0) = Int(Log10(nval) + 1)
+                nsfcol(0) = Int(Log10(Max(nval, 1)) + 1)
                 idcolX = 1 : idcolY = 2
                 ncol = 1
             ' Here ncol is 1, so only X and Y exist and any weight choice is cleared.
@@ -539,9 +540,9 @@ gofigr:
                 idcolW = 0
         End Select
         MenuEditReassign.Visible = ncol > 1
-        ' Column choices are 1-based (radio index is id - 1). Ones carried in from a recent-files
-        ' entry that exceed the columns found fall back to X = 1, Y = 2.
-        If idcolX > ncol Or idcolY > ncol Then
+        ' Column choices are 1-based (radio index is id - 1) and ncol is 0-based. Ones carried in
+        ' from a recent-files entry that exceed the columns found fall back to X = 1, Y = 2.
+        If idcolX > ncol + 1 Or idcolY > ncol + 1 Then
             idcolX = 1 : idcolY = 2
         End If
         IdRadioButtons(0, idcolX - 1).Checked = True

@@ -17,8 +17,8 @@ Partial Public Class Form1
         Dim lo As Integer = 0
         Dim Zi As Double
         For i = lo To nval
-            ' Column ids are 1-based. An idcolW of 0 means no weight column, and every weight is
-            ' then 1.
+            ' Column ids are 1-based. An idcolW of 0, or the -1 kept for a list of two columns,
+            ' means no weight column, and every weight is then 1.
             XData(i) = datacol(idcolX - 1, i) : YData(i) = datacol(idcolY - 1, i)
             If idcolW > 0 Then
                 Weights(i) = datacol(idcolW - 1, i)
@@ -29,7 +29,7 @@ Partial Public Class Form1
 
         nsfX = nsfcol(idcolX - 1) : nsfY = nsfcol(idcolY - 1)
         xdp = HasDecimalPoint(idcolX - 1) : ydp = HasDecimalPoint(idcolY - 1)
-        If idcolW = 0 Then
+        If idcolW <= 0 Then
             nsfW = 2 : weighted = False : wdp = False
         Else
             nsfW = nsfcol(idcolW - 1) : wdp = HasDecimalPoint(idcolW - 1)
@@ -628,8 +628,8 @@ Partial Public Class Form1
         ' Go through the lines in the text box.  Count the number of x-y pairs, and
         ' skip over lines which contain nothing but spaces
         For i = 0 To nval
-            k1 = Len(dum(i))
-            ' Lines shorter than 3 characters before trimming are skipped. strxyin grows one entry
+            k1 = Len(Trim(dum(i)))
+            ' Lines shorter than 3 characters after trimming are skipped. strxyin grows one entry
             ' per kept line.
             If k1 >= 3 Then
                 k = k + 1 : ReDim Preserve strxyin(k)
@@ -776,6 +776,7 @@ Partial Public Class Form1
         If UnparsedLV.Visible Then
             UnparsedLV.Items(listval).Selected = True : UnparsedLV.Select()
         End If
+        grnpen.Dispose() : drkpn.Dispose()
     End Sub
 
     Private Sub idpt_erase()

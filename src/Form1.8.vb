@@ -509,7 +509,7 @@ Partial Public Class Form1
         ymin = dpY : ymax = ymin
         z = 1.0F
         Dim z1, z2 As Single
-        For i = LowIndex + 1 To HighIndex
+        For i = LowIndex To HighIndex
             XVAL = XData(i)
             DERIV(0)
             If Me.MenuViewResiduals.Checked = True Then
@@ -654,6 +654,7 @@ Partial Public Class Form1
             Elpsrct = New Rectangle(dpsel.X - held - 4, dpsel.Y - held - 4, idw + 8, idw + 8)
             Graphics.DrawEllipse(gy, Elpsrct)
         End If
+        gy.Dispose()
 
     End Sub
 
@@ -709,8 +710,10 @@ Partial Public Class Form1
                     pt3.X = cpts(i).X : pt3.Y = cpts(i).Y - ucpts(i)
                     Graphics.DrawLine(clutpen, pt2, pt3)
                 Next i
-                ' Data points are drawn again so the band does not hide them.
+                ' Data points are drawn again so the band does not hide them. drawdata leaves the
+                ' clip at g_area, so the curve gets the plot area back.
                 drawdata()
+                Graphics.SetClip(xyarea)
             End If
             Graphics.DrawLines(calcpen, cpts)
             ' lcalc is set only when the curve has been drawn without error.
@@ -719,6 +722,7 @@ Partial Public Class Form1
             TrendTextBox.Text &= ControlChars.CrLf & "Calculated curve drawing bombed on ix = " & Str(i)
         End Try
         Graphics.SetClip(g_area)
+        calcpen.Dispose() : clutpen.Dispose()
 
     End Sub
 

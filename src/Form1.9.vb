@@ -174,12 +174,6 @@ Partial Public Class Form1
         xmax = CSng(xmax) + xadd
         xmin = CSng(xmin) - xadd
         XScale = PlotLastIndex / (xmax - xmin)
-        ' idw here uses the LowIndex..HighIndex range as it stands before the loops below
-        ' recompute it.
-        idw = CInt(PlotLastIndex / (HighIndex - LowIndex + 1))
-        idw = CInt(Math.Sqrt(idw) / 2)
-        idw = (2 * idw) + 1
-        If idw > 7 Then idw = 7
         LowIndex = 0 : HighIndex = nval
         ' LowIndex becomes the first X above the new xmin, and HighIndex the last X not above
         ' xmax. If no X exceeds xmin, LowIndex stays 0.
@@ -192,6 +186,11 @@ Partial Public Class Form1
             If XData(i) > xmax Then Exit For
             HighIndex = i
         Next i
+        ' idw uses the LowIndex..HighIndex range the loops above found.
+        idw = CInt(PlotLastIndex / (HighIndex - LowIndex + 1))
+        idw = CInt(Math.Sqrt(idw) / 2)
+        idw = (2 * idw) + 1
+        If idw > 7 Then idw = 7
         MenuViewRestore.Enabled = True  ' always possible to restore the zoomout cuz doesn't change points
         zoom()
     End Sub

@@ -434,8 +434,8 @@ Partial Public Class Form1
     Private TRtbtxt As String
     Private xylbl As String        ' xy line equation
     Private LbltextY As Integer
-    Private Axfont As New Font("Ariel", 10)
-    Private xyfont As New Font("Ariel", 10)
+    Private Axfont As New Font("Arial", 10)
+    Private xyfont As New Font("Arial", 10)
     Private XYLblsize, AxLblsize As System.Drawing.SizeF  'size of xy line and x axis labels
     Private formx As String ' x input format description
     Private formy As String ' y input format description

@@ -41,7 +41,8 @@ Public Class FileEditTests
     <Fact>
     Public Sub OpenReadsTheFileAndListsItFirstAmongTheRecentFiles()
         Dim d = Folder()
-        RecentList("")
+        ' Five entries; the last, longer than the new one, drops off the list.
+        RecentList("1" & vbTab & "2" & vbTab & "0" & vbCrLf & String.Concat(Enumerable.Range(1, 5).Select(Function(i) "1" & vbTab & "2" & vbTab & "0" & vbTab & Path.Combine(d, New String("x"c, 40 * i)) & vbCrLf)))
         Dim f = UI.Start()
         Try
             UI.Answering(Sub() f.MenuFileOpen.PerformClick(), FileName(Path.Combine(d, "sig.txt"), "Open"))
@@ -51,6 +52,7 @@ Public Class FileEditTests
             Assert.Equal(40, f.DataLV.Items.Count)
             Assert.True(f.MenuLastOpen1.Visible)
             Assert.Equal(Path.Combine(d, "sig.txt"), f.MenuLastOpen1.Text)
+            Assert.Equal(6, File.ReadAllLines(Path.Combine(Application.UserAppDataPath, "LDfiles.txt")).Length)
         Finally
             f.Dispose()
             RecentList("")
@@ -87,12 +89,16 @@ Public Class FileEditTests
 
     <Fact>
     Public Sub TheWRadioButtonMakesTheThirdColumnTheWeights()
+        ' The last list was written after data of two columns: no weight column.
+        RecentList("1" & vbTab & "2" & vbTab & "-1" & vbCrLf)
         Dim f = UI.Start()
         Try
-            f.TextBox1.Text = "1 2 0.5" & vbCrLf & "2 4 1.5" & vbCrLf & "3 5 2.5" & vbCrLf & "4 7 3.5"
+            f.TextBox1.Text = "1" & vbTab & "   2" & vbTab & " 0.5" & vbCrLf & "2 4 1.5" & vbCrLf & "3 5 2.5" & vbCrLf & "4 7 3.5"
             f.DataOKBtn.PerformClick()
             Application.DoEvents()
             Assert.True(f.WGroupBox.Visible)
+            Assert.Equal("0.5", f.UnparsedLV.Items(0).SubItems(2).Text.Trim())
+            Assert.False(f.RBtnW1.Checked)
             f.RBtnW3.PerformClick()
             f.DataOKBtn.PerformClick()
             Application.DoEvents()
@@ -100,6 +106,7 @@ Public Class FileEditTests
             Assert.Equal(New Double() {0.5, 1.5, 2.5, 3.5}, UI.GetField(f, "Weights"))
         Finally
             f.Dispose()
+            RecentList("")
         End Try
     End Sub
 
@@ -107,7 +114,7 @@ Public Class FileEditTests
     Public Sub ARecentFileOpensWithItsColumnChoice()
         Dim d = Folder()
         Dim sigw = Path.Combine(d, "sigw.txt")
-        RecentList("1" & vbTab & "2" & vbTab & "3" & vbCrLf & "1" & vbTab & "2" & vbTab & "3" & vbTab & sigw & vbCrLf)
+        RecentList("1" & vbTab & "2" & vbTab & "3" & vbCrLf & "1" & vbTab & "2" & vbTab & "3" & vbTab & sigw & vbCrLf & "1" & vbTab & "3" & vbTab & "0" & vbTab & sigw & vbCrLf)
         Dim f = UI.Start()
         Try
             Assert.Equal(sigw, f.MenuLastOpen1.Text)
@@ -117,6 +124,9 @@ Public Class FileEditTests
             Application.DoEvents()
             Assert.Equal(40, f.DataLV.Items.Count)
             Assert.Equal("3.00", f.DataLV.Items(2).SubItems(3).Text)
+            ' The second entry takes the last of the three columns as Y.
+            f.MenuLastOpen2.PerformClick()
+            Assert.True(f.RBtnY3.Checked)
         Finally
             f.Dispose()
             RecentList("")
@@ -243,7 +253,7 @@ Public Class FileEditTests
         Try
             ' Whole-number counts, from 0 to 500.
             Dim counts = Enumerable.Range(0, 30).Select(Function(i) CInt(500 / (1 + Math.Exp((15 - i) / 2)) + i Mod 3)).ToArray()
-            UI.Enter(f, String.Join(vbCrLf, counts.Select(Function(y, i) i & " " & y)))
+            UI.Enter(f, String.Join(vbCrLf, counts.Select(Function(y, i) 100 + i & " " & y)))
             f.MenuEditNormY.PerformClick()
             Dim norm = counts.Select(Function(y) (y - counts.Min()) / (counts.Max() - counts.Min())).ToArray()
             Assert.Equal(norm, UI.GetField(f, "YData"))
@@ -251,6 +261,7 @@ Public Class FileEditTests
             UI.Answering(Sub() f.StartBtn.PerformClick())
             UI.Answering(Sub() f.ContinueBtn.PerformClick())
             Assert.Contains("converged", f.TrendTextBox.Text)
+            Assert.Contains("Minimum precision of X = 1 and", f.TrendTextBox.Text)
         Finally
             f.Dispose()
         End Try

@@ -57,6 +57,15 @@ Public Class ViewToolsTests
         Finally
             f.Dispose()
         End Try
+        ' Eleven points less twice the five parameters leave no degree of freedom for the σ range.
+        Dim g = UI.Fitted(Data(11, 0.15))
+        Try
+            Click(g.MenuViewResiduals)
+            Click(g.MenuViewTrends)
+            Assert.Contains("This analysis suggests", g.TrendTextBox.Text)
+        Finally
+            g.Dispose()
+        End Try
     End Sub
 
     <Fact>
@@ -76,6 +85,15 @@ Public Class ViewToolsTests
             For Each l In {f.CILbl, f.TValLbl, f.NValLbl}
                 Assert.True(Count(f, Black, l.Bounds) > 20, l.Text)
             Next
+            ' The σ range is two-sided: with 35 degrees of freedom the chi-square values are 20.569
+            ' and 53.203 at 95%, and 22.465 and 49.802 at 90%.
+            Dim ratio = Function()
+                            Dim v = f.ChiSqBox.Text.Split("<"c)
+                            Return Double.Parse(v(2), Inv) / Double.Parse(v(0), Inv)
+                        End Function
+            Assert.Equal(Math.Sqrt(53.203 / 20.569), ratio(), 2)
+            f.CIVal.Text = "0.9"
+            Assert.Equal(Math.Sqrt(49.802 / 22.465), ratio(), 2)
         Finally
             f.Dispose()
         End Try

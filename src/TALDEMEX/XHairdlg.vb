@@ -18,6 +18,8 @@ Public Class XHairdlg
                 Else
                     Bcancel()
                 End If
+            Else
+                Acancel()
             End If
         Else
             If (ChkBoxB.Checked AndAlso Len(Trim(TBBX.Text)) = 0 AndAlso Len(Trim(TBBY.Text)) = 0) Then
