@@ -163,14 +163,14 @@ Partial Public Class Form1
         ' Y label and two below it for the X label and the caption.
         h = lbfont.Height + 4
         mycanvas = New Bitmap(gaw + 3 + h, gah + 3 + 2 * h)
-        grphb = System.Drawing.Graphics.FromImage(mycanvas)
+        grphb = Graphics.FromImage(mycanvas)
         grphb.Clear(Color.White)
         ' The graph is drawn in form coordinates shifted so that its frame starts at (h, 0).
         grphb.TranslateTransform(h - gax + 1, 1 - gay)
-        ' gtype 1 keeps paint from drawing on the form while Graphics is the bitmap's.
-        grphg = Graphics : gtype = 1
+        ' gtype 1 keeps paint from drawing on the form while grph is the bitmap's.
+        grphg = grph : gtype = 1
         Try
-            Graphics = grphb
+            grph = grphb
             ' The drawing sequence of form1_paint.
             If MenuViewScatter.Checked Then
                 G3d()
@@ -193,11 +193,11 @@ Partial Public Class Form1
                 If Estimon And Not MenuViewResiduals.Checked Then estimdraw()
                 If xylineon Then drawxyline()
             End If
-            Graphics.ResetClip()
-            If Not gcpy.ChkBoxHdr.Checked Then Graphics.FillRectangle(Brushes.White, Titlerec)
-            If gcpy.ChkBoxBdr.Checked Then Graphics.DrawRectangle(Pens.Black, New Rectangle(gax - 1, gay - 1, gaw + 2, gah + 2))
+            grph.ResetClip()
+            If Not gcpy.ChkBoxHdr.Checked Then grph.FillRectangle(Brushes.White, Titlerec)
+            If gcpy.ChkBoxBdr.Checked Then grph.DrawRectangle(Pens.Black, New Rectangle(gax - 1, gay - 1, gaw + 2, gah + 2))
         Finally
-            Graphics = grphg : gtype = 0
+            grph = grphg : gtype = 0
         End Try
 
         grphb.ResetTransform()
@@ -282,7 +282,7 @@ Partial Public Class Form1
         For i = 0 To PlotHeight
             yi = ymin + i / YScale
             If yi >= ytu Then
-                lys = FormatParameter(ytu, incr * 100, 0, PrecisionDigits)
+                lys = FormatParameter(ytu, incr * 100, 0, ney)
                 ' Without decimal places the label is cut at the decimal point and its first comma
                 ' is removed.
                 If ydp = False Then
@@ -290,16 +290,16 @@ Partial Public Class Form1
                     lyplaces = InStr(lys, ",")
                     If lyplaces > 0 Then lys = Strings.Left(lys, lyplaces - 1) & Strings.Right(lys, Len(lys) - lyplaces)
                 End If
-                s = Graphics.MeasureString(lys, Axfont) : wdth = s.Width + 5
+                s = grph.MeasureString(lys, Axfont) : wdth = s.Width + 5
                 ' The label box ends at the y axis and is centred vertically on the tick row.
                 r = New RectangleF(PlotOriginX - wdth, PlotOriginY - i - s.Height / 2, wdth, s.Height)
-                Graphics.DrawString(lys, Axfont, Brushes.Black, r, sf)
-                Graphics.DrawLine(gpn, xyarea.Left, PlotOriginY - i, xyarea.Left + 10, PlotOriginY - i)
+                grph.DrawString(lys, Axfont, Brushes.Black, r, sf)
+                grph.DrawLine(gpn, xyarea.Left, PlotOriginY - i, xyarea.Left + 10, PlotOriginY - i)
                 ' The minor counter is advanced with the major one so no short tick is drawn again
                 ' where a long one already stands.
                 ytu += incr : ytb += incxtrm
             ElseIf yi >= ytb Then
-                Graphics.DrawLine(gpn, xyarea.Left, PlotOriginY - i, xyarea.Left + 5, PlotOriginY - i)
+                grph.DrawLine(gpn, xyarea.Left, PlotOriginY - i, xyarea.Left + 5, PlotOriginY - i)
                 ytb += incxtrm
             End If
         Next i
@@ -334,7 +334,7 @@ Partial Public Class Form1
 
         'draw x ticks
         sf.Alignment = StringAlignment.Center
-        For i = 0 To PlotLastIndex
+        For i = 0 To PlotWidth
             xa = xmin + i / XScale
             If xa >= xtu Then
                 lys = FormatParameter(xtu, incr * 100, 0, nex)
@@ -343,14 +343,14 @@ Partial Public Class Form1
                     lxplaces = InStr(lys, ",")
                     If lxplaces > 0 Then lys = Strings.Left(lys, lxplaces - 1) & Strings.Right(lys, Len(lys) - lxplaces)
                 End If
-                s = Graphics.MeasureString(lys, Axfont) : wdth = s.Width + 4
+                s = grph.MeasureString(lys, Axfont) : wdth = s.Width + 4
                 ' The label is centred under its tick, 2 pixels below the axis.
                 r = New RectangleF(i + PlotOriginX - wdth / 2, PlotOriginY + 2, wdth, s.Height)
-                Graphics.DrawString(lys, Axfont, Brushes.Black, r, sf)
-                Graphics.DrawLine(gpn, PlotOriginX + i, PlotOriginY, PlotOriginX + i, PlotOriginY - 10)
+                grph.DrawString(lys, Axfont, Brushes.Black, r, sf)
+                grph.DrawLine(gpn, PlotOriginX + i, PlotOriginY, PlotOriginX + i, PlotOriginY - 10)
                 xtu += incr : xtb += incxtrm
             ElseIf xa >= xtb Then
-                Graphics.DrawLine(gpn, PlotOriginX + i, PlotOriginY, PlotOriginX + i, PlotOriginY - 5)
+                grph.DrawLine(gpn, PlotOriginX + i, PlotOriginY, PlotOriginX + i, PlotOriginY - 5)
                 xtb += incxtrm
             End If
         Next i
@@ -371,22 +371,22 @@ Partial Public Class Form1
         For i = 0 To PlotHeight
             y = ymin + i / YScale
             If y >= ytu Then
-                Graphics.DrawLine(gpn, xyarea.Left, PlotOriginY - i, xyarea.Left + 10, PlotOriginY - i)
+                grph.DrawLine(gpn, xyarea.Left, PlotOriginY - i, xyarea.Left + 10, PlotOriginY - i)
                 ytu += incy : ytb += incytb
             ElseIf y >= ytb Then
-                Graphics.DrawLine(gpn, xyarea.Left, PlotOriginY - i, xyarea.Left + 5, PlotOriginY - i)
+                grph.DrawLine(gpn, xyarea.Left, PlotOriginY - i, xyarea.Left + 5, PlotOriginY - i)
                 ytb += incytb
             End If
         Next i
 
         xtu = XTM : incx = XTinc : xtb = XTMmin : incxtb = XTmininc
-        For i = 0 To PlotLastIndex
+        For i = 0 To PlotWidth
             x = xmin + i / XScale
             If x >= xtu Then
-                Graphics.DrawLine(gpn, PlotOriginX + i, PlotOriginY, PlotOriginX + i, PlotOriginY - 10)
+                grph.DrawLine(gpn, PlotOriginX + i, PlotOriginY, PlotOriginX + i, PlotOriginY - 10)
                 xtu += incx : xtb += incxtb
             ElseIf x >= xtb Then
-                Graphics.DrawLine(gpn, PlotOriginX + i, PlotOriginY, PlotOriginX + i, PlotOriginY - 5)
+                grph.DrawLine(gpn, PlotOriginX + i, PlotOriginY, PlotOriginX + i, PlotOriginY - 5)
                 xtb += incxtb
             End If
         Next i
@@ -402,7 +402,7 @@ Partial Public Class Form1
         clfSTDs = ConfidenceLimitFactor * StandardDeviation
         ' Clipping keeps points and bars outside the axis range off the axes and labels; the full
         ' area is restored afterward.
-        Graphics.SetClip(xyarea)
+        grph.SetClip(xyarea)
         ' Points left out of the fit (infit 0) are drawn first so points in the fit are drawn over
         ' them.
         For k = 0 To 1
@@ -437,7 +437,7 @@ Partial Public Class Form1
         ' connect uses the pixel positions just stored in dpt, so it has to come after both passes
         ' above.
         If connecton = True Then connect()
-        Graphics.SetClip(g_area)
+        grph.SetClip(g_area)
 
     End Sub
 
@@ -455,7 +455,7 @@ Partial Public Class Form1
         Dim i As Integer
 
         For i = LowIndex + 1 To HighIndex
-            Graphics.DrawLine(Pens.Black, dpt(i), dpt(i - 1))
+            grph.DrawLine(Pens.Black, dpt(i), dpt(i - 1))
         Next i
 
     End Sub
@@ -483,10 +483,10 @@ Partial Public Class Form1
         End If
         xmin = xmin - mnX : xmax = xmax + mnX
         If xmax = xmin Then Console.WriteLine(mnX)
-        XScale = PlotLastIndex / (xmax - xmin)                    'scale factor for the x axis
+        XScale = PlotWidth / (xmax - xmin)                    'scale factor for the x axis
 
         'set width of plt symbols
-        idw = PlotLastIndex / (HighIndex - LowIndex)
+        idw = PlotWidth / (HighIndex - LowIndex)
         idw = Int(Sqrt(idw) / 2)
         idw = 2 * idw + 1
         If idw > 7 Then idw = 7
@@ -622,7 +622,7 @@ Partial Public Class Form1
 
         ' The error bar is drawn before the symbol so the symbol stays on top of it.
         If fitvalid = True And MenuViewErrorBars.Checked = True Then
-            Graphics.DrawLine(Pens.DarkGray, dpsel.X, dpsel.Y + ieb, dpsel.X, dpsel.Y - ieb)
+            grph.DrawLine(Pens.DarkGray, dpsel.X, dpsel.Y + ieb, dpsel.X, dpsel.Y - ieb)
         End If
         ' idw is odd, so held puts the symbol's centre on the data point.
         held = (idw - 1) / 2
@@ -630,29 +630,29 @@ Partial Public Class Form1
         If itype = 1 Then
             Elpsrct = New Rectangle(dpsel.X - held, dpsel.Y - held, idw, idw)
             Try
-                Graphics.DrawEllipse(gdp, Elpsrct)
-                Graphics.FillEllipse(dpbrush, Elpsrct)
+                grph.DrawEllipse(gdp, Elpsrct)
+                grph.FillEllipse(dpbrush, Elpsrct)
             Catch ex As Exception
                 MsgBox("problem with drawing data point")
                 Exit Sub
             End Try
         Else
             If Me.MenuViewIgX.Checked = True Then
-                Graphics.DrawLine(gdp, dpsel.X - idw, dpsel.Y - idw, dpsel.X + idw, dpsel.Y + idw)
-                Graphics.DrawLine(gdp, dpsel.X + idw, dpsel.Y - idw, dpsel.X - idw, dpsel.Y + idw)
+                grph.DrawLine(gdp, dpsel.X - idw, dpsel.Y - idw, dpsel.X + idw, dpsel.Y + idw)
+                grph.DrawLine(gdp, dpsel.X + idw, dpsel.Y - idw, dpsel.X - idw, dpsel.Y + idw)
             ElseIf Me.MenuViewIgPixel.Checked = True Then
                 Elpsrct = New Rectangle(dpsel.X, dpsel.Y, 1, 1)
-                Graphics.DrawEllipse(gpn, Elpsrct)
+                grph.DrawEllipse(gpn, Elpsrct)
             Else
                 Elpsrct = New Rectangle(dpsel.X - held, dpsel.Y - held, idw, idw)
-                Graphics.DrawEllipse(gdpi, Elpsrct)
+                grph.DrawEllipse(gdpi, Elpsrct)
             End If
         End If
 
         ' io = 0 marks an outlier, circled 4 pixels outside the symbol.
         If MenuViewOutliers.Checked = True AndAlso io = 0 Then
             Elpsrct = New Rectangle(dpsel.X - held - 4, dpsel.Y - held - 4, idw + 8, idw + 8)
-            Graphics.DrawEllipse(gy, Elpsrct)
+            grph.DrawEllipse(gy, Elpsrct)
         End If
         gy.Dispose()
 
@@ -679,7 +679,7 @@ Partial Public Class Form1
         Dim ix As Integer
 
         ' One calculated point per pixel column, from the x value under that column.
-        For ix = 0 To PlotLastIndex
+        For ix = 0 To PlotWidth
             ScratchPoint.X = PlotOriginX + ix
             XVAL = xmin + ix / XScale
             DERIV(iitr)
@@ -703,25 +703,25 @@ Partial Public Class Form1
 
         calcY()
         Try
-            Graphics.SetClip(xyarea)
+            grph.SetClip(xyarea)
             If MenuViewCLimits.Checked = True Then
-                For i = 1 To PlotLastIndex - 1
+                For i = 1 To PlotWidth - 1
                     pt2.X = cpts(i).X : pt2.Y = cpts(i).Y + ucpts(i)
                     pt3.X = cpts(i).X : pt3.Y = cpts(i).Y - ucpts(i)
-                    Graphics.DrawLine(clutpen, pt2, pt3)
+                    grph.DrawLine(clutpen, pt2, pt3)
                 Next i
                 ' Data points are drawn again so the band does not hide them. drawdata leaves the
                 ' clip at g_area, so the curve gets the plot area back.
                 drawdata()
-                Graphics.SetClip(xyarea)
+                grph.SetClip(xyarea)
             End If
-            Graphics.DrawLines(calcpen, cpts)
+            grph.DrawLines(calcpen, cpts)
             ' lcalc is set only when the curve has been drawn without error.
             lcalc = True
         Catch
             TrendTextBox.Text &= ControlChars.CrLf & "Calculated curve drawing bombed on ix = " & Str(i)
         End Try
-        Graphics.SetClip(g_area)
+        grph.SetClip(g_area)
         calcpen.Dispose() : clutpen.Dispose()
 
     End Sub

@@ -76,24 +76,24 @@ Partial Public Class Form1
         Next i
         ' Exponents count powers of 1000 and are taken from each column's largest absolute value.
         ' Example: 45000 gives Int(4.65 / 3) = 1, so values are divided by 1000 and shown with
-        ' E+03. 0.002 gives Int(-0.9) = -1, shown as 2 with E-03. Here PrecisionDigits holds the Y
+        ' E+03. 0.002 gives Int(-0.9) = -1, shown as 2 with E-03. Here ney holds the Y
         ' exponent.
-        PrecisionDigits = CInt(Int(Math.Log10(May) / 3))
+        ney = CInt(Int(Math.Log10(May) / 3))
         nex = CInt(Int(Math.Log10(max) / 3))
         newt = CInt(Int(Math.Log10(mxw) / 3))
         ' Maxima strictly between 0.1 and 1 would otherwise get exponent -1. Example: 0.5 gives
         ' Int(-0.1) = -1, which this resets to 0.
         If max < 1 And max > 0.1 Then nex = 0
-        If May < 1 And May > 0.1 Then PrecisionDigits = 0
+        If May < 1 And May > 0.1 Then ney = 0
         If mxw < 1 And mxw > 0.1 Then newt = 0
         ' Columns without a decimal point are never scaled.
         If Not xdp Then nex = 0
-        If Not ydp Then PrecisionDigits = 0
+        If Not ydp Then ney = 0
         If Not wdp Then newt = 0
 
-        npexp(0) = PrecisionDigits : npexp(1) = PrecisionDigits
+        npexp(0) = ney : npexp(1) = ney
         npexp(2) = nex : npexp(3) = nex : npexp(4) = -nex
-        npexp(5) = PrecisionDigits : npexp(6) = PrecisionDigits : npexp(7) = PrecisionDigits : npexp(8) = PrecisionDigits
+        npexp(5) = ney : npexp(6) = ney : npexp(7) = ney : npexp(8) = ney
         ' Clear removes columns as well as items. This is why all columns are added again below,
         ' and why item i can be addressed by index in the loop.
         DataLV.Clear()
@@ -168,17 +168,17 @@ Partial Public Class Form1
                     End If
                 End If
 
-                Zi = YData(i) * 10 ^ (-3 * PrecisionDigits)
+                Zi = YData(i) * 10 ^ (-3 * ney)
                 If Zi = 0 Then
                     stry(i) = "0"
                 Else
                     stry(i) = Format(Math.Round(Zi, nsfY), fstry)
                 End If
-                If PrecisionDigits <> 0 Then
-                    If PrecisionDigits > 0 Then
-                        stry(i) = stry(i) + "E+0" + Trim(Str(3 * PrecisionDigits))
+                If ney <> 0 Then
+                    If ney > 0 Then
+                        stry(i) = stry(i) + "E+0" + Trim(Str(3 * ney))
                     Else
-                        stry(i) = stry(i) + "E-0" + Trim(Str(-3 * PrecisionDigits))
+                        stry(i) = stry(i) + "E-0" + Trim(Str(-3 * ney))
                     End If
                 End If
 
@@ -755,20 +755,20 @@ Partial Public Class Form1
             ' The previous crosshair is erased first, so only one is shown.
             If idpton Then idpt_erase()
             If drawDon Or derivon Or xylineon Then
-                Graphics.SetClip(g_area)
-                Graphics.FillRectangle(Brushes.White, Titlerec)
+                grph.SetClip(g_area)
+                grph.FillRectangle(Brushes.White, Titlerec)
             End If
 
             ' Indices below LowIndex use the last click point instead of a plotted point.
             If listval >= LowIndex Then
                 f = New Rectangle(dpt(listval).X - p, dpt(listval).Y - p, idw, idw)
-                Graphics.DrawEllipse(grnpen, f) : idpt = dpt(listval)
+                grph.DrawEllipse(grnpen, f) : idpt = dpt(listval)
             Else
                 idpt = clickpt
             End If
             ' Draw vertical and horizontal diameters
-            Graphics.DrawLine(drkpn, idpt.X, xyarea.Top, idpt.X, xyarea.Bottom - 1)
-            Graphics.DrawLine(drkpn, xyarea.Left + 1, idpt.Y, xyarea.Right - 1, idpt.Y)
+            grph.DrawLine(drkpn, idpt.X, xyarea.Top, idpt.X, xyarea.Bottom - 1)
+            grph.DrawLine(drkpn, xyarea.Left + 1, idpt.Y, xyarea.Right - 1, idpt.Y)
 
             isel = listval : idpton = True
             Toplabel(listval)
@@ -787,13 +787,13 @@ Partial Public Class Form1
         Dim grpen As Pen = New Pen(backcolor, gpn.Width)
         m = CInt(((idw - 1) / 2))
 
-        Graphics.FillRectangle(Brushes.White, Titlerec)
+        grph.FillRectangle(Brushes.White, Titlerec)
 
         If idpton Then
             ' The crosshair is overdrawn in white. That also wipes any points, curves and ticks
             ' under it, so they are redrawn next.
-            Graphics.DrawLine(clrpen, idpt.X, xyarea.Top + 1, idpt.X, xyarea.Bottom - 1)
-            Graphics.DrawLine(clrpen, xyarea.Left + 1, idpt.Y, xyarea.Right - 1, idpt.Y)
+            grph.DrawLine(clrpen, idpt.X, xyarea.Top + 1, idpt.X, xyarea.Bottom - 1)
+            grph.DrawLine(clrpen, xyarea.Left + 1, idpt.Y, xyarea.Right - 1, idpt.Y)
             ' Replace points, calculations and labels
             drawdata()
             If lcalc Then drawcalc()
@@ -845,7 +845,7 @@ Partial Public Class Form1
             xinyin(m0, m1)
             thirddif()
             isbxlo = m0 : isbxhi = m1
-            EstSTDBox.Text = "Data Scatter = " + FormatParameter(s3diff, 0, 4, PrecisionDigits)
+            EstSTDBox.Text = "Data Scatter = " + FormatParameter(s3diff, 0, 4, ney)
         End If
         ' Both statements depend on lgrph.
         If lgrph Then StatusMessage = "from igdatum" : Invalidate()

@@ -367,7 +367,7 @@ Partial Public Class Form1
             ScratchPoint.Y = CInt(PlotOriginY - (a + b * XInput(0) - ymin) * YScale)
             pt2.X = CInt(PlotOriginX + (XInput(isbxlo) - xmin) * XScale)
             pt2.Y = CInt(PlotOriginY - (a + b * XInput(isbxlo) - ymin) * YScale)
-            Graphics.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
+            grph.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
             TrendTextBox.Text = "C0 = " + Str(a) + "  C1 = " + Str(b)
         End If
 
@@ -395,7 +395,7 @@ Partial Public Class Form1
             ScratchPoint.Y = CInt(PlotOriginY - (a + b * XInput(isbxhi) - ymin) * YScale)
             pt2.X = CInt(PlotOriginX + (XInput(nxyin) - xmin) * XScale)
             pt2.Y = CInt(PlotOriginY - (a + b * XInput(nxyin) - ymin) * YScale)
-            Graphics.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
+            grph.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
             TrendTextBox.Text = TrendTextBox.Text + Chr(13) + Chr(10) + "C0 = " + Str(a) + "  C1 = " + Str(b)
         End If
 
@@ -461,13 +461,13 @@ Partial Public Class Form1
             ScratchPoint.Y = CInt(PlotOriginY - (Coefficients(0) + Coefficients(5) * (XInput(0) - Coefficients(2)) - ymin) * YScale)
             pt2.X = CInt(PlotOriginX + (Coefficients(2) - xmin) * XScale)
             pt2.Y = CInt(PlotOriginY - (Coefficients(0) - ymin) * YScale)
-            Graphics.DrawLine(Pens.LightBlue, ScratchPoint, pt2)
+            grph.DrawLine(Pens.LightBlue, ScratchPoint, pt2)
 
             ScratchPoint.X = CInt(PlotOriginX + (XInput(isbxlo) - xmin) * XScale)
             ScratchPoint.Y = CInt(PlotOriginY - (a + b * (XInput(isbxlo) - ds) - ymin) * YScale)
             pt2.X = CInt(PlotOriginX + (XInput(isbxhi) - xmin) * XScale)
             pt2.Y = CInt(PlotOriginY - (a + b * (XInput(isbxhi) - ds) - ymin) * YScale)
-            Graphics.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
+            grph.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
             TrendTextBox.Text = TrendTextBox.Text + Chr(13) + Chr(10) + "Initial Estimates calculated from above lines with Xo=0 as origin"
         End If
 

@@ -2,8 +2,8 @@ Option Explicit On
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-    Dim _rowCount As Integer
-    Dim _columnCount As Integer
+    Dim nparfit0 As Integer
+    Dim parlvwidth As Integer
     Dim _weightValues() As Double
 
     Private Sub ContinueBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ContinueBtn.Click
@@ -19,7 +19,7 @@ Partial Public Class Form1
             start()
         Else
             thirddif()
-            EstSTDBox.Text = "Data Scatter = " + FormatParameter(s3diff, 0, 4, PrecisionDigits)
+            EstSTDBox.Text = "Data Scatter = " + FormatParameter(s3diff, 0, 4, ney)
             unstable = False
         End If
         Estimon = False
@@ -58,7 +58,7 @@ Partial Public Class Form1
             start()
         Else
             thirddif()
-            EstSTDBox.Text = "Data Scatter = " + FormatParameter(s3diff, 0, 4, PrecisionDigits)
+            EstSTDBox.Text = "Data Scatter = " + FormatParameter(s3diff, 0, 4, ney)
         End If
         Estimon = False
         ' One iteration per click.
@@ -272,12 +272,12 @@ Partial Public Class Form1
                     ParListView.Items(i).SubItems(1).Text = tempop
                     ParListView.Items(i).SubItems(2).Text = parval
                 Next
-                ' A width of -2 sizes a column to its header and content. _columnCount keeps the
+                ' A width of -2 sizes a column to its header and content. parlvwidth keeps the
                 ' width of columns 0 and 1 for use in icon 2.
                 ParListView.Columns(1).Width = -2
                 ParListView.Columns(2).Width = -2
-                _columnCount = ParListView.Columns(0).Width + ParListView.Columns(1).Width
-                ParListView.Width = _columnCount + ParListView.Columns(2).Width
+                parlvwidth = ParListView.Columns(0).Width + ParListView.Columns(1).Width
+                ParListView.Width = parlvwidth + ParListView.Columns(2).Width
             Case 2
                 For i = 0 To 8
                     tempop = "="
@@ -320,7 +320,7 @@ Partial Public Class Form1
                     ParListView.Items(i).SubItems(3).Text = op2
                     ParListView.Items(i).SubItems(4).Text = Trim(clval)
                 Next
-                ParListView.Width = _columnCount
+                ParListView.Width = parlvwidth
                 For i = 2 To 4
                     ParListView.Columns(i).Width = -2
                     ParListView.Width = ParListView.Width + ParListView.Columns(i).Width
@@ -737,7 +737,7 @@ Partial Public Class Form1
             sv = ComputeStatistics()
             StdDev2Box.Text = "Excluding" & Str(nout) & " possible outlier"
             If nout > 1 Then StdDev2Box.Text = StdDev2Box.Text & "s"
-            StdDev2Box.Text = StdDev2Box.Text & ", s < " & FormatParameter(std2, 0, 4, PrecisionDigits)
+            StdDev2Box.Text = StdDev2Box.Text & ", s < " & FormatParameter(std2, 0, 4, ney)
             f0 = Fcalc(ndfall, ndfout, Val(CIVal.Text))
             ' This is the ratio of scatter with all fitted points to scatter without outliers,
             ' compared with the F critical value for those degrees of freedom.

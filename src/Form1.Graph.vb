@@ -41,28 +41,28 @@ Partial Public Class Form1
         parreport(3)
 
         ' The graph area fills the space right of the data list and above the parameter list.
-        If Not Graphics Is Nothing Then Graphics.Dispose()
-        Graphics = CreateGraphics() : grphg = Graphics
+        If Not grph Is Nothing Then grph.Dispose()
+        grph = CreateGraphics() : grphg = grph
         gax = DataLV.Left + DataLV.Width + 12 : gay = top0
         gaw = Width - 24 - gax : gah = ParLVLbl.Top - 12 - gay
         g_area = New Rectangle(gax, gay, gaw, gah)
         ' Room for the y values left, the x values below and the header strip above the plot box.
         lblh = Axfont.Height
-        ylw = Graphics.MeasureString("-0.00000E+00", Axfont).Width
+        ylw = grph.MeasureString("-0.00000E+00", Axfont).Width
         hdr = xyfont.Height + 6
         Titlerec = New Rectangle(gax, gay, gaw, hdr)
         LbltextY = gay + 3
         xyarea = New Rectangle(gax + ylw, gay + hdr, gaw - ylw - 24, gah - hdr - lblh - 6)
-        PlotOriginX = xyarea.Left : PlotLastIndex = xyarea.Width
+        PlotOriginX = xyarea.Left : PlotWidth = xyarea.Width
         PlotOriginY = xyarea.Bottom : PlotHeight = xyarea.Height
-        ReDim cpts(PlotLastIndex), ucpts(PlotLastIndex), dpt(nval)
+        ReDim cpts(PlotWidth), ucpts(PlotWidth), dpt(nval)
 
         If newdata Then
             setxaxis()
         Else
             ' a resize keeps the zoomed x range
-            XScale = PlotLastIndex / (xmax - xmin)
-            idw = PlotLastIndex / (HighIndex - LowIndex)
+            XScale = PlotWidth / (xmax - xmin)
+            idw = PlotWidth / (HighIndex - LowIndex)
             idw = Int(Math.Sqrt(idw) / 2)
             idw = 2 * idw + 1
             If idw > 7 Then idw = 7
@@ -74,9 +74,9 @@ Partial Public Class Form1
 
     Private Sub Grafit()
         'window, plot axes, gridlines, & labels
-        Graphics.SetClip(g_area)
-        Graphics.FillRectangle(Brushes.White, g_area)
-        Graphics.DrawRectangle(gpn, xyarea)
+        grph.SetClip(g_area)
+        grph.FillRectangle(Brushes.White, g_area)
+        grph.DrawRectangle(gpn, xyarea)
         Tick()
         drawdata()
         lgrph = True
@@ -116,13 +116,13 @@ Partial Public Class Form1
         ymin = ylo - ydp : ymax = yhi + ydp
         YScale = PlotHeight / (ymax - ymin)
 
-        Graphics.SetClip(g_area)
-        Graphics.FillRectangle(Brushes.White, g_area)
-        Graphics.DrawRectangle(gpn, xyarea)
+        grph.SetClip(g_area)
+        grph.FillRectangle(Brushes.White, g_area)
+        grph.DrawRectangle(gpn, xyarea)
         Tick()
-        Graphics.SetClip(xyarea)
+        grph.SetClip(xyarea)
         Draw3dData()
-        Graphics.SetClip(g_area)
+        grph.SetClip(g_area)
         ' Draw3dData kept the scatter scale in y3dmin, y3dmax and y3ds; the axes return to the data.
         setyaxis()
 

@@ -121,11 +121,11 @@ Partial Public Class Form1
             y2 = CSng(PlotOriginY - (YCalculated - ymin) * YScale)
             x1 = CSng(PlotOriginX + (XTransitionMin - xmin) * XScale)
             x2 = CSng(PlotOriginX + (XTransitionMax - xmin) * XScale)
-            Graphics.SetClip(xyarea)
-            Graphics.DrawRectangle(New Pen(colordr, 1), Min(x1, x2), Min(y1, y2), Abs(x2 - x1), Abs(y2 - y1))
-            Graphics.SetClip(g_area)
-            Graphics.FillRectangle(Brushes.White, Titlerec)
-            Graphics.DrawString("Initial estimate from the " & estype(indestype), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+            grph.SetClip(xyarea)
+            grph.DrawRectangle(New Pen(colordr, 1), Min(x1, x2), Min(y1, y2), Abs(x2 - x1), Abs(y2 - y1))
+            grph.SetClip(g_area)
+            grph.FillRectangle(Brushes.White, Titlerec)
+            grph.DrawString("Initial estimate from the " & estype(indestype), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
         Catch
         End Try
     End Sub
@@ -137,8 +137,8 @@ Partial Public Class Form1
         DELX(CSng(Val(TPBox.Text) / 100), 0)
         estimdraw()
         Try
-            Graphics.FillRectangle(Brushes.White, Titlerec)
-            Graphics.DrawString("Interface from " & Trim(TPBox.Text) & "% to " & Trim(Str(100 - Val(TPBox.Text))) & "% complete:  X = " & FormatParameter(XTransitionMin, 0, 4, nex) & _
+            grph.FillRectangle(Brushes.White, Titlerec)
+            grph.DrawString("Interface from " & Trim(TPBox.Text) & "% to " & Trim(Str(100 - Val(TPBox.Text))) & "% complete:  X = " & FormatParameter(XTransitionMin, 0, 4, nex) & _
                 " to " & FormatParameter(XTransitionMax, 0, 4, nex) & ", width = " & FormatParameter(DXTRI, 0, 4, nex), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
         Catch
         End Try
@@ -153,8 +153,8 @@ Partial Public Class Form1
         XTransitionMax = xstattrp
         estimdraw()
         Try
-            Graphics.FillRectangle(Brushes.White, Titlerec)
-            Graphics.DrawString("Statistically significant interface:  X = " & FormatParameter(xstattrm, 0, 4, nex) & " to " & FormatParameter(xstattrp, 0, 4, nex) & _
+            grph.FillRectangle(Brushes.White, Titlerec)
+            grph.DrawString("Statistically significant interface:  X = " & FormatParameter(xstattrm, 0, 4, nex) & " to " & FormatParameter(xstattrp, 0, 4, nex) & _
                 ", width = " & FormatParameter(statwdth, 0, 4, nex), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
         Catch
         End Try

@@ -90,8 +90,8 @@ Partial Public Class Form1
         rpttxt = ""
         rangetxt = ""
         If nrepeat = 0 Then
-            _displayLabel = ""
-            _formatString = ""
+            qmsg = ""
+            slopemsg = ""
         End If
         error6 = ""
         partifstr = ""
@@ -103,9 +103,9 @@ Partial Public Class Form1
             End If
         Next
         npfsav = nparfit
-        ' _rowCount keeps the parameter count from the first call, so the closing note about
+        ' nparfit0 keeps the parameter count from the first call, so the closing note about
         ' problems evaluating parameters compares against it.
-        If nrepeat = 0 Then _rowCount = nparfit
+        If nrepeat = 0 Then nparfit0 = nparfit
         ' Degrees of freedom are the points in the window minus the fitted parameters; indices
         ' 0 to 9 with 4 parameters fitted give 6.
         ndf = HighIndex - LowIndex + 1 - nparfit
@@ -132,7 +132,7 @@ Partial Public Class Form1
             ConfidenceLimitFactor = CINORM(CSng(1 - 2 * (1 - Val(CIVal.Text))))
         End If
 
-        If MenuToolsLog.Checked AndAlso Not _showGrid Then logresults(2)
+        If MenuToolsLog.Checked AndAlso Not restarted Then logresults(2)
 
         ' These are provisional bounds two points in from each edge; every iteration replaces
         ' them.
@@ -157,7 +157,7 @@ Partial Public Class Form1
         oldgram = 1
         nstart = 0
         nstep = 0
-        _showGrid = False
+        restarted = False
 
         ' The loop ends on convergence, on Exit While, or when maxitr is lowered. iitr
         ' restarts at 0 for each call, while nitr is not reset here and is what the messages
@@ -369,7 +369,7 @@ Partial Public Class Form1
                 Exit While
             End If
 
-            HeldParameterCount = nparfit
+            nparkeep = nparfit
 
             'Calculate partial derivatives for current values of the parameters
             idat = -1
@@ -508,13 +508,13 @@ Partial Public Class Form1
                 ' dDo = 0.5 give 5 × 3 = 15, above the limit of 10.
                 QDtst = CSng(Abs((Coefficients(4) + pdelta(4)) * (Coefficients(3) + pdelta(3))))
                 If QDtst > 10 And iitr > 0 And Abs(pdelta(4)) > Abs(Coefficients(4)) Then
-                    _displayLabel = "The new value of | QDo | would be " & Format(QDtst, "#.##") & " following iteration" & Str(nitr)
+                    qmsg = "The new value of | QDo | would be " & Format(QDtst, "#.##") & " following iteration" & Str(nitr)
                     If nabove = 0 Then
-                        _displayLabel = _displayLabel & ", at which time there were no data in the statistical interface region above Xo, making Q questionable beyond being positive.  "
+                        qmsg = qmsg & ", at which time there were no data in the statistical interface region above Xo, making Q questionable beyond being positive.  "
                     ElseIf nabove = nin Then
-                        _displayLabel = _displayLabel & ", at which time there were no data in the statistical interface region below Xo, making Q questionable beyond being negative.  "
+                        qmsg = qmsg & ", at which time there were no data in the statistical interface region below Xo, making Q questionable beyond being negative.  "
                     Else
-                        _displayLabel = _displayLabel & ".  "
+                        qmsg = qmsg & ".  "
                     End If
                     ' From the third iteration on, the large product is treated as divergence
                     ' if Q's standard error grew or if the correction would reverse Q's sign
@@ -523,18 +523,18 @@ Partial Public Class Form1
                         If U(4) > sdprev(4) Then
                             ptest = True
                             dvrgtest = True
-                            _displayLabel = _displayLabel & "In addition, the standard deviation of Q increased in this iteration.  "
+                            qmsg = qmsg & "In addition, the standard deviation of Q increased in this iteration.  "
                         ElseIf pdelta(4) / Coefficients(4) < -1 Then
                             'Change in Q will be bigger than Q
                             ptest = True
                             dvrgtest = True
-                            _displayLabel = _displayLabel & "In addition, the Correction to Q would have caused Q to change sign.  "
+                            qmsg = qmsg & "In addition, the Correction to Q would have caused Q to change sign.  "
                         End If
                     End If
-                    If Not ptest Then _displayLabel = _displayLabel & "Values of | QDo | > 10 raise the possibility of a runaway value for Q.  " & vbCrLf
+                    If Not ptest Then qmsg = qmsg & "Values of | QDo | > 10 raise the possibility of a runaway value for Q.  " & vbCrLf
                 ElseIf pdelta(4) / Coefficients(4) < -1 And iitr > 2 Then
-                    _displayLabel = "The magnitude of the correction to Q, " & FormatValue(CSng(Coefficients(4)), CSng(pdelta(4)), 3, -nex) & ", will change the sign of Q (=" & FormatParameter(CSng(Coefficients(4)), 0, 3, -nex) & ") on iteration" & Str(nitr) & ". "
-                    _displayLabel = _displayLabel & vbCrLf
+                    qmsg = "The magnitude of the correction to Q, " & FormatValue(CSng(Coefficients(4)), CSng(pdelta(4)), 3, -nex) & ", will change the sign of Q (=" & FormatParameter(CSng(Coefficients(4)), 0, 3, -nex) & ") on iteration" & Str(nitr) & ". "
+                    qmsg = qmsg & vbCrLf
                     dvrgtest = True
                 End If
             ElseIf adjflag(4) = 1 And nadj = 1 Then
@@ -614,17 +614,17 @@ Partial Public Class Form1
                 ElseIf IFC(4) = 1 Then
                     'Iterations unstable
                     If Not ptest Then
-                        _displayLabel = "The iterative procedure began to diverge on iteration " & Str(iitr) & "." & vbCrLf & _
-                                 "Assume Xo, Do, and Q could not be determined simultaneously.  " & vbCrLf & _displayLabel
+                        qmsg = "The iterative procedure began to diverge on iteration " & Str(iitr) & "." & vbCrLf & _
+                                 "Assume Xo, Do, and Q could not be determined simultaneously.  " & vbCrLf & qmsg
                     End If
-                    If adjflag(4) = 1 Then _displayLabel = _displayLabel & varnames
-                    If sddvrg Then _displayLabel = _displayLabel & sddvrgval
+                    If adjflag(4) = 1 Then qmsg = qmsg & varnames
+                    If sddvrg Then qmsg = qmsg & sddvrgval
                     If Dodivrg Then
-                        _displayLabel = _displayLabel & domsg
+                        qmsg = qmsg & domsg
                         domsg = ""
                     End If
                     If Xodivrg Then
-                        If Trim(xomsg) <> Trim(varnames) Then _displayLabel = _displayLabel & xomsg
+                        If Trim(xomsg) <> Trim(varnames) Then qmsg = qmsg & xomsg
                         xomsg = ""
                     End If
 
@@ -637,18 +637,18 @@ Partial Public Class Form1
                         Qest = CSng(Val(FormatParameter(Qest, 0, 1, npexp(4))))
                         Coefficients(4) = Qest
                         IFCHK(4) = 1
-                        _displayLabel = _displayLabel & "As a consequence, the magnitude of Q has been held fixed at " & FormatParameter(Qest, 0, 3, npexp(4)) & ", it's value from the previous iteration. The confidence limits of Do are most likely underestimated."
+                        qmsg = qmsg & "As a consequence, the magnitude of Q has been held fixed at " & FormatParameter(Qest, 0, 3, npexp(4)) & ", it's value from the previous iteration. The confidence limits of Do are most likely underestimated."
                     Else
                         If Abs(Coefficients(4)) > 0 And Abs(pdelta(4) / Coefficients(4)) > 2 Then
                             ' On the restart path Q is set to 0 and maxitr to 0, and the call
-                            ' ends here, skipping the report. _showGrid stays True, so the
+                            ' ends here, skipping the report. restarted stays True, so the
                             ' next call skips logresults(2) at its start.
                             If maxitr > 1 Then
-                                _displayLabel = _displayLabel & vbCrLf & "The iterative procedure was RESTARTED with Q held fixed at 0 but the remaining parameters at their current value."
+                                qmsg = qmsg & vbCrLf & "The iterative procedure was RESTARTED with Q held fixed at 0 but the remaining parameters at their current value."
                                 rptest = False
                                 nitr += 1
                                 nstart += 1
-                                _showGrid = True
+                                restarted = True
                                 If unstable Then
                                     If special Then Exit Sub
                                     MsgBox("Least Squares Fit is unstable while attempting to evaluate Q")
@@ -659,7 +659,7 @@ Partial Public Class Form1
                                 maxitr = 0
                                 If MenuToolsLog.Checked Then
                                     If Len(Trim(sddvrgval)) > 0 Then LFW.WriteLine(sddvrgval)
-                                    If Len(Trim(_displayLabel)) > 0 Then LFW.WriteLine(_displayLabel)
+                                    If Len(Trim(qmsg)) > 0 Then LFW.WriteLine(qmsg)
                                     If Len(Trim(errmsg1)) > 0 Then LFW.WriteLine(errmsg1)
                                     If Len(Trim(error6)) > 0 Then LFW.WriteLine(error6)
                                     If Len(Trim(xomsg)) > 0 Then LFW.WriteLine(xomsg)
@@ -667,12 +667,12 @@ Partial Public Class Form1
                                 End If
                                 Exit Sub
                             Else
-                                _displayLabel = _displayLabel & "  Correction to Q is greater in magnitude than Q and procedure may be diverging."
+                                qmsg = qmsg & "  Correction to Q is greater in magnitude than Q and procedure may be diverging."
                             End If
                         Else
                             Coefficients(4) = 0
                             IFC(4) = 0
-                            _displayLabel = _displayLabel & "The iterative procedure was continued with Q fixed at 0. "
+                            qmsg = qmsg & "The iterative procedure was continued with Q fixed at 0. "
                         End If
                     End If
                 ElseIf IFC(2) = 1 And Xodivrg And partialif Then
@@ -724,7 +724,7 @@ Partial Public Class Form1
 
             If MenuToolsLog.Checked Then
                 If Len(Trim(sddvrgval)) > 0 Then LFW.WriteLine(sddvrgval)
-                If Len(Trim(_displayLabel)) > 0 Then LFW.WriteLine(_displayLabel)
+                If Len(Trim(qmsg)) > 0 Then LFW.WriteLine(qmsg)
                 If Len(Trim(errmsg1)) > 0 Then LFW.WriteLine(errmsg1)
                 If Len(Trim(error6)) > 0 Then LFW.WriteLine(error6)
                 If Len(Trim(xomsg)) > 0 Then LFW.WriteLine(xomsg)
@@ -737,7 +737,7 @@ Partial Public Class Form1
                     LFW.WriteLine("Interface appears to be complete")
                 End If
             End If
-            If _showGrid Then Exit While
+            If restarted Then Exit While
 
             'Change Do if it is held fixed by the program
             If IFCHK(3) = 1 And IFC(3) = 0 Then
@@ -801,13 +801,13 @@ Partial Public Class Form1
             npfsav = nparfit
         End While
 
-        If _showGrid Then start()
+        If restarted Then start()
 
         ' Any exit other than both tests passing, including running out of iterations, leaves
         ' the fit marked incomplete.
         incomplete = Not (cc And wtest)
 
-        If nrepeat = 0 Then _formatString = ""
+        If nrepeat = 0 Then slopemsg = ""
         error5 = ""
         ' This is skipped for a single step (maxitr = 1) and after a restart was requested
         ' (maxitr = 0).
@@ -854,7 +854,7 @@ Partial Public Class Form1
                         End If
                         If Abs(Coefficients(il)) < pcrit Or nre < 2 Then
                             'Could be zero
-                            _formatString = _formatString & "The value of " & Trim(parname(il)) & ", " & FormatParameter(CSng(Coefficients(il)), tval * U(il), 0, npexp(il)) & " ± " & clval & ", was initially varied and found not to be significantly different from 0." & vbCrLf & _
+                            slopemsg = slopemsg & "The value of " & Trim(parname(il)) & ", " & FormatParameter(CSng(Coefficients(il)), tval * U(il), 0, npexp(il)) & " ± " & clval & ", was initially varied and found not to be significantly different from 0." & vbCrLf & _
                                 "Consequently, " & Trim(parname(il)) & " was set = 0 and the iterations restarted.  To avoid this and to force inclusion of " & Trim(parname(il)) & " in the fit," & vbCrLf & _
                                 "check the box for " & Trim(parname(il)) & " and repeatedly click the [FIT (Step)] button until convergence is reached." & vbCrLf
                             Coefficients(il) = 0
@@ -870,12 +870,12 @@ Partial Public Class Form1
         End If
 
         ' With maxitr = 0 the report below is skipped whether or not logging is on. The log
-        ' stays open for the restart, and _showGrid, as on the Q restart path, keeps the next
+        ' stays open for the restart, and restarted, as on the Q restart path, keeps the next
         ' call from opening it again.
         If maxitr = 0 Then
             If MenuToolsLog.Checked Then
                 LFW.WriteLine("Restarting the fit holding A', B' or Q = 0")
-                _showGrid = True
+                restarted = True
                 Exit Sub
             End If
         Else
@@ -885,7 +885,7 @@ Partial Public Class Form1
             xstattrp = XTransitionMax
             statwdth = xstattrp - xstattrm
 
-            _formatString = _formatString & error5
+            slopemsg = slopemsg & error5
 
             ' With special set, the report is built only for the last set.
             If Not special Or special And isetno = nsets Then
@@ -924,7 +924,7 @@ Partial Public Class Form1
                     End If
                 ElseIf cc And wtest Then
                     TrendTextBox.Text = TrendTextBox.Text & "The iterative procedure converged after" & Str(nitr) & " iteration(s)"
-                    If nparfit < _rowCount Then
+                    If nparfit < nparfit0 Then
                         TrendTextBox.Text = TrendTextBox.Text & " but only after problems with evaluating all the parameters"
                         TrendTextBox.Text = TrendTextBox.Text & "." & vbCrLf
                     End If
@@ -980,8 +980,8 @@ Partial Public Class Form1
                     TrendTextBox.Text = TrendTextBox.Text & "The ratio of the upper limit of the standard deviation from the chi squared distribution to the value of A-B, " & Format(fval, "0.0%") & ", may make the determination of Xo, Do, and Q problematic and possibly result in false, local minima." & vbCrLf
                 End If
 
-                If ParListView.Items(4).Checked And Len(Trim(_displayLabel)) > 0 Then
-                    TrendTextBox.Text = TrendTextBox.Text & _displayLabel & vbCrLf & _
+                If ParListView.Items(4).Checked And Len(Trim(qmsg)) > 0 Then
+                    TrendTextBox.Text = TrendTextBox.Text & qmsg & vbCrLf & _
                         "The value of Q, determined from the data by varying only Q and holding the remaining parameters fixed at their final, converged values = " & FormatParameter(Qest, sQest * tval, 0, 0) & " ± " & clval & vbCrLf & vbCrLf
                 End If
                 If IFC(2) = 1 Then xomsg = ""
@@ -994,7 +994,7 @@ Partial Public Class Form1
                 If IFC(2) = 0 And ParListView.Items(2).Checked Or IFC(3) = 0 And IFCHK(3) = 1 Then
                     TrendTextBox.Text = TrendTextBox.Text & xomsg & vbCrLf
                 End If
-                If Len(Trim(_formatString)) > 0 Then TrendTextBox.Text = TrendTextBox.Text & _formatString & vbCrLf
+                If Len(Trim(slopemsg)) > 0 Then TrendTextBox.Text = TrendTextBox.Text & slopemsg & vbCrLf
                 ' The minimum is reported only when it was more than 0.01% below the final s
                 ' and came before the last two iterations.
                 If sdio < StandardDeviation And maxitr > 1 AndAlso (Abs(StandardDeviation - sdio) / StandardDeviation > 0.0001 And ibst < iitr - 1) Then
@@ -1053,12 +1053,12 @@ Partial Public Class Form1
                     TrendTextBox.Text = TrendTextBox.Text & "Based on the statistics of the fit, the upper limit for Do was " & FormatParameter(D0max, 0, 3, 0) & vbCrLf & vbCrLf
                 End If
                 parreport(2)
-                StdDevBox.Text = "Residual Standard Deviation, s = " & FormatParameter(StandardDeviation, 0, 4, PrecisionDigits)
+                StdDevBox.Text = "Residual Standard Deviation, s = " & FormatParameter(StandardDeviation, 0, 4, ney)
                 StdDevBox.Visible = True
                 'Recalculate Chi squared boundaries
                 CHISQ(ndf, CSng(0.5# + Val(CIVal.Text) / 2.0#), btest0, b0)
-                ScatCL2 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / b0)), 0, 4, PrecisionDigits)
-                ScatCL1 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / btest0)), 0, 4, PrecisionDigits)
+                ScatCL2 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / b0)), 0, 4, ney)
+                ScatCL1 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / btest0)), 0, 4, ney)
                 ChiSqBox.Text = ScatCL2 & " < σ < " & ScatCL1
                 ChiSqBox.Visible = True
                 If noutl = 0 Then
@@ -1114,7 +1114,7 @@ Partial Public Class Form1
             Next
 
             TrendTextBox.Text = TrendTextBox.Text & vbCrLf
-            ' nex and PrecisionDigits are exponents in steps of 3, so nex = 2 appends "E+06".
+            ' nex and ney are exponents in steps of 3, so nex = 2 appends "E+06".
             TrendTextBox.Text = TrendTextBox.Text & "Minimum precision of X = " & Format(10 ^ (-nprec(0)), "0.###############")
             If nex > 0 Then
                 TrendTextBox.Text = TrendTextBox.Text & "E+0" & Trim(Str(3 * nex))
@@ -1122,16 +1122,16 @@ Partial Public Class Form1
                 TrendTextBox.Text = TrendTextBox.Text & "E-0" & Trim(Str(-3 * nex))
             End If
             TrendTextBox.Text = TrendTextBox.Text & " and of Y = " & Format(10 ^ (-nprec(1)), "0.###############")
-            If PrecisionDigits > 0 Then
-                TrendTextBox.Text = TrendTextBox.Text & "E+0" & Trim(Str(3 * PrecisionDigits))
-            ElseIf PrecisionDigits < 0 Then
-                TrendTextBox.Text = TrendTextBox.Text & "E-0" & Trim(Str(-3 * PrecisionDigits))
+            If ney > 0 Then
+                TrendTextBox.Text = TrendTextBox.Text & "E+0" & Trim(Str(3 * ney))
+            ElseIf ney < 0 Then
+                TrendTextBox.Text = TrendTextBox.Text & "E-0" & Trim(Str(-3 * ney))
             End If
             TrendTextBox.Text = TrendTextBox.Text & vbCrLf
 
             ' This is the ratio of s to the Y resolution: s = 0.05, nprec(1) = 2 and
-            ' PrecisionDigits = 0 give 0.05/0.01 = 5.
-            PVal2 = CSng(StandardDeviation / 10 ^ (-nprec(1) + 3 * PrecisionDigits))
+            ' ney = 0 give 0.05/0.01 = 5.
+            PVal2 = CSng(StandardDeviation / 10 ^ (-nprec(1) + 3 * ney))
             TrendTextBox.Text = TrendTextBox.Text & "(Standard Deviation)/(Minimum precision of Y) = "
             If PVal2 < 99 And PVal2 > 0.01 Then
                 TrendTextBox.Text = TrendTextBox.Text & Format(PVal2, "#0.00")

@@ -63,7 +63,7 @@ Partial Public Class Form1
         IdGroupBoxes(0) = XGroupBox
         IdGroupBoxes(1) = YGroupBox
         IdGroupBoxes(2) = WGroupBox
-        ipcount = 0
+        lfstatus = 0
         Location = New Point(50, 50)
         iscx = Screen.PrimaryScreen.Bounds.Width
         iscy = Screen.PrimaryScreen.Bounds.Height
@@ -176,19 +176,19 @@ Partial Public Class Form1
         LDFpath = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData
         lflist = LDFpath + "\" + "LDfiles.txt"
         nowrite = False
-        ' This checks whether lflist can be written. ipcount becomes 1 if the file exists and
+        ' This checks whether lflist can be written. lfstatus becomes 1 if the file exists and
         ' opens for writing, and 2 if it had to be created (FileMode.Create leaves it empty).
         ' nowrite is set only when both attempts fail.
         Try
             myfile1 = New FileStream(lflist, FileMode.Open, FileAccess.Write)
             MenuToolsLog.Enabled = True
             myfile1.Close()
-            ipcount = 1
+            lfstatus = 1
         Catch
             Try
                 myfile1 = New FileStream(lflist, FileMode.Create, FileAccess.Write)
                 myfile1.Close()
-                ipcount = 2
+                lfstatus = 2
             Catch e As System.Exception
                 MsgBox("Either the LDfiles.txt is open in another application" + vbCrLf +
                     "or the program cannot write to this disk." + vbCrLf +
@@ -244,7 +244,7 @@ Partial Public Class Form1
             If (dontpaint) Then
                 dontpaint = False
 
-                If Not (Graphics.IsClipEmpty) Then Exit Sub
+                If Not (grph.IsClipEmpty) Then Exit Sub
             End If
             If lgrph Then
                 fmtwndw()

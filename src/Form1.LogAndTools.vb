@@ -45,13 +45,13 @@ Partial Public Class Form1
                         MsgBox(ex.Message)
                     End Try
                 End If
-                If Len(Trim(_statusText)) = 0 Then Exit Select 'Make sure a log has been started
+                If Len(Trim(logname)) = 0 Then Exit Select 'Make sure a log has been started
                 Try
                     logtext.Close()
                     Try
                         ' The file is reopened for reading only to get its length; if that fails,
                         ' nothing more is done.
-                        logtext = New FileStream(_statusText, FileMode.Open, FileAccess.Read)
+                        logtext = New FileStream(logname, FileMode.Open, FileAccess.Read)
                     Catch ex As Exception
                         Exit Select
                     End Try
@@ -63,7 +63,7 @@ Partial Public Class Form1
                         LFW.Close()
                         LFW.Dispose()
                         logtext.Dispose()
-                        My.Computer.FileSystem.DeleteFile(_statusText)
+                        My.Computer.FileSystem.DeleteFile(logname)
                     Else
                         MenuToolsLog.Checked = False
                         strdum = "The log of the analyses performed by TALDEMEX on "
@@ -72,7 +72,7 @@ Partial Public Class Form1
                         Else
                             strdum = strdum & "data file: " & vbCrLf & dfname & vbCrLf
                         End If
-                        strdum = strdum & "can be found in" & vbCrLf & vbCrLf & _statusText
+                        strdum = strdum & "can be found in" & vbCrLf & vbCrLf & logname
                         ' Quit sets the text to "Goodbye", which leaves this note out when the
                         ' program is exiting.
                         If TrendTextBox.Text <> "Goodbye" Then strdum = strdum & vbCrLf & vbCrLf & _
@@ -88,7 +88,7 @@ Partial Public Class Form1
             Case Is = (0)
                 If logctrl = 1 Then
                     MsgBox("A programming error has led to an attempt to create a new" & _
-                           "log file while " & _statusText & _
+                           "log file while " & logname & _
                                       " is still active and has not been closed.")
                     Exit Select
                 End If
@@ -100,14 +100,14 @@ Partial Public Class Form1
                 LogPath = outpath
                 ' The log name is the output path, curdf and "log"; a curdf of "TALDEMEX Data." gives
                 ' a name ending in "TALDEMEX Data.log".
-                _statusText = LogPath & curdf & "log"
+                logname = LogPath & curdf & "log"
                 Try
-                    logtext = New IO.FileStream(_statusText, IO.FileMode.Create, IO.FileAccess.Write)
+                    logtext = New IO.FileStream(logname, IO.FileMode.Create, IO.FileAccess.Write)
                 Catch ex As Exception
                     LogPath = FBpath
-                    _statusText = LogPath & curdf & "log"
+                    logname = LogPath & curdf & "log"
                     Try
-                        logtext = New IO.FileStream(_statusText, IO.FileMode.Create, IO.FileAccess.Write)
+                        logtext = New IO.FileStream(logname, IO.FileMode.Create, IO.FileAccess.Write)
                     Catch ex2 As Exception
                         MsgBox("The target LogTALDEMEX.txt file in the directory" & vbCrLf & vbCrLf & _
                                LogPath & vbCrLf & vbCrLf & "cannot be written to." & _
@@ -130,7 +130,7 @@ Partial Public Class Form1
                 logctrl = 1 'Avoids attempt to start a log file that has been started
             Case Is = (1)
                 Try
-                    logtext = New IO.FileStream(_statusText, IO.FileMode.Append, IO.FileAccess.Write)
+                    logtext = New IO.FileStream(logname, IO.FileMode.Append, IO.FileAccess.Write)
                     LFW = New StreamWriter(logtext)
                 Catch ex As Exception
                     MsgBox(ex.Message)
@@ -138,7 +138,7 @@ Partial Public Class Form1
             Case Is = (2)
                 Console.WriteLine("logresults(2) called")
                 Try
-                    logtext = New IO.FileStream(_statusText, IO.FileMode.Append, IO.FileAccess.Write)
+                    logtext = New IO.FileStream(logname, IO.FileMode.Append, IO.FileAccess.Write)
                 Catch ex As Exception
                     MsgBox(ex.Message & " in logresults(2), step 1")
                 End Try
@@ -695,9 +695,9 @@ Partial Public Class Form1
         'first, adjust the x positions of the memory data if they are outside the current
         'limits of the graph and there is an obvious overlap point
         strdisplay = "X scale of remembered data has been shifted to match"
-        ' LineWidth holds the last shift reported; the message below appears only when the shift
+        ' MemDataShift holds the last shift reported; the message below appears only when the shift
         ' changes and is nonzero.
-        dXt = LineWidth
+        dXt = MemDataShift
         ' A shift is applied only when the remembered X range lies wholly outside the current
         ' axis.
         If Xr(nxyr) < CSng(xmin) Or Xr(0) > CSng(xmax) Then
@@ -750,7 +750,7 @@ Partial Public Class Form1
         ' With idw = 5, dincr = 2 and the 5-pixel circle is centered on the point.
         dincr = (idw - 1) / 2.0R 'center display circle
 
-        Graphics.SetClip(xyarea)
+        grph.SetClip(xyarea)
         Y = (disp + dYt) 'add any Y-dislacements
         Try
             For i = 0 To nxyr
@@ -761,13 +761,13 @@ Partial Public Class Form1
                 '\\\\\with a color setting, and an opaque interior
                 cr = New System.Drawing.Rectangle(spoint(i).X - dincr, spoint(i).Y - dincr, idw, idw)
                 '\\\\\Draws a cicle with center and color set by cr and curcolor
-                Graphics.DrawEllipse(curpen, cr)
-                Graphics.FillEllipse(dpbrushr, cr)
+                grph.DrawEllipse(curpen, cr)
+                grph.FillEllipse(dpbrushr, cr)
             Next i
 
             If connecton Then
                 For i = 1 To nxyr
-                    Graphics.DrawLine(lpen, spoint(i), spoint(i - 1))
+                    grph.DrawLine(lpen, spoint(i), spoint(i - 1))
                 Next i
             End If
         Catch exc As Exception
@@ -775,14 +775,14 @@ Partial Public Class Form1
             MenuViewMemD.Checked = False
         End Try
         ' The clip set for the plot area is replaced with the full graphics area after drawing.
-        Graphics.SetClip(g_area)
+        grph.SetClip(g_area)
         curpen.Dispose() : lpen.Dispose()
 
-        If dXt <> LineWidth And Math.Abs(dXt) > 0.0F Then
+        If dXt <> MemDataShift And Math.Abs(dXt) > 0.0F Then
             strdisplay = strdisplay & vbCrLf & vbCrLf & _
             "See View Menu in Help for more details"
             MsgBox(strdisplay)
-            LineWidth = dXt
+            MemDataShift = dXt
         End If
 
     End Sub

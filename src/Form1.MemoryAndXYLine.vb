@@ -11,7 +11,7 @@ Partial Public Class Form1
     Private DefaultLabel As String
     Private FitIndexMap() As Integer
     Private HasEstimate As Boolean
-    Private LineWidth As Single
+    Private MemDataShift As Single
     Private MemShift As Single
 
     Private Sub DrawMemCalc()
@@ -41,13 +41,13 @@ Partial Public Class Form1
         x1 = Cmem(2) - offset
         'lowest index in pixels
         nfny = 1
-        ns = PlotLastIndex - 1
+        ns = PlotWidth - 1
         Aoff = ns - nfny
         ns = 0
-        ' Cof holds PlotLastIndex-1 points, one per pixel column from 1 to PlotLastIndex-1, stored
+        ' Cof holds PlotWidth-1 points, one per pixel column from 1 to PlotWidth-1, stored
         ' at i-1.
         ReDim Cof(CInt(Aoff))
-        For i = nfny To (PlotLastIndex - 1)
+        For i = nfny To (PlotWidth - 1)
             ScratchPoint.X = CInt(i + PlotOriginX)
             ' Pixel column to data X. With XScale = 50 pixels per unit and xmin = 2, column 100
             ' gives X = 4.
@@ -82,9 +82,9 @@ Partial Public Class Form1
             ' The menu is unchecked, but the curve is still drawn on this call.
             Me.MenuViewMemC.Checked = False
         End If
-        Graphics.SetClip(xyarea)
-        Graphics.DrawLines(memPen, Cof)
-        Graphics.SetClip(g_area)
+        grph.SetClip(xyarea)
+        grph.DrawLines(memPen, Cof)
+        grph.SetClip(g_area)
         memPen.Dispose()
 
         'There may be a problem with the X scaling. Alert user.
@@ -181,7 +181,7 @@ Partial Public Class Form1
                 XYLpt1.Y = CInt(PlotOriginY - ((A - Ynl) * y3s))
                 XYLpt1.X = PlotOriginX
                 XYLpt2.Y = XYLpt1.Y
-                XYLpt2.X = PlotOriginX + PlotLastIndex
+                XYLpt2.X = PlotOriginX + PlotWidth
             ElseIf Single.IsInfinity(B) Or Trim(Str(B)) = "NaN" Then
                 XYLpt1.X = CInt(PlotOriginX + ((xOrigin - CSng(xmin)) * CSng(XScale)))
                 XYLpt1.Y = PlotOriginY
@@ -197,8 +197,8 @@ Partial Public Class Form1
                 If XYLpt1.X < PlotOriginX Then
                     XYLpt1.X = PlotOriginX
                     XYLpt1.Y = CInt(PlotOriginY - ((A + (B * (CSng(xmin) - xOrigin))) - Ynl) * y3s)
-                ElseIf XYLpt1.X > PlotOriginX + PlotLastIndex Then
-                    XYLpt1.X = PlotOriginX + PlotLastIndex
+                ElseIf XYLpt1.X > PlotOriginX + PlotWidth Then
+                    XYLpt1.X = PlotOriginX + PlotWidth
                     XYLpt1.Y = CInt(PlotOriginY - ((A + (B * (CSng(xmax) - xOrigin))) - Ynl) * y3s)
                 End If
                 XYLpt2.Y = PlotOriginY - PlotHeight
@@ -207,8 +207,8 @@ Partial Public Class Form1
                 If XYLpt2.X < PlotOriginX Then
                     XYLpt2.X = PlotOriginX
                     XYLpt2.Y = CInt(PlotOriginY - ((A + (B * (CSng(xmin) - xOrigin))) - Ynl) * y3s)
-                ElseIf XYLpt2.X > PlotOriginX + PlotLastIndex Then
-                    XYLpt2.X = PlotOriginX + PlotLastIndex
+                ElseIf XYLpt2.X > PlotOriginX + PlotWidth Then
+                    XYLpt2.X = PlotOriginX + PlotWidth
                     XYLpt2.Y = CInt(PlotOriginY - ((A + (B * (CSng(xmax) - xOrigin))) - Ynl) * y3s)
                 End If
             End If
@@ -225,16 +225,16 @@ Partial Public Class Form1
         Dim spaceIsInWindow As Boolean 'used to set clip region back to normal
         ' The clip is taken to be xyarea when its top matches. It is restored afterwards, because
         ' the label is drawn with the full-window clip.
-        spaceIsInWindow = Graphics.ClipBounds.Top = xyarea.Top
+        spaceIsInWindow = grph.ClipBounds.Top = xyarea.Top
         If Not spaceIsInWindow Then
-            Graphics.SetClip(xyarea)
+            grph.SetClip(xyarea)
         End If
-        Graphics.DrawLine(Pens.DarkGray, XYLpt2, XYLpt1)
-        Graphics.SetClip(g_area)
-        Graphics.FillRectangle(Brushes.White, Titlerec)
-        Graphics.DrawString(XYL_lbl, xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+        grph.DrawLine(Pens.DarkGray, XYLpt2, XYLpt1)
+        grph.SetClip(g_area)
+        grph.FillRectangle(Brushes.White, Titlerec)
+        grph.DrawString(XYL_lbl, xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
         If spaceIsInWindow Then
-            Graphics.SetClip(xyarea)
+            grph.SetClip(xyarea)
         End If
     End Sub
 

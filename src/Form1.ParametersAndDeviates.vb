@@ -14,7 +14,7 @@ Partial Public Class Form1
         'draw the calculated baseline as a dark gray line and mark the current location in
         'the data
 
-        Dim xpb(PlotLastIndex), xpc(PlotLastIndex) As Point
+        Dim xpb(PlotWidth), xpc(PlotWidth) As Point
         Dim i, iIO, iIA As Integer
         Dim X1, Y0, YA, Y2 As Single
         Dim gdp As Pen = New Pen(System.Drawing.Color.DarkGray, 1)
@@ -28,7 +28,7 @@ Partial Public Class Form1
         ' Pixel column of the join, clamped to the plot; xmin 10, XScale 2 and a join at 15 give
         ' column 10.
         iIO = (XVAL - xmin) * XScale
-        If iIO < 0 Then iIO = 0 Else If iIO > PlotLastIndex Then iIO = PlotLastIndex
+        If iIO < 0 Then iIO = 0 Else If iIO > PlotWidth Then iIO = PlotWidth
 
         'draw from start to current point
         ReDim xpb(iIO)
@@ -44,7 +44,7 @@ Partial Public Class Form1
         Next i
 
         'draw from end to current point
-        iIA = PlotLastIndex - iIO
+        iIA = PlotWidth - iIO
         ReDim xpc(iIA)
 
         For i = 0 To iIA
@@ -58,15 +58,15 @@ Partial Public Class Form1
 
         Try
             ' Clip to the data area while drawing, then restore the whole graphics area.
-            Graphics.SetClip(xyarea)
+            grph.SetClip(xyarea)
             If Not MenuViewResiduals.Checked Then
                 ' DrawLines needs at least two points, so a one-point segment, with the join at
                 ' either edge, is skipped.
                 If iIO > 0 Then
-                    Graphics.DrawLines(gdp, xpb)
+                    grph.DrawLines(gdp, xpb)
                 End If
-                If iIO < PlotLastIndex Then
-                    Graphics.DrawLines(gdp, xpc)
+                If iIO < PlotWidth Then
+                    grph.DrawLines(gdp, xpc)
                 End If
             Else
                 ' In residual view no curve is drawn; these two ends become a full-height vertical
@@ -76,8 +76,8 @@ Partial Public Class Form1
             End If
             ' Both ends share the join's column, so this line is vertical; in normal view it spans
             ' the step between the two sides.
-            If iIO > 0 And iIO < PlotLastIndex Then Graphics.DrawLine(gdp, xpb(iIO), xpc(0))
-            Graphics.SetClip(g_area)
+            If iIO > 0 And iIO < PlotWidth Then grph.DrawLine(gdp, xpb(iIO), xpc(0))
+            grph.SetClip(g_area)
         Catch
             TrendTextBox.Text = "Calculated baseline drawing bombed on i = " & Str(i)
         End Try
@@ -383,10 +383,10 @@ Partial Public Class Form1
 		For i = 1 To iSW
 			dpt(i).X = PlotOriginX + (X3d(i) - xmin) * XScale
 			dpt(i).Y = PlotOriginY - (Y3d(i) - ymin) * YScale
-			If connecton Then Graphics.DrawLine(Pens.Black, dpt(i), dpt(i - 1))
+			If connecton Then grph.DrawLine(Pens.Black, dpt(i), dpt(i - 1))
 			darea = New Rectangle(dpt(i).X - j, dpt(i).Y - j, idw, idw)
-			Graphics.DrawEllipse(gdp, darea)
-			Graphics.FillEllipse(dpbrush, darea)
+			grph.DrawEllipse(gdp, darea)
+			grph.FillEllipse(dpbrush, darea)
 		Next i
 		
 		If MenuViewMemD.Checked Then DrawMemData()

@@ -23,7 +23,7 @@ Partial Public Class Form1
         Dim sp As Point = ScratchPoint
         ' The previous box is erased as in selcancel. calcY, under drawcalc, overwrites
         ' ScratchPoint, so it is put back.
-        Graphics.DrawRectangle(gperase, selbox)
+        grph.DrawRectangle(gperase, selbox)
         drawdata()
         If lcalc Then drawcalc()
         ScratchPoint = sp
@@ -32,7 +32,7 @@ Partial Public Class Form1
         sbx2.X = CInt(PlotOriginX + (xsbx2 - xmin) * XScale)
         ' The box keeps one pixel inside the frame of xyarea, so erasing it leaves the frame.
         selbox = Rectangle.Intersect(New Rectangle(sbx1.X, xyarea.Top, sbx2.X - sbx1.X, xyarea.Height), Rectangle.Inflate(xyarea, -1, -1))
-        Graphics.DrawRectangle(sbxp, selbox)
+        grph.DrawRectangle(sbxp, selbox)
     End Sub
 
 #End Region

@@ -45,11 +45,11 @@ Partial Public Class Form1
         Dim iseediter As Boolean
 
         tdlg1.Text = "Analysis of Stastics"
-        tdlg1.TextBox1.Text = _lastMessage
+        tdlg1.TextBox1.Text = nsetsav
         tdlg1.TextBox1.SelectAll()
         tdlg1.TextBox1.Select()
-        tdlg1.TextBox2.Text = _exportPath
-        tdlg1.TextBox3.Text = _captionText
+        tdlg1.TextBox2.Text = stdtargetsav
+        tdlg1.TextBox3.Text = xscatsav
         Dim text1 As String = "Analysis of the statistics:" & vbCrLf & vbCrLf
         text1 += "Use the current data as a baseline or construct a new baseline using the current values of the logistic function parameters and the current values of X. To this baseline add errors drawn from a random normal distribution with a standard deviation equal to the target standard deviation listed below.  This will be repeated N times with a new set of errors each time." & vbCrLf & vbCrLf
         text1 += "The results of each of the analyses can be saved and a summary of the analyses will be reported in the Analysis Notes on the screen and copied to the clipboard."
@@ -67,9 +67,9 @@ Partial Public Class Form1
             special = False
             Exit Sub
         End If
-        _lastMessage = tdlg1.TextBox1.Text
-        _exportPath = tdlg1.TextBox2.Text
-        _captionText = tdlg1.TextBox3.Text
+        nsetsav = tdlg1.TextBox1.Text
+        stdtargetsav = tdlg1.TextBox2.Text
+        xscatsav = tdlg1.TextBox3.Text
         special = True
         rptest = False
         TEMPSTD = Val(stdtargetstr)
@@ -882,12 +882,12 @@ Partial Public Class Form1
         ' gives sqrt(0.001) ≈ 0.0316.
         ' sumdifsq holds the deviates of every perturbed set, diverged or not.
         sumdifsq = Math.Sqrt(sumdifsq / (nsets * (HighIndex - LowIndex + 1)))
-        TrendTextBox.Text = TrendTextBox.Text & vbTab & "Std. Dev." & vbTab + FormatParameter(sumdifsq, 0, 7, PrecisionDigits) + vbTab + FormatParameter(SUMDO / nisuse, 0, 7, PrecisionDigits) + vbTab & vbTab + FormatParameter(SII, 0, 7, PrecisionDigits) + vbTab + FormatParameter(SAS, 0, 7, PrecisionDigits)
+        TrendTextBox.Text = TrendTextBox.Text & vbTab & "Std. Dev." & vbTab + FormatParameter(sumdifsq, 0, 7, ney) + vbTab + FormatParameter(SUMDO / nisuse, 0, 7, ney) + vbTab & vbTab + FormatParameter(SII, 0, 7, ney) + vbTab + FormatParameter(SAS, 0, 7, ney)
         For JFB = 0 To 3
             TrendTextBox.Text += vbTab + Trim(Format(Fails(JFB) / nisuse, "##.00%"))
         Next JFB
         TrendTextBox.Text += vbCrLf
-        TrendTextBox.Text = TrendTextBox.Text & vbTab & "True SDev." & vbTab + FormatParameter(sumdifsq, 0, 7, PrecisionDigits) + vbTab + FormatParameter(SUMCASQ / nisuse, 0, 7, PrecisionDigits) + vbTab & vbTab + FormatParameter(DFIST, 0, 7, PrecisionDigits) + vbTab + FormatParameter(DFAST, 0, 7, PrecisionDigits)
+        TrendTextBox.Text = TrendTextBox.Text & vbTab & "True SDev." & vbTab + FormatParameter(sumdifsq, 0, 7, ney) + vbTab + FormatParameter(SUMCASQ / nisuse, 0, 7, ney) + vbTab & vbTab + FormatParameter(DFIST, 0, 7, ney) + vbTab + FormatParameter(DFAST, 0, 7, ney)
         For JFB = 0 To 3
             TrendTextBox.Text += vbTab + Trim(Format(OUTL(JFB) / nisuse, "##.00%"))
         Next JFB
@@ -1044,7 +1044,7 @@ Partial Public Class Form1
             TrendTextBox.Text = TrendTextBox.Text + " data sets had 0,1,2,3, or >3 data in the statistically defined interface" + vbCrLf
             CHISQ(nits1, Val(CIVal.Text), CHISQLO, CHISQHI)
             pnom = CINORM(1 - 2 * (1 - Val(CIVal.Text))) * TEMPSTD * Math.Sqrt(nits1 / CHISQLO)
-            TrendTextBox.Text = TrendTextBox.Text + " where at the one-tailed " + Format(Val(CIVal.Text), "0.0%") + " confidence level:  ∆Y > " + FormatParameter(pnom, 0, 4, PrecisionDigits) + vbCrLf
+            TrendTextBox.Text = TrendTextBox.Text + " where at the one-tailed " + Format(Val(CIVal.Text), "0.0%") + " confidence level:  ∆Y > " + FormatParameter(pnom, 0, 4, ney) + vbCrLf
         End If
         TrendTextBox.Text = TrendTextBox.Text + "The maximum interface width is " + FormatParameter(statwdth, 0, 4, nex) + " and the average data spacing is " + FormatParameter(tempstdev, 0, 4, nex) + vbCrLf
         TrendTextBox.Text = TrendTextBox.Text + "The ratio is " + Str(statwdth / (tempstdev)) + vbCrLf
@@ -1061,7 +1061,7 @@ Partial Public Class Form1
         TrendTextBox.Text = TrendTextBox.Text + "At the minimum value of X, " + FormatParameter(XData(LowIndex), 0, nsfX, nex) + ", the fractional completeness ranged from " + Format(AVEND / 100, "0.0%") + " to " + Format(ATMAX / 100, "0.0%") + " complete (True = " + Format(SumCIval / 100, "0.0%") + ")" + vbCrLf
         TrendTextBox.Text = TrendTextBox.Text + "At the maximum value of X, " + FormatParameter(XData(HighIndex), 0, nsfX, nex) + ", the fractional completeness ranged from " + Format(AVENDM / 100, "0.0%") + " to " + Format(ATMAXM / 100, "0.0%") + " complete (True = " + Format(SumCIvalM / 100, "0.0%") + ")" + vbCrLf
 
-        TrendTextBox.Text = TrendTextBox.Text + "Initial error seed = " + Str(ienteriters) + " and last error value added = " + FormatParameter(FRANF(HighIndex), 0, nsfY, PrecisionDigits)
+        TrendTextBox.Text = TrendTextBox.Text + "Initial error seed = " + Str(ienteriters) + " and last error value added = " + FormatParameter(FRANF(HighIndex), 0, nsfY, ney)
         If ienter Then
             TrendTextBox.Text = TrendTextBox.Text + " (using two deviations per point, one for the shift in X)"
         End If
@@ -1080,7 +1080,7 @@ Partial Public Class Form1
             YBAR(JFI) = Math.Sqrt(YBAR(JFI) / nsets)
             FRANFSQ(JFI) = Math.Sqrt(FRANFSQ(JFI) / nsets)
             dbstat(JFI) = Math.Sqrt(dbstat(JFI) / nsets)
-            TrendTextBox.Text = TrendTextBox.Text + vbCrLf + Str(XData(JFI)) + vbTab + FormatParameter(YBAR(JFI), 0, 6, PrecisionDigits) + vbTab + FormatParameter(dbstat(JFI), 0, 6, PrecisionDigits) + vbTab + FormatParameter(FRANFSQ(JFI), 0, 6, PrecisionDigits)
+            TrendTextBox.Text = TrendTextBox.Text + vbCrLf + Str(XData(JFI)) + vbTab + FormatParameter(YBAR(JFI), 0, 6, ney) + vbTab + FormatParameter(dbstat(JFI), 0, 6, ney) + vbTab + FormatParameter(FRANFSQ(JFI), 0, 6, ney)
             ' The sums are printed at the last pre-interface point, the last interface point, and
             ' the last point for the post-interface region starting at nhi1.
             If JFI = nlo1 Then
@@ -1109,12 +1109,12 @@ Partial Public Class Form1
         Next JFI
         sumerror4 = Math.Sqrt(sumerror4)
         TrendTextBox.Text += vbCrLf
-        TrendTextBox.Text = TrendTextBox.Text + vbCrLf + "The rms deviations added was " + FormatParameter(sumdifsq, 0, 4, PrecisionDigits) + " and the rms deviations returned by the fits of the data was " + FormatParameter(sumerror4, 0, 4, PrecisionDigits) + vbCrLf
+        TrendTextBox.Text = TrendTextBox.Text + vbCrLf + "The rms deviations added was " + FormatParameter(sumdifsq, 0, 4, ney) + " and the rms deviations returned by the fits of the data was " + FormatParameter(sumerror4, 0, 4, ney) + vbCrLf
         ' The combined degrees of freedom over all sets is nsets × nfit.
         CHISQ(nsets * nfit, (1 + Val(CIVal.Text)) / 2, CHISQLO, CHISQHI)
-        TrendTextBox.Text = TrendTextBox.Text + "The true standard deviation based on the rms of the deviations added should fall in the range " + FormatParameter(sumdifsq * Math.Sqrt(nsets * nfit / CHISQHI), 0, 3, PrecisionDigits) + " < s < " + FormatParameter(sumdifsq * Math.Sqrt(nsets * nfit / CHISQLO), 0, 3, PrecisionDigits)
+        TrendTextBox.Text = TrendTextBox.Text + "The true standard deviation based on the rms of the deviations added should fall in the range " + FormatParameter(sumdifsq * Math.Sqrt(nsets * nfit / CHISQHI), 0, 3, ney) + " < s < " + FormatParameter(sumdifsq * Math.Sqrt(nsets * nfit / CHISQLO), 0, 3, ney)
         TrendTextBox.Text += vbCrLf
-        TrendTextBox.Text = TrendTextBox.Text + "The true standard deviation based on the rms of the standard deviations from fits of all data sets should fall in the range " + FormatParameter(sumerror4 * Math.Sqrt(nsets * nfit / CHISQHI), 0, 3, PrecisionDigits) + " < s < " + FormatParameter(sumerror4 * Math.Sqrt(nsets * nfit / CHISQLO), 0, 3, PrecisionDigits)
+        TrendTextBox.Text = TrendTextBox.Text + "The true standard deviation based on the rms of the standard deviations from fits of all data sets should fall in the range " + FormatParameter(sumerror4 * Math.Sqrt(nsets * nfit / CHISQHI), 0, 3, ney) + " < s < " + FormatParameter(sumerror4 * Math.Sqrt(nsets * nfit / CHISQLO), 0, 3, ney)
         Clipboard.SetDataObject(TrendTextBox.Text)
         isetno = 0
 

@@ -60,9 +60,9 @@ Partial Public Class Form1
 		' nfit now holds the last filled index, one less than the count, which is why the loops
 		' below run 0 To nfit.
 		nfit = I
-		ReDim xtrend(PlotLastIndex)
-		ReDim ytrend(PlotLastIndex)
-		For n1 = 0 To PlotLastIndex
+		ReDim xtrend(PlotWidth)
+		ReDim ytrend(PlotWidth)
+		For n1 = 0 To PlotWidth
 			xtrend(n1) = CSng(xmin + n1 / XScale)
 			ytrend(n1) = 0.0#
 		Next n1
@@ -99,7 +99,7 @@ Partial Public Class Form1
 				ys1(n1) = CSng(ys1(n1) - Corrections(0) * Sin(n2 * sig2))
 				ys1(n1) = CSng(ys1(n1) - Corrections(1) * Cos(n2 * sig2))
 			Next n1
-			For n1 = 0 To PlotLastIndex
+			For n1 = 0 To PlotWidth
 				sig2 = varrg * (xtrend(n1) - xmid)
 				ytrend(n1) = CSng(ytrend(n1) + Corrections(0) * Sin(n2 * sig2))
 				ytrend(n1) = CSng(ytrend(n1) + Corrections(1) * Cos(n2 * sig2))
@@ -149,13 +149,13 @@ Partial Public Class Form1
 		colors = System.Drawing.Color.FromArgb(0, 0, 224)
 		If Not MenuViewTrends.Checked Then Exit Sub
 		psin = New Pen(colors, 1)
-		ReDim ptrend(PlotLastIndex)
-		For n = 0 To PlotLastIndex
+		ReDim ptrend(PlotWidth)
+		For n = 0 To PlotWidth
 			ptrend(n).X = PlotOriginX + n
             ' Screen y grows downward, so the height above ymin is subtracted from the origin row.
             ptrend(n).Y = CInt(PlotOriginY - (ytrend(n) - CSng(ymin)) * CSng(YScale))
         Next n
-		Graphics.DrawLines(psin, ptrend)
+		grph.DrawLines(psin, ptrend)
 		psin.Dispose()
 	End Sub
 	Private Sub resetfit()
@@ -532,7 +532,7 @@ Partial Public Class Form1
         End If
         Dim level As Integer
         Dim tlim, slow, shi As Single
-        level = nfit + 1 - HeldParameterCount
+        level = nfit + 1 - nparkeep
         tlim = CSng(Val(CIVal.Text))
         tval = tvalcalc(level, tlim)
         TVALBox.Text = Format(tval, "0.00##")
@@ -544,8 +544,8 @@ Partial Public Class Form1
         ' sh2 receives the lower chi-square value and sl2 the upper, so slow, which divides by
         ' sl2, is the lower σ limit. 0.5 + CI/2 makes the limits two-sided.
         CHISQ(level, CSng(0.5# + Val(CIVal.Text) / 2.0#), sh2, sl2)
-        slow = CType(FormatParameter(CSng(StandardDeviation * Sqrt(level / sl2)), 0.0!, 4, PrecisionDigits), Single)
-        shi = CType(FormatParameter(CSng(StandardDeviation * Sqrt(level / sh2)), 0.0!, 4, PrecisionDigits), Single)
+        slow = CType(FormatParameter(CSng(StandardDeviation * Sqrt(level / sl2)), 0.0!, 4, ney), Single)
+        shi = CType(FormatParameter(CSng(StandardDeviation * Sqrt(level / sh2)), 0.0!, 4, ney), Single)
         ChiSqBox.Text = slow & " < σ < " & shi
         ' The outlier test depends on ConfidenceLimitFactor, so outliers are identified again
         ' after it changes.
@@ -574,7 +574,7 @@ Partial Public Class Form1
             DerivDraw(iparsel)
         Else
             StatusMessage = "from MenuViewDrawDYDC_Click"
-            ' The curve is painted straight onto Graphics, so only a full repaint removes it.
+            ' The curve is painted straight onto grph, so only a full repaint removes it.
             Me.Invalidate()
         End If
     End Sub
@@ -591,7 +591,7 @@ Partial Public Class Form1
         color = colordr
         pen = New Pen(color, 1)
         Dim stringformat As StringFormat
-        ReDim pt(PlotLastIndex)
+        ReDim pt(PlotWidth)
         I = PlotOriginY
         XVAL = CDec(xmin)
         DERIV(0)
@@ -600,7 +600,7 @@ Partial Public Class Form1
         Dim dymin, dymax, dys As Single
         dymin = dydc
         dymax = dydc
-        For ix = 1 To PlotLastIndex
+        For ix = 1 To PlotWidth
             ' Pixel column ix maps to x = xmin + ix/XScale. With xmin=0 and XScale=50, column 100
             ' is x=2.
             XVAL = CDec(xmin + ix / XScale)
@@ -611,7 +611,7 @@ Partial Public Class Form1
         Next ix
         dys = CSng(PlotHeight / (dymax - dymin))
         If dymax <= dymin Then dys = CSng(1.0#) 'To prevent a drawing error in a rare case
-        For ix = 0 To PlotLastIndex
+        For ix = 0 To PlotWidth
             ScratchPoint.X = PlotOriginX + ix
             XVAL = CDec(xmin + ix / XScale)
             Call DERIV(0)
@@ -619,7 +619,7 @@ Partial Public Class Form1
             pt(ix) = ScratchPoint
         Next ix
         Try
-            Graphics.DrawLines(pen, pt)
+            grph.DrawLines(pen, pt)
         Catch
             TrendTextBox.Text = "Calculated curve drawing bombed on ix = " & Str(ix)
         End Try
@@ -630,8 +630,8 @@ Partial Public Class Form1
             title = "dY/d" & Trim(parname(isel)) & " (rescaled to fit the graph)"
             stringformat = New StringFormat
             stringformat.Alignment = StringAlignment.Far
-            Graphics.FillRectangle(Brushes.White, Titlerec)
-            Graphics.DrawString(title, xyfont, Brushes.Black, CSng(PlotOriginX + PlotLastIndex), LbltextY, stringformat)
+            grph.FillRectangle(Brushes.White, Titlerec)
+            grph.DrawString(title, xyfont, Brushes.Black, CSng(PlotOriginX + PlotWidth), LbltextY, stringformat)
         End If
         derivon = True
     End Sub
@@ -650,7 +650,7 @@ Partial Public Class Form1
     ''' the plot height, so 0 to 2Do fills the plot.
     ''' </summary>
     Sub DrawDvalue()
-        Dim pt(PlotLastIndex) As Point
+        Dim pt(PlotWidth) As Point
         Dim dh, dstart, dd, ydy As Single
         Dim Ioldy, ix As Integer
         Dim titlefinal As String
@@ -658,7 +658,7 @@ Partial Public Class Form1
         pn = New Pen(colorb, 1)
         Ioldy = PlotOriginY
         dh = CSng(PlotHeight / 2)
-        For ix = 0 To PlotLastIndex
+        For ix = 0 To PlotWidth
             ScratchPoint.X = PlotOriginX + ix
             XVAL = CDec(xmin + ix / XScale)
             ydy = CSng(Coefficients(4) * (XVAL - Coefficients(2)))
@@ -670,12 +670,12 @@ Partial Public Class Form1
             pt(ix) = ScratchPoint
         Next ix
         Try
-            Graphics.DrawLines(pn, pt)
+            grph.DrawLines(pn, pt)
         Catch
             TrendTextBox.Text = "Calculated curve drawing bombed on ix = " & Str(ix)
         End Try
         pn.Dispose()
-        Graphics.FillRectangle(Brushes.White, Titlerec)
+        grph.FillRectangle(Brushes.White, Titlerec)
         titlefinal = "In the graph below, D ranges from "
         If MenuViewInterval.Checked Or MenuViewMSI.Checked Then
             ydy = CSng(Coefficients(4) * (XTransitionMin - Coefficients(2)))
@@ -688,10 +688,10 @@ Partial Public Class Form1
             ' Without a transition interval, the end values are read back from integer pixel rows,
             ' so they are only good to about 1/dh.
             dstart = (Ioldy - pt(0).Y) / dh
-            dd = (Ioldy - pt(PlotLastIndex).Y) / dh
+            dd = (Ioldy - pt(PlotWidth).Y) / dh
             titlefinal = titlefinal & Format(dstart, "0.000") & "Do to " & Format(dd, "0.000") & "Do"
         End If
-        Graphics.DrawString(titlefinal & " (Display scale = 0 to 2Do)", xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+        grph.DrawString(titlefinal & " (Display scale = 0 to 2Do)", xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
         drawDon = True
     End Sub
 

@@ -123,8 +123,8 @@ Partial Public Class Form1
         End If
         ' The old box is erased by redrawing it in the erase pen, and then the data is redrawn
         ' over it.
-        Graphics.DrawRectangle(gperase, selbox)
-        Graphics.FillRectangle(Brushes.White, Titlerec)
+        grph.DrawRectangle(gperase, selbox)
+        grph.FillRectangle(Brushes.White, Titlerec)
         drawdata()
         If lcalc Then drawcalc()
         ' While zoomed, the box range falls back to the whole visible range.
@@ -147,11 +147,11 @@ Partial Public Class Form1
         HighIndex = isbxhi
         xmin = CDec(xsbx1)
         xmax = CDec(xsbx2)
-        XScale = PlotLastIndex / (xmax - xmin)
+        XScale = PlotWidth / (xmax - xmin)
         ' The marker width idw comes from the pixels available per point and is always odd, at
         ' most 7. For example, 600 pixels over 50 points gives 12, √12/2 ≈ 1.73 rounds to 2, and
         ' idw = 5.
-        idw = CInt(PlotLastIndex / (HighIndex - LowIndex + 1))
+        idw = CInt(PlotWidth / (HighIndex - LowIndex + 1))
         idw = CInt(Math.Sqrt(idw) / 2)
         idw = (2 * idw) + 1
         If idw > 7 Then idw = 7
@@ -173,7 +173,7 @@ Partial Public Class Form1
         xadd = CSng((xmax - xmin) / 10)
         xmax = CSng(xmax) + xadd
         xmin = CSng(xmin) - xadd
-        XScale = PlotLastIndex / (xmax - xmin)
+        XScale = PlotWidth / (xmax - xmin)
         LowIndex = 0 : HighIndex = nval
         ' LowIndex becomes the first X above the new xmin, and HighIndex the last X not above
         ' xmax. If no X exceeds xmin, LowIndex stays 0.
@@ -187,7 +187,7 @@ Partial Public Class Form1
             HighIndex = i
         Next i
         ' idw uses the LowIndex..HighIndex range the loops above found.
-        idw = CInt(PlotLastIndex / (HighIndex - LowIndex + 1))
+        idw = CInt(PlotWidth / (HighIndex - LowIndex + 1))
         idw = CInt(Math.Sqrt(idw) / 2)
         idw = (2 * idw) + 1
         If idw > 7 Then idw = 7
@@ -217,7 +217,7 @@ Partial Public Class Form1
             xinyin(i1, i2)
             thirddif()
             isbxlo = i1 : isbxhi = i2
-            EstSTDBox.Text = "Data Scatter = " & FormatParameter(s3diff, 0, 4, PrecisionDigits)
+            EstSTDBox.Text = "Data Scatter = " & FormatParameter(s3diff, 0, 4, ney)
         End If
         setyaxis()
         selcancel()   'erase selection box & reset defaults
@@ -320,10 +320,10 @@ Partial Public Class Form1
         dsel = False
         clickpt = ScratchPoint
         ' only do something if click in graph area
-        If clickpt.X > PlotOriginX And clickpt.X < PlotOriginX + PlotLastIndex And clickpt.Y < PlotOriginY And clickpt.Y > PlotOriginY - PlotHeight Then
+        If clickpt.X > PlotOriginX And clickpt.X < PlotOriginX + PlotWidth And clickpt.Y < PlotOriginY And clickpt.Y > PlotOriginY - PlotHeight Then
 
             ' find nearest point to clickpt
-            dpmin = PlotLastIndex
+            dpmin = PlotWidth
             ' dpmin starts at the plot width, so a click farther than that from every point
             ' selects nothing.
             If icon = 0 Then
@@ -388,7 +388,7 @@ Partial Public Class Form1
         DERIV(iitr)
 
         ' point index ival to xylbl
-        Graphics.SetClip(g_area)
+        grph.SetClip(g_area)
         If dsel = True And lcalc = True Then Yval -= YCalculated
         xylbl = strxyc(CSng(XVAL), Yval, dsel)
 
@@ -413,7 +413,7 @@ Partial Public Class Form1
                 ' excluded point's is the sum of the two. Abs keeps the root real when uyc²
                 ' exceeds the first term.
                 xstd = CSng(Math.Sqrt(Math.Abs(Weights(ival) * StandardDeviation * StandardDeviation + sgn * uyc * uyc)))
-                Yscat = FormatParameter(Yval, xstd, 0, PrecisionDigits)
+                Yscat = FormatParameter(Yval, xstd, 0, ney)
                 xylbl = xylbl & " ± " & clval
                 If ifout(ival) = 0 And MenuViewOutliers.Checked Then
                     Dim z As Single
@@ -428,19 +428,19 @@ Partial Public Class Form1
                     TrendTextBox.Text = TrendTextBox.Text & ControlChars.CrLf & xylbl
                 End If
             ElseIf fitvalid Then
-                Yscat = FormatParameter(CSng(YCalculated), CSng(uyc * tval), 0, PrecisionDigits)
-                xylbl = xylbl & " Y(calc) = " & FormatParameter(CSng(YCalculated), CSng(uyc), 0, PrecisionDigits) & " ± " & clval
+                Yscat = FormatParameter(CSng(YCalculated), CSng(uyc * tval), 0, ney)
+                xylbl = xylbl & " Y(calc) = " & FormatParameter(CSng(YCalculated), CSng(uyc), 0, ney) & " ± " & clval
             End If
         End If
         Dim offst As Integer
         offst = idpt.X
-        XYLblsize = Graphics.MeasureString(xylbl, xyfont)
+        XYLblsize = grph.MeasureString(xylbl, xyfont)
         ' The label is shifted left so it ends at the right edge of the plot area.
         If offst + XYLblsize.Width > xyarea.Left + xyarea.Width Then
             offst = CInt(xyarea.Left + xyarea.Width - XYLblsize.Width)
         End If
-        Graphics.FillRectangle(Brushes.White, Titlerec)
-        Graphics.DrawString(xylbl, xyfont, Brushes.Black, offst, LbltextY)
+        grph.FillRectangle(Brushes.White, Titlerec)
+        grph.DrawString(xylbl, xyfont, Brushes.Black, offst, LbltextY)
     End Sub
 
     Private Function strxyc(ByVal Xrpt As Single, ByVal Yrpt As Single, ByVal dsel As Boolean) As String
@@ -450,7 +450,7 @@ Partial Public Class Form1
         rxs = CSng((xmax - xmin) / xyarea.Width)
         xstr = FormatParameter(Xrpt, rxs, 0, nex)
         rys = CSng((ymax - ymin) / xyarea.Height)
-        ystr = FormatParameter(Yrpt, rys, 0, PrecisionDigits)
+        ystr = FormatParameter(Yrpt, rys, 0, ney)
         If MenuViewScatter.Checked Then
             strxyc = " X = " + xstr + ", 3rd Difference = " + ystr
         ElseIf MenuViewResiduals.Checked Then
@@ -596,12 +596,12 @@ Partial Public Class Form1
         nparfit = 0
         started = True 'start has been done
         If special = False Then            ' while multipoint isn't choosen
-            EstSTDBox.Text = "Data Scatter = " & FormatParameter(s3diff, 0, 4, PrecisionDigits)
+            EstSTDBox.Text = "Data Scatter = " & FormatParameter(s3diff, 0, 4, ney)
             parreport(1) 'calls grafit and displays estimates StandardErrors(i)
             ParLVLbl.Visible = True
             EstSTDBox.Visible = True
             MenuViewOutliers.Enabled = True
-            StdDevBox.Text = "Residual Standard Deviation = " & FormatParameter(StandardDeviation, 0, 4, PrecisionDigits)
+            StdDevBox.Text = "Residual Standard Deviation = " & FormatParameter(StandardDeviation, 0, 4, ney)
             StdDevBox.Width = EstSTDBox.Width
             StdDevBox.Visible = True
             ChiSqBox.Visible = False

@@ -1,3 +1,6 @@
+Option Strict Off
+Option Explicit On
+Imports VB = Microsoft.VisualBasic
 Imports System.IO
 Imports System.Math
 
@@ -171,7 +174,7 @@ Partial Public Class Form1
     Private outpath As String
     Private FBpath As String
     Private LogPath As String
-    Private _statusText As String ' log file path
+    Private logname As String ' log file path
     'main menu Open controls
     Private ofmc(4) As MenuItem
     'identity layout variables
@@ -193,10 +196,10 @@ Partial Public Class Form1
     Private iformhl As Integer
     Private idcount As Integer
     Private StatusMessage As String
-    Private _displayLabel As String
-    Private _formatString As String
+    Private qmsg As String
+    Private slopemsg As String
     'graphic variables
-    Private Graphics, grphg, grphb As System.Drawing.Graphics
+    Private grph, grphg, grphb As System.Drawing.Graphics
     Private grphc As System.Drawing.Color
     Private mycanvas As Bitmap
     Private gtype As Integer
@@ -238,7 +241,7 @@ Partial Public Class Form1
     Private xmax As Decimal
     Private ymin As Decimal
     Private ymax As Decimal
-    Private PlotOriginX, PlotLastIndex As Integer
+    Private PlotOriginX, PlotWidth As Integer
     Private PlotOriginY, PlotHeight As Integer
     ''' <summary>
     ''' These scales are Decimal, so arithmetic with Double values needs explicit conversion under
@@ -247,7 +250,7 @@ Partial Public Class Form1
     Private XScale As Decimal
     Private YScale As Decimal
     Private nex As Integer
-    Private PrecisionDigits As Integer
+    Private ney As Integer
     Private newt As Integer
     Private nsfX As Integer
     Private nsfY As Integer
@@ -325,7 +328,7 @@ Partial Public Class Form1
     Public noutl As Integer     ' number of points deleted as outliers
     Public npar As Integer      ' total number of parameters in equation
     Public nparfit As Integer   ' actual number of parameters in fit
-    Public HeldParameterCount As Integer ' nparfit stored for smoothing interval modes
+    Public nparkeep As Integer ' nparfit stored for smoothing interval modes
     ''' <summary>
     ''' StandardErrors and U are Single, about 7 significant digits, while Coefficients are Double,
     ''' so values stored here lose precision.
@@ -394,7 +397,7 @@ Partial Public Class Form1
     Public Shared errorrestart As Boolean
     Public Shared keepifc As Boolean      ' should the IFC list be kept?
     Public Shared crestart As Boolean
-    Private _lastMessage, _exportPath, _captionText As String ' TEST dialog entries
+    Private nsetsav, stdtargetsav, xscatsav As String ' TEST dialog entries
     Public DXTRI As Single
     Public UDXTRI As Single
     Public ETA As Single
@@ -439,7 +442,7 @@ Partial Public Class Form1
     Private XYLblsize, AxLblsize As System.Drawing.SizeF  'size of xy line and x axis labels
     Private formx As String ' x input format description
     Private formy As String ' y input format description
-    Private ipcount As Integer ' parameter change counter
+    Private lfstatus As Integer ' result of the lflist write check at load: 1 opened, 2 created
     Private special As Boolean
     Private isetno As Integer
     Private nsets As Integer
@@ -469,7 +472,7 @@ Partial Public Class Form1
     Private nowrite As Boolean
     Private nprec(4) As Integer
     Private unstable As Boolean
-    Private _showGrid As Boolean
+    Private restarted As Boolean
     Private estype(4) As String
     Private istrlo As Integer
     Private istrhi As Integer

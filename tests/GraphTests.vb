@@ -69,7 +69,7 @@ Public Class GraphTests
             Application.DoEvents()
             Assert.Equal(gaw + 100, UI.GetField(f, "gaw"))
             Assert.Equal(zoomed, UI.GetField(f, "xmin"))
-            Assert.Equal(CDec(UI.GetField(f, "PlotLastIndex")) / (UI.GetField(f, "xmax") - zoomed), UI.GetField(f, "XScale"))
+            Assert.Equal(CDec(UI.GetField(f, "PlotWidth")) / (UI.GetField(f, "xmax") - zoomed), UI.GetField(f, "XScale"))
             f.MenuViewRefresh.PerformClick()
             Application.DoEvents()
             Assert.Equal(xmin, UI.GetField(f, "xmin"))
