@@ -497,7 +497,7 @@ Partial Public Class Form1
     Private Sub setyaxis()
 
         Dim i As Integer
-        Dim ydp, z, cwdth, ymnX, dpY As Single
+        Dim ydp, z, ybase, ymnX, dpY As Single
 
         If Me.MenuViewResiduals.Checked = True Then
             XVAL = XData(LowIndex)
@@ -557,30 +557,30 @@ Partial Public Class Form1
             ymax = Max(ymax, z1)
             If Me.MenuViewBaseline.Checked = True Then
                 'next will be the left end of the base line at x=xmin
-                cwdth = Coefficients(0) + (Coefficients(5) + Coefficients(7) * (xmin - Coefficients(2))) * (xmin - Coefficients(2))
-                If cwdth > ymax Then
-                    ymax = cwdth
-                ElseIf cwdth < ymin Then
-                    ymin = cwdth
+                ybase = Coefficients(0) + (Coefficients(5) + Coefficients(7) * (xmin - Coefficients(2))) * (xmin - Coefficients(2))
+                If ybase > ymax Then
+                    ymax = ybase
+                ElseIf ybase < ymin Then
+                    ymin = ybase
                 End If
-                cwdth = Coefficients(0)
-                If cwdth > ymax Then
-                    ymax = cwdth
-                ElseIf cwdth < ymin Then
-                    ymin = cwdth
+                ybase = Coefficients(0)
+                If ybase > ymax Then
+                    ymax = ybase
+                ElseIf ybase < ymin Then
+                    ymin = ybase
                 End If
                 'next will be the right end of the base line at x=xmax
-                cwdth = Coefficients(1) + (Coefficients(6) + Coefficients(8) * (xmax - Coefficients(2))) * (xmax - Coefficients(2))
-                If cwdth > ymax Then
-                    ymax = cwdth
-                ElseIf cwdth < ymin Then
-                    ymin = cwdth
+                ybase = Coefficients(1) + (Coefficients(6) + Coefficients(8) * (xmax - Coefficients(2))) * (xmax - Coefficients(2))
+                If ybase > ymax Then
+                    ymax = ybase
+                ElseIf ybase < ymin Then
+                    ymin = ybase
                 End If
-                cwdth = Coefficients(1)
-                If cwdth > ymax Then
-                    ymax = cwdth
-                ElseIf cwdth < ymin Then
-                    ymin = cwdth
+                ybase = Coefficients(1)
+                If ybase > ymax Then
+                    ymax = ybase
+                ElseIf ybase < ymin Then
+                    ymin = ybase
                 End If
             End If
         End If
@@ -617,18 +617,18 @@ Partial Public Class Form1
 
     Private Sub Drawdp(ByVal dpsel As Point, ByVal itype As Integer, ByVal io As Integer, ByVal ieb As Integer)
 
-        Dim Elpsrct As Rectangle : Dim held As Integer
+        Dim Elpsrct As Rectangle : Dim hw As Integer
         Dim gy As New Pen(colorr, 2)
 
         ' The error bar is drawn before the symbol so the symbol stays on top of it.
         If fitvalid = True And MenuViewErrorBars.Checked = True Then
             grph.DrawLine(Pens.DarkGray, dpsel.X, dpsel.Y + ieb, dpsel.X, dpsel.Y - ieb)
         End If
-        ' idw is odd, so held puts the symbol's centre on the data point.
-        held = (idw - 1) / 2
+        ' idw is odd, so hw puts the symbol's centre on the data point.
+        hw = (idw - 1) / 2
 
         If itype = 1 Then
-            Elpsrct = New Rectangle(dpsel.X - held, dpsel.Y - held, idw, idw)
+            Elpsrct = New Rectangle(dpsel.X - hw, dpsel.Y - hw, idw, idw)
             Try
                 grph.DrawEllipse(gdp, Elpsrct)
                 grph.FillEllipse(dpbrush, Elpsrct)
@@ -644,14 +644,14 @@ Partial Public Class Form1
                 Elpsrct = New Rectangle(dpsel.X, dpsel.Y, 1, 1)
                 grph.DrawEllipse(gpn, Elpsrct)
             Else
-                Elpsrct = New Rectangle(dpsel.X - held, dpsel.Y - held, idw, idw)
+                Elpsrct = New Rectangle(dpsel.X - hw, dpsel.Y - hw, idw, idw)
                 grph.DrawEllipse(gdpi, Elpsrct)
             End If
         End If
 
         ' io = 0 marks an outlier, circled 4 pixels outside the symbol.
         If MenuViewOutliers.Checked = True AndAlso io = 0 Then
-            Elpsrct = New Rectangle(dpsel.X - held - 4, dpsel.Y - held - 4, idw + 8, idw + 8)
+            Elpsrct = New Rectangle(dpsel.X - hw - 4, dpsel.Y - hw - 4, idw + 8, idw + 8)
             grph.DrawEllipse(gy, Elpsrct)
         End If
         gy.Dispose()

@@ -16,7 +16,7 @@ Partial Public Class Form1
         'icon > 0 -->  Attempt to read data file specified and perform a cancel and newwdndw on an error
         'icon = 1 Modified to source the data file to be read from a menu item
         Dim cline As String, fname As String
-        Dim semipos As Integer, cstlen As Integer
+        Dim tabpos As Integer, cstlen As Integer
         Dim OpenFileDlg As New OpenFileDialog
         Dim instrm As IO.Stream
         Dim errxcpt As Exception, strmrdr As StreamReader
@@ -74,21 +74,21 @@ Partial Public Class Form1
                 ' tab follows it, so "1<tab>2<tab>C:\d.txt" sets X = 1, Y = 2, W = 0 and that
                 ' path; an entry with no tab is taken whole as the path.
                 cline = oforder(icon - 1)
-                semipos = InStr(cline, Chr(9))
-                If semipos > 0 Then
-                    idcolX = Val(Microsoft.VisualBasic.Left(cline, semipos - 1))
+                tabpos = InStr(cline, Chr(9))
+                If tabpos > 0 Then
+                    idcolX = Val(Microsoft.VisualBasic.Left(cline, tabpos - 1))
                     cstlen = Len(cline)
-                    cline = Microsoft.VisualBasic.Right(cline, cstlen - semipos)
-                    semipos = InStr(cline, Chr(9))
-                    If semipos > 0 Then
-                        idcolY = Val(Microsoft.VisualBasic.Left(cline, semipos - 1))
+                    cline = Microsoft.VisualBasic.Right(cline, cstlen - tabpos)
+                    tabpos = InStr(cline, Chr(9))
+                    If tabpos > 0 Then
+                        idcolY = Val(Microsoft.VisualBasic.Left(cline, tabpos - 1))
                         cstlen = Len(cline)
-                        cline = Microsoft.VisualBasic.Right(cline, cstlen - semipos)
-                        semipos = InStr(cline, Chr(9))
-                        If semipos > 0 Then
-                            idcolW = Val(Microsoft.VisualBasic.Left(cline, semipos - 1))
+                        cline = Microsoft.VisualBasic.Right(cline, cstlen - tabpos)
+                        tabpos = InStr(cline, Chr(9))
+                        If tabpos > 0 Then
+                            idcolW = Val(Microsoft.VisualBasic.Left(cline, tabpos - 1))
                             cstlen = Len(cline)
-                            cline = Microsoft.VisualBasic.Right(cline, cstlen - semipos)
+                            cline = Microsoft.VisualBasic.Right(cline, cstlen - tabpos)
                         End If
                     End If
                 End If
@@ -198,7 +198,7 @@ Partial Public Class Form1
         'We then perform a save using the name provided by the user but
         '  when the user moves to a new data the variable dfname is reset and the program
         '  operates in the default directory
-        Dim popmsr As MsgBoxResult, popmst As MsgBoxStyle, datanote As String, instrm As FileStream
+        Dim popmsr As MsgBoxResult, popmst As MsgBoxStyle, datanote As String, outstrm As FileStream
         Dim SaveDataDlg As New SaveFileDialog, outpath As String, oline As String, last As Integer
         Dim strmwrtr As StreamWriter
         datanote = ""
@@ -260,9 +260,9 @@ Partial Public Class Form1
             If SaveDataDlg.ShowDialog() = DialogResult.OK Then
                 dfname = SaveDataDlg.FileName
                 outpath = datapath()
-                instrm = New FileStream(dfname, FileMode.Create, FileAccess.Write)
-                If (Not (instrm Is Nothing)) Then
-                    strmwrtr = New StreamWriter(instrm)
+                outstrm = New FileStream(dfname, FileMode.Create, FileAccess.Write)
+                If (Not (outstrm Is Nothing)) Then
+                    strmwrtr = New StreamWriter(outstrm)
                     ' One line per point from LowIndex to HighIndex: X and Y text joined by a
                     ' space, with the weight appended only when weighted.
                     For last = LowIndex To HighIndex
@@ -273,7 +273,7 @@ Partial Public Class Form1
                         strmwrtr.WriteLine(oline)
                     Next last
                     strmwrtr.Close()
-                    instrm.Close()
+                    outstrm.Close()
                     lastfiles(1)
                     MsgBox("Data saved as " + dfname)
                     Text = dfname
@@ -292,10 +292,10 @@ Partial Public Class Form1
         'PROCEDURE to extract the data columns from a line of char
         'strxyin[0:nval] char, which are then converted into series datacap and datacol.
 
-        Dim last As Integer, np As Integer, semipos As Integer, tzero As Integer
-        'last is loops counter for lines of text. semipos and tzero are used to find begining and end of each data column
+        Dim last As Integer, np As Integer, semipos As Integer, ichr As Integer
+        'last is loops counter for lines of text. semipos and ichr are used to find begining and end of each data column
         Dim i As Integer, pos As Integer, perpos As Integer
-        Dim prefchar(4) As String, prefcode As Integer, biggest As Integer, posnumber As Integer
+        Dim colhead(4) As String, prefcode As Integer, biggest As Integer, posnumber As Integer
         Dim lastvld As Integer, frstvld As Integer, fsfcols As Integer
         Dim parse(4) As String, lptr As Integer, lenparse As Integer, lparse As Integer
         ' We will treat an imbedded letter "E" as a number start Else the program will not recognize standard
@@ -307,11 +307,11 @@ Partial Public Class Form1
             Coefficients(i) = 0
         Next i
         UnparsedLV.Clear() 'New data added so reload UnparsedLV
-        prefchar(0) = "Item 1"
-        prefchar(1) = "Item 2"
-        prefchar(2) = "Item 3"
-        prefchar(3) = "Item 4"
-        prefchar(4) = "Item 5"
+        colhead(0) = "Item 1"
+        colhead(1) = "Item 2"
+        colhead(2) = "Item 3"
+        colhead(3) = "Item 4"
+        colhead(4) = "Item 5"
         biggest = 0
         For last = 0 To nval 'Loop lines of input data
             strtext = strxyin(last)
@@ -335,17 +335,17 @@ Partial Public Class Form1
             End If
             biggest = Max(posnumber, biggest)
         Next last
-        ' prefchar has five headers, so at most five display columns are built.
+        ' colhead has five headers, so at most five display columns are built.
         If biggest > 4 Then
             biggest = 4
         End If
         UnparsedLV.Width = 0
         ' posnumber isn't reset per line, so it stays 0 only when no line contains a tab.
         If posnumber = 0 Then
-            prefchar(0) = "Input Text" 'No more than one column of data
+            colhead(0) = "Input Text" 'No more than one column of data
         End If
         For i = 0 To biggest
-            UnparsedLV.Columns.Add(prefchar(i), 10, HorizontalAlignment.Center)
+            UnparsedLV.Columns.Add(colhead(i), 10, HorizontalAlignment.Center)
             UnparsedLV.Columns(i).Width = -2  'Big enough for the column header
             UnparsedLV.Width = UnparsedLV.Width + UnparsedLV.Columns(i).Width
         Next i
@@ -376,14 +376,14 @@ Partial Public Class Form1
             np = 0
             If (lparse > 0) Then
                 For lptr = 1 To lparse
-                    tzero = Microsoft.VisualBasic.Asc(Microsoft.VisualBasic.Mid(strxyin(last), lptr, 1))
+                    ichr = Microsoft.VisualBasic.Asc(Microsoft.VisualBasic.Mid(strxyin(last), lptr, 1))
                     ' A single character of code 65 or above, or a control character, rejects the
                     ' whole line. Uppercase E (exponent) and tab are the exceptions; lowercase e
                     ' still rejects. A kept line must also hold at least one digit.
-                    If (((tzero >= 65) Or (tzero < 32)) And (tzero <> 69) And (tzero <> 9)) Then
+                    If (((ichr >= 65) Or (ichr < 32)) And (ichr <> 69) And (ichr <> 9)) Then
                         np = 0
                         Exit For
-                    ElseIf ((tzero >= 48) And (tzero <= 57)) Then
+                    ElseIf ((ichr >= 48) And (ichr <= 57)) Then
                         np += 1
                     End If
                 Next lptr
@@ -439,8 +439,8 @@ Partial Public Class Form1
                         ' removed along with it, so "1.5E-02 3" yields "1.5E-02" and then "3".
                         Do While (lptr < lenparse)
                             lptr += 1
-                            tzero = Microsoft.VisualBasic.Asc(Microsoft.VisualBasic.Mid(strtext, lptr, 1))
-                            If (((tzero < 48) Or (tzero > 57)) And (tzero <> 69) And (tzero <> 46) And (tzero <> 45) And (tzero <> 43)) Then
+                            ichr = Microsoft.VisualBasic.Asc(Microsoft.VisualBasic.Mid(strtext, lptr, 1))
+                            If (((ichr < 48) Or (ichr > 57)) And (ichr <> 69) And (ichr <> 46) And (ichr <> 45) And (ichr <> 43)) Then
                                 If lptr <> 1 Then
                                     Exit Do
                                 End If
@@ -472,15 +472,15 @@ Partial Public Class Form1
                         frstvld = 0
                         lastvld = 0 : perpos = 0
                         For lptr = 1 To lenparse
-                            tzero = Microsoft.VisualBasic.Asc(Microsoft.VisualBasic.Mid(parse(i), lptr, 1))
-                            If tzero > prefcode And tzero < 58 Then
+                            ichr = Microsoft.VisualBasic.Asc(Microsoft.VisualBasic.Mid(parse(i), lptr, 1))
+                            If ichr > prefcode And ichr < 58 Then
                                 If frstvld = 0 Then frstvld = lptr : prefcode = 47
                                 lastvld = lptr
-                            ElseIf tzero = 46 Then
+                            ElseIf ichr = 46 Then
                                 perpos = 1 : pos = lptr
                                 HasDecimalPoint(i) = True
                             End If
-                            If tzero = 32 Or tzero = 69 Then Exit For
+                            If ichr = 32 Or ichr = 69 Then Exit For
                         Next lptr
                         'Handle a column of data in the file with entries of up to seven digits but only up
                         ' to two prior to the decimal point.
@@ -566,9 +566,9 @@ gofigr:
         Next
         If posnumber = 0 Then
             If ncol > 1 Then
-                prefchar(0) = "Items 1 through" & Str(ncol - 1)
+                colhead(0) = "Items 1 through" & Str(ncol - 1)
             End If
-            prefchar(0) = "Input Text" 'No more than one column of data
+            colhead(0) = "Input Text" 'No more than one column of data
         End If
         ' Y and W boxes appear only for three or more columns. Each box overlaps the one above by
         ' 5 pixels, and TextBox1 sits 5 pixels below the lowest box shown.

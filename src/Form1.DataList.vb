@@ -743,7 +743,7 @@ Partial Public Class Form1
 
     Private Sub HighlightPoint(ByVal listval As Integer)
         Dim f As System.Drawing.Rectangle
-        Dim grnpen As New Pen(colorr, gdp.Width)
+        Dim redpen As New Pen(colorr, gdp.Width)
         Dim drkpn As New Pen(colordg, 1.0F)
         Dim p As Integer
 
@@ -762,7 +762,7 @@ Partial Public Class Form1
             ' Indices below LowIndex use the last click point instead of a plotted point.
             If listval >= LowIndex Then
                 f = New Rectangle(dpt(listval).X - p, dpt(listval).Y - p, idw, idw)
-                grph.DrawEllipse(grnpen, f) : idpt = dpt(listval)
+                grph.DrawEllipse(redpen, f) : idpt = dpt(listval)
             Else
                 idpt = clickpt
             End If
@@ -776,7 +776,7 @@ Partial Public Class Form1
         If UnparsedLV.Visible Then
             UnparsedLV.Items(listval).Selected = True : UnparsedLV.Select()
         End If
-        grnpen.Dispose() : drkpn.Dispose()
+        redpen.Dispose() : drkpn.Dispose()
     End Sub
 
     Private Sub idpt_erase()

@@ -21,38 +21,38 @@ Partial Public Class Form1
         ' indestype records the path that produced the estimates: 0 here, 1 for the maximum-slope
         ' Xo, and 4 in estim2.
         indestype = 0
-        Dim im, slope, intcpt, Xc As Single
-        Dim irmax, irmin As Integer
+        Dim im, slope, intcpt, wslope As Single
+        Dim iymin, iymax As Integer
         Dim k, imp, Di, ic, npts, ilastin, ni, indexPts3c, imslope As Integer
         Dim ptc As Single
         Dim im1, im2, tol As Single
-        Dim asyflag As String
-        Dim bc, eav As Single
+        Dim estrpt As String
+        Dim bc, maxslope As Single
         Dim asymsign As Boolean
-        Dim ymaximum As Single
+        Dim yspan As Single
 
 
-        irmax = 0
-        irmin = 0
-        asyflag = ""
+        iymin = 0
+        iymax = 0
+        estrpt = ""
         'determine Xo from maximum slope of the init/trans line
         'and initial values of C1, C2, C3, C4
 
         'find max and min Y = + S2 line for all data 
         For k = 1 To nxyin
-            ' Ties keep the earlier index. irmax ends at the smallest Y and irmin at the largest.
-            If YInput(irmax) > YInput(k) Then irmax = k
-            If YInput(irmin) < YInput(k) Then irmin = k
+            ' Ties keep the earlier index.
+            If YInput(iymin) > YInput(k) Then iymin = k
+            If YInput(iymax) < YInput(k) Then iymax = k
         Next k
-        If XInput(irmax) < XInput(irmin) Then
+        If XInput(iymin) < XInput(iymax) Then
             Di = 1
         Else
             Di = -1
         End If
         ' This is the full Y range less 2·√2·s3diff. A range of 10 with s3diff = 0.5 leaves 8.586.
-        ymaximum = YInput(irmin) - YInput(irmax)
-        ymaximum = ymaximum - 2 * System.Math.Sqrt(2) * s3diff
-        tol = s3diff / ymaximum
+        yspan = YInput(iymax) - YInput(iymin)
+        yspan = yspan - 2 * System.Math.Sqrt(2) * s3diff
+        tol = s3diff / yspan
         ' asymsign is set when the relative noise exceeds 0.5/√nxyin. For nxyin = 100 the
         ' threshold is 0.05.
         asymsign = tol > 0.5 / System.Math.Sqrt(nxyin)
@@ -66,7 +66,7 @@ Partial Public Class Form1
             unstable = True
             Exit Sub
         End If
-        If ymaximum < s3diff Then
+        If yspan < s3diff Then
             MsgBox("Cannot estimate initial values of parameters from the data alone" + Chr(13) + Chr(10) + _
             "Use the Data Selection box to identify the interface region and while it is" + Chr(13) + Chr(10) + _
             "displayed, click ""Start""")
@@ -109,10 +109,10 @@ Partial Public Class Form1
             Else
                 iasymp = 1
             End If
-            asyflag = "Warning!!  The interface region appears to be incomplete.  The " + parname(2 - iasymp) + _
+            estrpt = "Warning!!  The interface region appears to be incomplete.  The " + parname(2 - iasymp) + _
             " asymptote is not reached" + Chr(13) + Chr(10)
             If IFCHK(7 - iasymp) = 1 Then
-                asyflag = asyflag + "  " + parname(7 - iasymp) + " and Q are highly correlated and cannot be simultaneously determined" + Chr(13) + Chr(10) + _
+                estrpt = estrpt + "  " + parname(7 - iasymp) + " and Q are highly correlated and cannot be simultaneously determined" + Chr(13) + Chr(10) + _
                 "  Consequently " + parname(7 - iasymp) + " and Q are initially set to 0.  Furthermore " + parname(7 - iasymp) + " will not be varied in the least squares fit " + Chr(13) + Chr(10) + Chr(13) + Chr(10)
             End If
             ' The warning above tests IFCHK before it is cleared here, so these two steps must
@@ -127,14 +127,14 @@ Partial Public Class Form1
             'calculates maximum slope to identify area where transition starts
         End If
         If partialif Then
-            eav = 0.0#
+            maxslope = 0.0#
             ' A sliding window of 2·ic + 1 points is used. For nxyin = 100, ic = 5, so it has 11
             ' points and k runs from 5 to 95.
             ic = CInt(System.Math.Sqrt(nxyin) / 2)
             For k = ic To nxyin - ic
-                xyline(k - ic, k + ic, ptc, im, Xc)
-                If Abs(Xc) > eav Then
-                    eav = Abs(Xc)
+                xyline(k - ic, k + ic, ptc, im, wslope)
+                If Abs(wslope) > maxslope Then
+                    maxslope = Abs(wslope)
                     imslope = k
                 End If
             Next k
@@ -147,7 +147,7 @@ Partial Public Class Form1
             End If
             ptc = XInput(imslope)
             indestype = 1
-            asyflag = asyflag + "Xo = " + Str(ptc) + " from maximum slope method for a partial interface" + Chr(13) + Chr(10)
+            estrpt = estrpt + "Xo = " + Str(ptc) + " from maximum slope method for a partial interface" + Chr(13) + Chr(10)
         Else
             ptc = estimX0()
         End If
@@ -168,14 +168,14 @@ Partial Public Class Form1
 
         'complete set of initial values C0 ... C6
         If IFCHK(3) = 1 Then Coefficients(3) = EstimDo()
-        asyflag = asyflag + "Initial estimates:" + Chr(13) + Chr(10)
+        estrpt = estrpt + "Initial estimates:" + Chr(13) + Chr(10)
         For k = 0 To 3
-            asyflag = asyflag + parname(k) + " = " + Str(CSng(Coefficients(k))) + Chr(13) + Chr(10)
+            estrpt = estrpt + parname(k) + " = " + Str(CSng(Coefficients(k))) + Chr(13) + Chr(10)
         Next k
 
         If partialif And IFCHK(2) = 1 Then
             ptc = estimX0()
-            asyflag = asyflag + "With the first estimate of Do = " + Str(CSng(Coefficients(3))) + _
+            estrpt = estrpt + "With the first estimate of Do = " + Str(CSng(Coefficients(3))) + _
             ", re-estimate of Xo using the trial and error method = " + Str(ptc) + Chr(13) + Chr(10)
             Coefficients(2) = ptc
         End If
@@ -185,7 +185,7 @@ Partial Public Class Form1
         ' XTransitionMax, so DELX must run first.
         IFC(3) = 1
         StandardDeviation = CType(rmsin(), Single)
-        tol = StandardDeviation / ymaximum
+        tol = StandardDeviation / yspan
         If tol > 0.01 Then tol = 0.01
         DELX(tol, 0)
         IFC(3) = IFCHK(3)
@@ -223,12 +223,12 @@ Partial Public Class Form1
             End If
             If IFCHK(0) = 1 Then Coefficients(0) = im
             If IFCHK(5) = 1 Then Coefficients(5) = slope
-            asyflag = asyflag + "Refined value for first asymptote determined from the first" + Str(ni) + " points, X = " _
+            estrpt = estrpt + "Refined value for first asymptote determined from the first" + Str(ni) + " points, X = " _
             + Str(XInput(0)) + " to " + Str(XInput(ni)) + ":  " + parname(0) + " = " + Str(im)
             If Abs(slope) > 0 Then
-                asyflag = asyflag + " " + parname(5) + " = " + Str(slope)
+                estrpt = estrpt + " " + parname(5) + " = " + Str(slope)
             End If
-            asyflag = asyflag + Chr(13) + Chr(10)
+            estrpt = estrpt + Chr(13) + Chr(10)
         End If
         If iasymp <> 1 And (IFCHK(1) = 1 Or IFCHK(6) = 1) Then
             If asymsign And (nxyin - npts) < 2 And Coefficients(3) > (XInput(nxyin) - XInput(0)) / 10 Then
@@ -249,12 +249,12 @@ Partial Public Class Form1
             End If
             If IFCHK(1) = 1 Then Coefficients(1) = im
             If IFCHK(6) = 1 Then Coefficients(6) = slope
-            asyflag = asyflag + "Refined value for second asymptote determined from the last" + Str(nxyin - npts + 1) + " points, X = " _
+            estrpt = estrpt + "Refined value for second asymptote determined from the last" + Str(nxyin - npts + 1) + " points, X = " _
             + Str(XInput(npts)) + " to " + Str(XInput(nxyin)) + ":  " + parname(1) + " = " + Str(im)
             If Abs(slope) > 0 Then
-                asyflag = asyflag + " " + parname(6) + " = " + Str(slope)
+                estrpt = estrpt + " " + parname(6) + " = " + Str(slope)
             End If
-            asyflag = asyflag + Chr(13) + Chr(10)
+            estrpt = estrpt + Chr(13) + Chr(10)
         End If
         'improves the estimate of C2 and C3
         If asymsign And (Abs(Coefficients(5)) > 0 Or Abs(Coefficients(6)) > 0) Then
@@ -268,7 +268,7 @@ Partial Public Class Form1
                 Coefficients(2) = ptc
                 Coefficients(3) = bc
             Else
-                asyflag = asyflag + "Because the data are noisy, re-estimate Xo and Do from scratch with new values for A and B" + Chr(13) + Chr(10) + _
+                estrpt = estrpt + "Because the data are noisy, re-estimate Xo and Do from scratch with new values for A and B" + Chr(13) + Chr(10) + _
                 "Xo = " + Str(CSng(Coefficients(2))) + "  Do = " + Str(CSng(Coefficients(3))) + Chr(13) + Chr(10)
             End If
         End If
@@ -284,7 +284,7 @@ Partial Public Class Form1
             ' C0 = 0, Xo = 5, Do = 1 and a last point X = 6, Y = 0.5: f = 1/(1 + e^-1) = 0.731, so
             ' C1 = 0.684.
             Coefficients(imp) = Coefficients(1 - imp) + (YInput(ilastin) - Coefficients(1 - imp)) / tol
-            asyflag = asyflag + "Because " + parname(imp) + "is ill determined, recalculate " + _
+            estrpt = estrpt + "Because " + parname(imp) + "is ill determined, recalculate " + _
             parname(imp) + " = " + Str(CSng(Coefficients(imp))) + " from the fractional completeness, " + Format(tol, "0.00") + ", at X = " + Str(XData(ilastin)) + " based on the current values of Do and Xo" + Chr(13) + Chr(10)
         End If
 
@@ -295,10 +295,10 @@ Partial Public Class Form1
         If IFCHK(3) = 1 Then
             If D0est > sD0est Then
                 Coefficients(3) = D0est
-                asyflag = asyflag + "Refined value for D0 = " + Str(CSng(Coefficients(3))) + " ± " + Str(sD0est) + " determined by fitting all the data to Y-Y(Do)=(dY/dDo)δDo " + Chr(13) + Chr(10)
+                estrpt = estrpt + "Refined value for D0 = " + Str(CSng(Coefficients(3))) + " ± " + Str(sD0est) + " determined by fitting all the data to Y-Y(Do)=(dY/dDo)δDo " + Chr(13) + Chr(10)
                 StandardDeviation = ComputeStatistics()
             Else
-                asyflag = asyflag + "Do could not be further refined by fitting the data because " + " the estimate of its confidence limit was larger than Do" + Chr(13) + Chr(10)
+                estrpt = estrpt + "Do could not be further refined by fitting the data because " + " the estimate of its confidence limit was larger than Do" + Chr(13) + Chr(10)
             End If
         End If
         If IFCHK(4) = 1 Then
@@ -306,10 +306,10 @@ Partial Public Class Form1
             ' both asymptotes are reached.
             If Abs(Qest) > sQest And D0est > sD0est * tval And iasymp = 0 Then
                 Coefficients(4) = Qest
-                asyflag = asyflag + "Initial value of Q = " + Str(Qest) + " ± " + Str(sQest) + " determined by fitting all the data to Y = (dY/dQ)Q" + Chr(13) + Chr(10)
+                estrpt = estrpt + "Initial value of Q = " + Str(Qest) + " ± " + Str(sQest) + " determined by fitting all the data to Y = (dY/dQ)Q" + Chr(13) + Chr(10)
             Else
                 Coefficients(4) = 0
-                asyflag = asyflag + "Initial value of Q could not be estimated without refinement of parameter values." + Chr(13) + Chr(10)
+                estrpt = estrpt + "Initial value of Q could not be estimated without refinement of parameter values." + Chr(13) + Chr(10)
             End If
         End If
 
@@ -317,7 +317,7 @@ Partial Public Class Form1
         ' and Q = 0.8 the product is 1.6, so Q becomes 0.5.
         If Abs(Coefficients(3) * Coefficients(4)) > 1 Then
             Coefficients(4) = Coefficients(4) / Abs(Coefficients(3) * Coefficients(4))
-            asyflag = asyflag + "The magnitude of the estimated value of Q appeared to be too high with |QDo| > 1 and has been set equal to 1/Do"
+            estrpt = estrpt + "The magnitude of the estimated value of Q appeared to be too high with |QDo| > 1 and has been set equal to 1/Do"
         End If
 
         If rptest Then
@@ -327,7 +327,7 @@ Partial Public Class Form1
                 DELX(tol, 0)
                 Estimon = True
                 estimdraw()
-                TrendTextBox.Text = asyflag
+                TrendTextBox.Text = estrpt
             Catch ex As Exception
                 MsgBox("Could not draw initial estimates.  Something is wrong.")
                 unstable = True
@@ -341,7 +341,7 @@ Partial Public Class Form1
         'estimate the initial C[0] through C[6] from the user input
         indestype = 4
         Dim a, b As Single
-        Dim imin, imax, x As Integer
+        Dim ifithi, ifitlo, x As Integer
         Dim ds, x1, x2, y1, y2 As Single
         ds = 0
         'Extrapolate baseline in initial linear region (C0+C1X) alone
@@ -430,26 +430,26 @@ Partial Public Class Form1
         Coefficients(0) = Coefficients(0) + Coefficients(5) * ds
         Coefficients(1) = Coefficients(1) + Coefficients(6) * ds
         Coefficients(2) = ds   ' x0= ds
-        ' The steep line is refit over five points centred on the point nearest ds. imax ends up
-        ' as the lower index and imin as the upper. A box with five or fewer points is used whole.
+        ' The steep line is refit over five points centred on the point nearest ds. ifitlo ends up
+        ' as the lower index and ifithi as the upper. A box with five or fewer points is used whole.
         If isbxhi > isbxlo Then
             If isbxhi - isbxlo > 5 Then
                 x1 = CSng(Abs(XInput(isbxlo) - ds))
-                imin = isbxlo
+                ifithi = isbxlo
                 For x = isbxlo To isbxhi
                     x2 = CSng(Abs(XInput(x) - ds))
                     If x2 < x1 Then
                         x1 = x2
-                        imin = x
+                        ifithi = x
                     End If
                 Next
-                imax = imin - 2
-                imin = imin + 2
+                ifitlo = ifithi - 2
+                ifithi = ifithi + 2
             Else
-                imax = isbxlo
-                imin = isbxhi
+                ifitlo = isbxlo
+                ifithi = isbxhi
             End If
-            xyline(imax, imin, ds, a, b)
+            xyline(ifitlo, ifithi, ds, a, b)
         End If
         ' A sigmoid step of height C1 - C0 with width Do has its steepest slope, (C1 - C0)/(4·Do),
         ' at Xo, so Do = |ΔC/(4b)|. For ΔC = 10 and b = 10, Do = 0.25.

@@ -4,7 +4,6 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
     Dim nparfit0 As Integer
     Dim parlvwidth As Integer
-    Dim _weightValues() As Double
 
     Private Sub ContinueBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ContinueBtn.Click
         MenuViewScatter.Checked = False

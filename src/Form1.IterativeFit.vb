@@ -16,13 +16,13 @@ Partial Public Class Form1
         'by a first order Taylor expansion in the neighborhood of the initial estimate of the parameters.
 
         'Parameter values from the previous iterations, kept between calls to restart iterations
-        Static _sampleValues(8) As Double
+        Static cprev1(8) As Double
         ' Indices run 0 to 8 and every loop goes to npar, so npar must not exceed 8. Being
         ' Static, these hold zeros until the first fit fills them.
-        Static _residualValues(8) As Double
-        Static _weightValues(8) As Double
+        Static cprev2(8) As Double
+        Static cprev3(8) As Double
 
-        Dim btest0, b0 As Single
+        Dim chisqlo, chisqhi As Single
         Dim ilo1, ihi1, jlo, jhi, ibst As Int32
         Dim wtest, cc As Boolean
         Dim Umax As Single
@@ -57,14 +57,14 @@ Partial Public Class Form1
         Dim PVal2 As Single
 
         ' Each negative call shifts the history one level, so a second call goes back a
-        ' further iteration. _weightValues is copied down but not cleared, so repeated calls
+        ' further iteration. cprev3 is copied down but not cleared, so repeated calls
         ' settle on it.
         If nrepeat < 0 Then
             'Step the parameters back to the values of the previous iteration
             For ii = 0 To npar
-                Coefficients(ii) = _sampleValues(ii)
-                _sampleValues(ii) = _residualValues(ii)
-                _residualValues(ii) = _weightValues(ii)
+                Coefficients(ii) = cprev1(ii)
+                cprev1(ii) = cprev2(ii)
+                cprev2(ii) = cprev3(ii)
             Next
             parreport(1)
             Exit Sub
@@ -147,9 +147,9 @@ Partial Public Class Form1
         sdio = ComputeStatistics()
         StandardDeviation = sdio
         For ii = 0 To npar
-            _sampleValues(ii) = Coefficients(ii)
-            _residualValues(ii) = Coefficients(ii)
-            _weightValues(ii) = Coefficients(ii)
+            cprev1(ii) = Coefficients(ii)
+            cprev2(ii) = Coefficients(ii)
+            cprev3(ii) = Coefficients(ii)
             sdprev(ii) = 0
             stdvstore(ii) = 0
         Next
@@ -165,8 +165,8 @@ Partial Public Class Form1
         While iitr < maxitr
             'Save the parameter values of the previous two iterations
             For ii = 0 To npar
-                _residualValues(ii) = _sampleValues(ii)
-                _sampleValues(ii) = Coefficients(ii)
+                cprev2(ii) = cprev1(ii)
+                cprev1(ii) = Coefficients(ii)
             Next
             nstep += 1
             nin = 0
@@ -223,11 +223,11 @@ Partial Public Class Form1
             ' The search half-width never falls below twice the spacing of the bracketing
             ' pair.
             ntrvl = CSng(Max(ntrvl, 2 * Abs(XData(ihi) - XData(ilo))))
-            CHISQ(ndf, CSng(Val(CIVal.Text)), btest0, b0)
+            CHISQ(ndf, CSng(Val(CIVal.Text)), chisqlo, chisqhi)
             ConfidenceLimitFactor = CINORM(CSng(1 - 2 * (1 - Val(CIVal.Text))))
             ' Umax scales the minimum standard deviation up to its chi-squared upper bound. A
-            ' factor of 2 with sdio = 0.1, ndf = 20 and btest0 = 10 gives 2 × 0.1 × √2 ≈ 0.28.
-            Umax = CSng(ConfidenceLimitFactor * sdio * Sqrt(ndf / btest0))
+            ' factor of 2 with sdio = 0.1, ndf = 20 and chisqlo = 10 gives 2 × 0.1 × √2 ≈ 0.28.
+            Umax = CSng(ConfidenceLimitFactor * sdio * Sqrt(ndf / chisqlo))
             'Prevent the limit from exceeding a quarter of the asymptote difference
             If Umax > Abs((Coefficients(1) - Coefficients(0)) / 4) Then Umax = CSng(Abs((Coefficients(1) - Coefficients(0)) / 4))
 
@@ -335,7 +335,7 @@ Partial Public Class Form1
                 LFW.WriteLine("maxitr =" & Str(maxitr) & " iitr =" & Str(iitr) & " nitr =" & Str(nitr))
                 LFW.WriteLine("For the statistical interface (SI) calculation, X = " & Trim(Str(XData(ilo1))) & " was the first point tested and X = " & Trim(Str(XData(ihi1))) & " was the last")
                 LFW.WriteLine("The deviation from asymptote defining the SI region was " & Trim(Str(CSng(Umax / Sqrt(Weights(nctr))))) & " based on a minimum standard deviation of " & Str(sdio))
-                LFW.WriteLine("chisqlo = " & Str(btest0) & " and chisqhi = " & Str(b0))
+                LFW.WriteLine("chisqlo = " & Str(chisqlo) & " and chisqhi = " & Str(chisqhi))
                 LFW.WriteLine("statwdth = " & Str(statwdth) & " (" & Trim(Str(XData(jlo))) & " to " & Trim(Str(XData(jhi))) & ")  ntrvl = " & Str(ntrvl) & "  f = " & Format(fval, "0.000") & "  fx = " & Format(fx, "0.000") & "  D0max = " & Str(D0max))
                 LFW.WriteLine("For iteration No." & Str(nitr) & ", " & Trim(Str(nin)) & " data fell in the statistically significant interface region.")
                 LFW.WriteLine(Str(nin - nabove) & " fell below Xo and" & Str(nabove) & " fell above")
@@ -597,7 +597,7 @@ Partial Public Class Form1
                 ' unchecked too.
                 If partialif And IFC(2 - iasymp) = 1 Then
                     For ii = 0 To npar
-                        Coefficients(ii) = _residualValues(ii)
+                        Coefficients(ii) = cprev2(ii)
                     Next
                     IFC(2 - iasymp) = 0
                     ParListView.Items(2 - iasymp).Checked = False
@@ -605,7 +605,7 @@ Partial Public Class Form1
                     error6 = "The iterative procedure began to diverge on iteration" & Str(nitr) & ".  "
 
                     If adjflag(2 - iasymp) = 1 Then error6 = error6 & varnames & "  "
-                    error6 = error6 & "Because " & parname(2 - iasymp) & " appears to be ill determined (confidence limits = ± " & FormatParameter(tval * U(2 - iasymp), 0, 3, 0) & "), it has been held fixed at its most recent stable value of " & Str(CSng(_residualValues(2 - iasymp)))
+                    error6 = error6 & "Because " & parname(2 - iasymp) & " appears to be ill determined (confidence limits = ± " & FormatParameter(tval * U(2 - iasymp), 0, 3, 0) & "), it has been held fixed at its most recent stable value of " & Str(CSng(cprev2(2 - iasymp)))
                     If nstep < 3 Then
                         error6 = error6 & ", its initial estimate."
                     Else
@@ -973,8 +973,8 @@ Partial Public Class Form1
                 End If
 
                 ' This is the chi-squared upper bound of s over the step height. s = 0.5, ndf
-                ' = 20, btest0 = 10 and |B - A| = 5 give 14%, above the 10% limit.
-                fval = CSng(StandardDeviation * Sqrt(ndf / btest0) / Abs(Coefficients(1) - Coefficients(0)))
+                ' = 20, chisqlo = 10 and |B - A| = 5 give 14%, above the 10% limit.
+                fval = CSng(StandardDeviation * Sqrt(ndf / chisqlo) / Abs(Coefficients(1) - Coefficients(0)))
                 If fval > 0.1 Then
                     TrendTextBox.Text = TrendTextBox.Text & vbCrLf
                     TrendTextBox.Text = TrendTextBox.Text & "The ratio of the upper limit of the standard deviation from the chi squared distribution to the value of A-B, " & Format(fval, "0.0%") & ", may make the determination of Xo, Do, and Q problematic and possibly result in false, local minima." & vbCrLf
@@ -1056,9 +1056,9 @@ Partial Public Class Form1
                 StdDevBox.Text = "Residual Standard Deviation, s = " & FormatParameter(StandardDeviation, 0, 4, ney)
                 StdDevBox.Visible = True
                 'Recalculate Chi squared boundaries
-                CHISQ(ndf, CSng(0.5# + Val(CIVal.Text) / 2.0#), btest0, b0)
-                ScatCL2 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / b0)), 0, 4, ney)
-                ScatCL1 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / btest0)), 0, 4, ney)
+                CHISQ(ndf, CSng(0.5# + Val(CIVal.Text) / 2.0#), chisqlo, chisqhi)
+                ScatCL2 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / chisqhi)), 0, 4, ney)
+                ScatCL1 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / chisqlo)), 0, 4, ney)
                 ChiSqBox.Text = ScatCL2 & " < σ < " & ScatCL1
                 ChiSqBox.Visible = True
                 If noutl = 0 Then

@@ -9,15 +9,13 @@ Partial Public Class Form1
     'Graphic output variables
     'flag log to indicate that the prevous fit results & what follows are not comparable
     Private DefaultLabel As String
-    Private FitIndexMap() As Integer
-    Private HasEstimate As Boolean
     Private MemDataShift As Single
     Private MemShift As Single
 
     Private Sub DrawMemCalc()
-        Dim msg As String, Cof() As Point, dt, x1, ex1, a, b, ncoff As Double
+        Dim msg As String, mempts() As Point, dt, x1, ex1, a, b, yhigh As Double
         Dim evy, y1 As Double, i, ns As Integer, offset, Aoff As Single, nfny As Integer
-        Dim achsign, ichsign, lnsign As Double
+        Dim denHigh, denLow, dtRatio As Double
         'Do not draw memcalc when xresids are drawn
         If MenuViewResiduals.Checked Then Exit Sub
         Dim memPen As New Pen(colorb, 1)
@@ -44,9 +42,9 @@ Partial Public Class Form1
         ns = PlotWidth - 1
         Aoff = ns - nfny
         ns = 0
-        ' Cof holds PlotWidth-1 points, one per pixel column from 1 to PlotWidth-1, stored
+        ' mempts holds PlotWidth-1 points, one per pixel column from 1 to PlotWidth-1, stored
         ' at i-1.
-        ReDim Cof(CInt(Aoff))
+        ReDim mempts(CInt(Aoff))
         For i = nfny To (PlotWidth - 1)
             ScratchPoint.X = CInt(i + PlotOriginX)
             ' Pixel column to data X. With XScale = 50 pixels per unit and xmin = 2, column 100
@@ -59,23 +57,23 @@ Partial Public Class Form1
             ' The width term varies with dt through Cmem(4); when Cmem(4) is 0 it is the constant
             ' Cmem(3).
             a = 2 * Cmem(3) / b
-            lnsign = ((dt) / (a))
-            ichsign = 1 + Exp(lnsign)
-            achsign = 1 + Exp(-lnsign)
+            dtRatio = ((dt) / (a))
+            denLow = 1 + Exp(dtRatio)
+            denHigh = 1 + Exp(-dtRatio)
             ' Low-side quadratic baseline weighted by 1/(1+exp(dt/a)); the high-side weight on the
             ' next line is 1/(1+exp(-dt/a)), and the two weights sum to 1. At dt = 0 both are 1/2,
             ' so Y = (Cmem(0)+Cmem(1))/2.
-            y1 = (Cmem(0) + (Cmem(5) * dt) + (Cmem(7) * dt * dt)) / ichsign
-            ncoff = (Cmem(1) + (Cmem(6) * dt) + (Cmem(8) * dt * dt)) / achsign
-            YCalculated = y1 + ncoff
+            y1 = (Cmem(0) + (Cmem(5) * dt) + (Cmem(7) * dt * dt)) / denLow
+            yhigh = (Cmem(1) + (Cmem(6) * dt) + (Cmem(8) * dt * dt)) / denHigh
+            YCalculated = y1 + yhigh
             ' ns becomes 1 once any point lies strictly between ymin and ymax; if it stays 0, the
             ' whole curve is off the graph.
             If ns = 0 AndAlso (YCalculated > CDbl(ymin) And YCalculated < CDbl(ymax)) Then ns = ns + 1
             ' Screen Y grows downward, so the scaled height is subtracted from the origin.
             ScratchPoint.Y = CInt(PlotOriginY - ((YCalculated - CDbl(ymin)) * CDbl(YScale)) - mCoffset)
-            Cof(i - nfny) = ScratchPoint
+            mempts(i - nfny) = ScratchPoint
         Next i
-        'Test to ensure that the values from Cof are within scale of current graph
+        'Test to ensure that the values from mempts are within scale of current graph
         If ns = 0 Then
             MsgBox("The memorized calculated line is beyond" _
                 & ControlChars.CrLf & "the range of the current values of X and Y", MsgBoxStyle.OkOnly)
@@ -83,7 +81,7 @@ Partial Public Class Form1
             Me.MenuViewMemC.Checked = False
         End If
         grph.SetClip(xyarea)
-        grph.DrawLines(memPen, Cof)
+        grph.DrawLines(memPen, mempts)
         grph.SetClip(g_area)
         memPen.Dispose()
 
@@ -222,18 +220,18 @@ Partial Public Class Form1
     End Sub
 
     Private Sub drawxyline()
-        Dim spaceIsInWindow As Boolean 'used to set clip region back to normal
+        Dim clipWasPlotArea As Boolean 'used to set clip region back to normal
         ' The clip is taken to be xyarea when its top matches. It is restored afterwards, because
         ' the label is drawn with the full-window clip.
-        spaceIsInWindow = grph.ClipBounds.Top = xyarea.Top
-        If Not spaceIsInWindow Then
+        clipWasPlotArea = grph.ClipBounds.Top = xyarea.Top
+        If Not clipWasPlotArea Then
             grph.SetClip(xyarea)
         End If
         grph.DrawLine(Pens.DarkGray, XYLpt2, XYLpt1)
         grph.SetClip(g_area)
         grph.FillRectangle(Brushes.White, Titlerec)
         grph.DrawString(XYL_lbl, xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
-        If spaceIsInWindow Then
+        If clipWasPlotArea Then
             grph.SetClip(xyarea)
         End If
     End Sub

@@ -193,7 +193,7 @@ Partial Public Class Form1
     Function GASDEV(ByRef idum As Integer) As Single
         'generate Gaussian deviates using Box-Muller method
         Static _gaussianPending As Integer = 0
-        Static _currentScale As Single
+        Static _gaussianNext As Single
         Dim fac As Single, r As Single, v1 As Single, v2 As Single
         If (_gaussianPending = 0) Then
             r = 0
@@ -205,18 +205,18 @@ Partial Public Class Form1
                 r = v1 ^ 2 + v2 ^ 2
             End While
             fac = Math.Sqrt(-2 * Math.Log(r) / r)
-            _currentScale = v1 * fac
+            _gaussianNext = v1 * fac
             GASDEV = v2 * fac
             _gaussianPending = 1
         Else
-            GASDEV = _currentScale
+            GASDEV = _gaussianNext
             _gaussianPending = 0
         End If
     End Function
     Function NextUniform(ByRef idum As Integer) As Single
         'generate uniform random deviate using minimal standard*
-        Static _activeIndex As Integer
-        Static FitIndexMap(32) As Integer
+        Static _lastDeviate As Integer
+        Static _shuffleTable(32) As Integer
         Dim IA As Integer, IR As Integer, ntab As Integer, ndiv As Integer
         Dim j As Integer, k As Integer, AM As Single, EPS As Single, RNMX As Single
         ' Park–Miller multiplier 16807 with modulus 2^31-1; 127773 and 2836 are the quotient and
@@ -230,7 +230,7 @@ Partial Public Class Form1
         RNMX = 1 - EPS
         ndiv = 1 + Int(((2147483647 - 1) / ntab))
         ' A zero or negative idum reseeds: eight warm-up steps are discarded, then
-        ' FitIndexMap(1..32) is filled. The first call must pass idum <= 0, otherwise the table is
+        ' _shuffleTable(1..32) is filled. The first call must pass idum <= 0, otherwise the table is
         ' still all zeros.
         If (idum <= 0) Then
             idum = Math.Max(-idum, 1)
@@ -238,21 +238,21 @@ Partial Public Class Form1
                 k = Int((idum / 127773))
                 idum = IA * (idum - k * 127773) - IR * k
                 If (idum < 0) Then idum = idum + 2147483647
-                If (j <= ntab) Then FitIndexMap(j) = idum
+                If (j <= ntab) Then _shuffleTable(j) = idum
             Next j
-            _activeIndex = FitIndexMap(1)
+            _lastDeviate = _shuffleTable(1)
         End If
         k = Int((idum / 127773))
         idum = IA * (idum - k * 127773) - IR * k
         If (idum < 0) Then idum = idum + 2147483647
         ' ndiv is 67108864, so any state below 2147483647 maps j into 1..32; element 0 of
-        ' FitIndexMap is never used.
-        j = 1 + Int((_activeIndex / ndiv))
-        _activeIndex = FitIndexMap(j)
-        FitIndexMap(j) = idum
+        ' _shuffleTable is never used.
+        j = 1 + Int((_lastDeviate / ndiv))
+        _lastDeviate = _shuffleTable(j)
+        _shuffleTable(j) = idum
         ' The cap keeps the result below 1, and the state is never 0, so the result is never 0
         ' either.
-        NextUniform = Math.Min(AM * _activeIndex, RNMX)
+        NextUniform = Math.Min(AM * _lastDeviate, RNMX)
     End Function
 
     Function NormalCdf(ByVal X As Single) As Single

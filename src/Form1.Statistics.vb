@@ -4,13 +4,13 @@ Partial Public Class Form1
     Private Sub statistics()
         ' Static, so the seed survives between runs unless errorrestart resets it to -1. A
         ' positive value makes CheckBox1 visible.
-        Static _errorCode As Integer = -1
+        Static _errorSeed As Integer = -1
         Dim dnow As Date
         Dim dblaps As TimeSpan
         Dim dbltime As Double
         Dim ienter As Boolean
         Dim Confidence() As Single = {0.8, 0.9, 0.95, 0.99}
-        Dim TCrit(3), AVOBS(3), RapmO(3) As Single
+        Dim TCrit(3), AVOBS(3), ZCrit(3) As Single
         Dim XTri(8, 3) As Integer
         Dim TFails(3), TFCS(3), FAILSTD(3), FAILSD(3), Fails(3), OUTL(3) As Integer
         Dim WidthFails(3), EtaFails(3), Tsetfailpar(3) As Integer
@@ -18,27 +18,27 @@ Partial Public Class Form1
         Dim Fderivsfail(2) As Integer
         Dim FTLO(3), FTHI(3), CiYvalLo(3), CiYvalHi(3) As Single
         Dim FRANF(nval), YBAR(nval), FRANFSQ(nval), dbstat(nval) As Single
-        Dim dataXsorted(nval), dataY(nval), dataf(nval), FRANFP(nval) As Double
+        Dim dataX(nval), dataY(nval), dataf(nval), FRANFP(nval) As Double
         Dim istrid(nval) As Integer
         Dim nISUa(8), NTOT(8) As Integer
         Dim ParSum(8), ParSdevSum(8), ParMin(8), ParMax(8) As Single
         Dim tpar(8) As Double
         Dim CorrSum(npar, npar) As Single
         Dim ABStart As Boolean
-        Dim Ttemp2, tempstdev, YBAR1, TEMP, YERR, XAVE, AutoCorr, RmsAdded As Single
+        Dim Ttemp2, xspacing, YBAR1, TEMP, YERR, XAVE, AutoCorr, RmsAdded As Single
         Dim AVEND, ATMAX, AVENDM, ATMAXM, SumCIval, SumCIvalM As Single
         Dim WidthMin, WidthMax, EtaMin, EtaMax, WidthSum, WidthSdevSum, EtaSum, EtaSdevSum As Single
         Dim SII, SAS, DFIST, DFAST, sd3d, sads3 As Single
-        Dim SumChiX, SumChiSq, SumChiY, pnom, pnomW As Single
+        Dim xrel, ypre, ypost, pnom, pnomW As Single
         Dim CHISQLO, CHISQHI As Single
         Dim TEMPSTD, ds, fracTest, DTRIIFQ, ETAIFQ, suminterfsdev, thirdDiff, sumderiv As Single
         Dim sumDo2, sumdo2Sq, Ychiaverr2 As Single
-        Dim SUMDO, sumerror4, SUMCASQ, sumdifsq As Double
+        Dim SUMSTD, sumerror4, SUMCASQ, sumdifsq As Double
         Dim answer As MsgBoxResult
         Dim Buttons As MsgBoxStyle
         Dim descript, descript2, iunst As String
         Dim JFI, JFB, JPAR, JPAR2, JTST As Integer
-        Dim kj, ienteriters, nlo1, nhi1, bintervallo, bintervalhi, setIndex, infitSign, n2, nits1 As Integer
+        Dim kj, iseed0, nlo1, nhi1, bintervallo, bintervalhi, setIndex, infitSign, n2, nits1 As Integer
         Dim iterend, nitrmax, nDvrg, NITRT, numin2, noTOUT, MINPT, NFIT4, nisuse As Integer
         Dim zwrite, nputs, noKsets, nStabError, noTDIF As Integer
         Dim starttime As Date
@@ -55,7 +55,7 @@ Partial Public Class Form1
         text1 += "The results of each of the analyses can be saved and a summary of the analyses will be reported in the Analysis Notes on the screen and copied to the clipboard."
 
         tdlg1.Label1.Text = text1
-        If _errorCode > 0 Then
+        If _errorSeed > 0 Then
             tdlg1.CheckBox1.Checked = False
             tdlg1.CheckBox1.Visible = True
         Else
@@ -83,10 +83,10 @@ Partial Public Class Form1
             End If
         End If
 
-        Dim bplane As Boolean
+        Dim saveresults As Boolean
         nsets = Val(nsetstr)
-        ' Only a Yes result writes results.txt. Every use of DR is guarded by bplane.
-        bplane = tdlg1.DialogResult = Windows.Forms.DialogResult.Yes
+        ' Only a Yes result writes results.txt. Every use of DR is guarded by saveresults.
+        saveresults = tdlg1.DialogResult = Windows.Forms.DialogResult.Yes
 
         If MenuToolsLog.Checked Then
             logresults(99)
@@ -100,11 +100,11 @@ Partial Public Class Form1
         Me.Update()
         crestart = tdlg1.CheckBox2.Checked
         If errorrestart Then
-            _errorCode = -1
+            _errorSeed = -1
         End If
         ' The seed is captured before any deviates are drawn, so the summary reports the value the
         ' run started from.
-        ienteriters = _errorCode
+        iseed0 = _errorSeed
         For JFI = 0 To npar
             ' nISUa holds the user's free/fixed choice for the whole run.
             IFCHK(JFI) = IIf(ParListView.Items(JFI).Checked, 1, 0)
@@ -120,7 +120,7 @@ Partial Public Class Form1
         Fname = tempdir + "\results.txt"
         ' The file is tried in outpath first and then in FBpath. tempdir keeps whichever
         ' succeeded, for the summary message.
-        If bplane Then
+        If saveresults Then
             Fname = tempdir + "\results.txt"
             Try
                 fstreamr = New System.IO.FileStream(Fname, System.IO.FileMode.Create, System.IO.FileAccess.Write)
@@ -178,7 +178,7 @@ Partial Public Class Form1
         EtaSdevSum = 0
         sumDo2 = 0
         sumdo2Sq = 0
-        SUMDO = 0
+        SUMSTD = 0
         sumerror4 = 0
         SUMCASQ = 0
         sumdifsq = 0
@@ -202,7 +202,7 @@ Partial Public Class Form1
             WidthFails(JFI) = 0
             EtaFails(JFI) = 0
             XOCINT(JFI) = 0
-            RapmO(JFI) = CINORM(Confidence(JFI))
+            ZCrit(JFI) = CINORM(Confidence(JFI))
             ' The probability passed is (1+c)/2, which splits the remaining tail equally. For
             ' example, 0.95 gives 0.975.
             CHISQ(nits1, (1 + Confidence(JFI)) / 2, CHISQLO, CHISQHI)
@@ -217,18 +217,18 @@ Partial Public Class Form1
         XOCINT(4) = 0
 
         ' Average X spacing. For example, X from 0 to 10 over indices 0..20 gives 0.5.
-        tempstdev = (XData(HighIndex) - XData(LowIndex)) / (HighIndex - LowIndex)
+        xspacing = (XData(HighIndex) - XData(LowIndex)) / (HighIndex - LowIndex)
 
         If tdlg1.RadioButton1.Checked Then
             ds = 0
         Else
             ' The X jitter is a multiple of the average spacing. For example, 0.2 × 0.5 = 0.1.
             ' RadioButton1 uses the data as it is, so there is no jitter.
-            ds = Val(tdlg1.TextBox3.Text) * (tempstdev)
+            ds = Val(tdlg1.TextBox3.Text) * (xspacing)
         End If
         ' The original X and Y are kept here for the restore after the run.
         For JFI = 0 To nval
-            dataXsorted(JFI) = XData(JFI)
+            dataX(JFI) = XData(JFI)
             dataY(JFI) = YData(JFI)
             YBAR(JFI) = 0
             FRANFSQ(JFI) = 0
@@ -286,7 +286,7 @@ Partial Public Class Form1
                         ' the index of the k-th smallest dataf from LowIndex on, so X stays
                         ' ascending after the shift. When the inner loop runs out without Exit
                         ' For, JFB is left at LowIndex and the point goes to the front.
-                        dataf(JFI) = dataXsorted(JFI) + ds * GASDEV(_errorCode)
+                        dataf(JFI) = dataX(JFI) + ds * GASDEV(_errorSeed)
                         'New code to sort 
                         For JFB = JFI To LowIndex + 1 Step -1
                             If dataf(JFI) <= dataf(istrid(JFB - 1)) Then
@@ -324,7 +324,7 @@ Partial Public Class Form1
                 End If
                 ' Each point gets TEMPSTD times a normal deviate, scaled by 1/sqrt(weight). FRANF
                 ' keeps the unscaled deviate, and RmsAdded, XAVE and AutoCorr are built from it.
-                FRANF(LowIndex) = TEMPSTD * GASDEV(_errorCode)
+                FRANF(LowIndex) = TEMPSTD * GASDEV(_errorSeed)
                 YData(LowIndex) = YData(LowIndex) + FRANF(LowIndex) / Math.Sqrt(Weights(LowIndex))
                 RmsAdded = FRANF(LowIndex) * FRANF(LowIndex)
                 sumdifsq += RmsAdded
@@ -332,7 +332,7 @@ Partial Public Class Form1
 
                 ifout(LowIndex) = 1
                 For JFI = LowIndex + 1 To HighIndex
-                    FRANF(JFI) = TEMPSTD * GASDEV(_errorCode)
+                    FRANF(JFI) = TEMPSTD * GASDEV(_errorSeed)
                     YData(JFI) = YData(JFI) + FRANF(JFI) / Math.Sqrt(Weights(JFI))
                     ifout(JFI) = 1
                     RmsAdded += FRANF(JFI) * FRANF(JFI)
@@ -465,7 +465,7 @@ Partial Public Class Form1
                             Ttemp2 = StandardDeviation * StandardDeviation
                         End If
                         For JFB = 0 To 3
-                            If Math.Abs(TEMP) > RapmO(JFB) Then
+                            If Math.Abs(TEMP) > ZCrit(JFB) Then
                                 TFCS(JFB) += 1
                             End If
                         Next JFB
@@ -474,10 +474,10 @@ Partial Public Class Form1
                         dbstat(JFI) += Ttemp2
                         FRANFSQ(JFI) += FRANF(JFI) * FRANF(JFI)
                         ' True outliers are judged on the added deviate alone, against the same
-                        ' normal critical values that RapmO uses for the fitted residuals.
+                        ' normal critical values that ZCrit uses for the fitted residuals.
                         TEMP = FRANF(JFI) / TEMPSTD
                         For JFB = 0 To 3
-                            If Math.Abs(TEMP) > RapmO(JFB) Then
+                            If Math.Abs(TEMP) > ZCrit(JFB) Then
                                 FAILSTD(JFB) += 1
                             End If
                         Next JFB
@@ -529,7 +529,7 @@ Partial Public Class Form1
                     End If
                 Next JFI
                 descript += vbTab + Str(StandardDeviation) + vbTab + Str(corrcoef) + vbTab + Str(RmsAdded) + vbTab + Str(AutoCorr) + vbTab + Str(XAVE) + vbTab + Str(s3diff) + vbTab + Str(sumderiv) + vbTab + Str(DXTRI) + vbTab + Str(UDXTRI / tval) + vbTab + Str(ETA) + vbTab + Str(UETA / tval) + vbTab + Str(HighIndex - LowIndex + 1) + vbTab + Str(D0est) + vbTab + Str(sD0est) + vbTab + Str(D0max) + vbTab + Format(D0est / Coefficients(3), "0.000") + vbTab + Format(D0max / Coefficients(3), "0.000")
-                If bplane Then DR.WriteLine(descript)
+                If saveresults Then DR.WriteLine(descript)
 
                 ' Completeness at the first and last X is tracked over all sets, including set 0.
                 ' AVEND starts at 100 so the first value always replaces it, and the values are
@@ -650,7 +650,7 @@ Partial Public Class Form1
                     sumDo2 += D0max
                     sumdo2Sq += D0max * D0max
                     numin2 += nin
-                    SUMDO += StandardDeviation
+                    SUMSTD += StandardDeviation
                     sumerror4 += StandardDeviation * StandardDeviation
                     SUMCASQ += RmsAdded
                     suminterfsdev += s3diff
@@ -693,7 +693,7 @@ Partial Public Class Form1
             Else
                 nDvrg += 1
                 descript += "DVRG"
-                If bplane Then DR.WriteLine(descript)
+                If saveresults Then DR.WriteLine(descript)
                 If unstable Then
                     nStabError += 1
                     iunst = iunst + ", " + Trim(Str(isetno))
@@ -704,12 +704,12 @@ Partial Public Class Form1
         ' A normal finish leaves setIndex at nsets + 1. A smaller value means the loop was left by
         ' the exception path, with YData still holding the failing set.
         If (setIndex <= nsets) Then
-            If bplane Then DR.Close()
+            If saveresults Then DR.Close()
             MsgBox("Analysis failed with data set" + Str(isetno) + vbCrLf + "Replacing data with failed data" + vbCrLf + "Failed data also stored in " + LogPath + "\LFPFlog.txt" + vbCrLf + "Progam very likely will now abort.")
             Exit Sub
         End If
 
-        If bplane = True Then
+        If saveresults = True Then
             DR.WriteLine("Data File used was " + dfname)
             DR.WriteLine("No. of Data values" & vbTab + Str(nfit + 1) + vbTab + "Target NPar" + vbTab + Str(nparfit) + vbTab + "Target STD" + vbTab + Str(TEMPSTD))
             DR.WriteLine("noksets" & vbTab & Str(nisuse))
@@ -775,7 +775,7 @@ Partial Public Class Form1
             buffer = buffer + " and different random normal errors added to the X values" + vbCrLf
         End If
         buffer = buffer + vbCrLf
-        If bplane Then
+        If saveresults Then
             buffer = buffer + "The results of each of these analyses have been stored in the file named results.txt located in "
             buffer = buffer & vbCrLf & vbCrLf & "     " + tempdir + vbCrLf & vbCrLf
         End If
@@ -791,7 +791,7 @@ Partial Public Class Form1
         ' the baseline was the data itself.
         If answer = MsgBoxResult.Yes Then
             For JFI = 0 To nval
-                XData(JFI) = dataXsorted(JFI)
+                XData(JFI) = dataX(JFI)
                 YData(JFI) = dataY(JFI)
             Next JFI
             For JPAR = 0 To npar
@@ -837,7 +837,7 @@ Partial Public Class Form1
         isbxlo = bintervallo
         isbxhi = bintervalhi
         TrendTextBox.Text = "Summary of the analysis of" + Str(nsets) + " sets of data based on data in " + dfname + vbCrLf + CStr(Now) + "  TALDEMEX Version 1.21" + vbCrLf
-        If bplane Then
+        If saveresults Then
             TrendTextBox.Text += "Detailed results from each set are stored in " + Fname + vbCrLf
         End If
         TrendTextBox.Text += "Number of values" & vbTab + "Parameter" + vbTab + "True Value" + vbTab + "Average Value" + vbTab + "Average sdev" & vbTab & "Min Value" & vbTab & "Max Value" & vbTab & "80%" & vbTab & "90%" & vbTab & "95%" & vbTab & "99%" + vbCrLf
@@ -882,7 +882,7 @@ Partial Public Class Form1
         ' gives sqrt(0.001) ≈ 0.0316.
         ' sumdifsq holds the deviates of every perturbed set, diverged or not.
         sumdifsq = Math.Sqrt(sumdifsq / (nsets * (HighIndex - LowIndex + 1)))
-        TrendTextBox.Text = TrendTextBox.Text & vbTab & "Std. Dev." & vbTab + FormatParameter(sumdifsq, 0, 7, ney) + vbTab + FormatParameter(SUMDO / nisuse, 0, 7, ney) + vbTab & vbTab + FormatParameter(SII, 0, 7, ney) + vbTab + FormatParameter(SAS, 0, 7, ney)
+        TrendTextBox.Text = TrendTextBox.Text & vbTab & "Std. Dev." & vbTab + FormatParameter(sumdifsq, 0, 7, ney) + vbTab + FormatParameter(SUMSTD / nisuse, 0, 7, ney) + vbTab & vbTab + FormatParameter(SII, 0, 7, ney) + vbTab + FormatParameter(SAS, 0, 7, ney)
         For JFB = 0 To 3
             TrendTextBox.Text += vbTab + Trim(Format(Fails(JFB) / nisuse, "##.00%"))
         Next JFB
@@ -911,7 +911,7 @@ Partial Public Class Form1
             TrendTextBox.Text = TrendTextBox.Text + vbTab + Format(FAILSTD(JFB) / (nisuse * (HighIndex - LowIndex + 1)), "0.000%")
         Next JFB
         TrendTextBox.Text += vbCrLf
-        SUMDO = SUMDO / nisuse
+        SUMSTD = SUMSTD / nisuse
         SUMCASQ = SUMCASQ / nisuse
         ' IFC is reset to the user's choice so the matrix labels match the averaged entries.
         If zwrite > 0 Then
@@ -987,7 +987,7 @@ Partial Public Class Form1
         End If
         If tdlg1.RadioButton2.Checked And Val(tdlg1.TextBox3.Text) > 0 Then
             TrendTextBox.Text = TrendTextBox.Text + "For each data set, the values of X were randomly spaced with a standard deviation of " & Str(ds) & vbCrLf
-            TrendTextBox.Text = TrendTextBox.Text + "    and an average spacing of " + Str(tempstdev) + vbCrLf
+            TrendTextBox.Text = TrendTextBox.Text + "    and an average spacing of " + Str(xspacing) + vbCrLf
         End If
         If tdlg1.RadioButton3.Checked And Val(tdlg1.TextBox3.Text) > 0 Then
             TrendTextBox.Text = TrendTextBox.Text + "For each data set, the values of X had random errors with a standard deviation of " & Str(ds) & vbCrLf
@@ -1008,13 +1008,13 @@ Partial Public Class Form1
 
             ' tpar indices follow the header order A, B, Xo, Do, Q, A', B'. Each asymptote is a
             ' line through Xo, plus the quadratic term tpar(7) or tpar(8).
-            SumChiX = XData(JFI) - tpar(2)
-            SumChiSq = tpar(0) + tpar(5) * SumChiX + tpar(7) * SumChiX * SumChiX
-            SumChiY = tpar(1) + tpar(6) * SumChiX + tpar(8) * SumChiX * SumChiX
+            xrel = XData(JFI) - tpar(2)
+            ypre = tpar(0) + tpar(5) * xrel + tpar(7) * xrel * xrel
+            ypost = tpar(1) + tpar(6) * xrel + tpar(8) * xrel * xrel
             ' And binds tighter than Or, so there are two orientations here: the pre-interface
             ' line above the post-interface line, or below it. A point is inside the interface
             ' when the model Y lies more than pnomW inside both lines.
-            If SumChiSq > SumChiY And YCalculated < SumChiSq - pnomW And YCalculated > SumChiY + pnomW Or SumChiY > SumChiSq And YCalculated > SumChiSq + pnomW And YCalculated < SumChiY - pnomW Then
+            If ypre > ypost And YCalculated < ypre - pnomW And YCalculated > ypost + pnomW Or ypost > ypre And YCalculated > ypre + pnomW And YCalculated < ypost - pnomW Then
                 If nlo1 < LowIndex Then
                     nlo1 = JFI
                 End If
@@ -1046,8 +1046,8 @@ Partial Public Class Form1
             pnom = CINORM(1 - 2 * (1 - Val(CIVal.Text))) * TEMPSTD * Math.Sqrt(nits1 / CHISQLO)
             TrendTextBox.Text = TrendTextBox.Text + " where at the one-tailed " + Format(Val(CIVal.Text), "0.0%") + " confidence level:  ∆Y > " + FormatParameter(pnom, 0, 4, ney) + vbCrLf
         End If
-        TrendTextBox.Text = TrendTextBox.Text + "The maximum interface width is " + FormatParameter(statwdth, 0, 4, nex) + " and the average data spacing is " + FormatParameter(tempstdev, 0, 4, nex) + vbCrLf
-        TrendTextBox.Text = TrendTextBox.Text + "The ratio is " + Str(statwdth / (tempstdev)) + vbCrLf
+        TrendTextBox.Text = TrendTextBox.Text + "The maximum interface width is " + FormatParameter(statwdth, 0, 4, nex) + " and the average data spacing is " + FormatParameter(xspacing, 0, 4, nex) + vbCrLf
+        TrendTextBox.Text = TrendTextBox.Text + "The ratio is " + Str(statwdth / (xspacing)) + vbCrLf
 
         ' Sample standard deviation from sums: (Σx² − n·mean²)/(n−1). For example, 2 and 4 give
         ' (20 − 18)/1 = 2, so about 1.414.
@@ -1061,7 +1061,7 @@ Partial Public Class Form1
         TrendTextBox.Text = TrendTextBox.Text + "At the minimum value of X, " + FormatParameter(XData(LowIndex), 0, nsfX, nex) + ", the fractional completeness ranged from " + Format(AVEND / 100, "0.0%") + " to " + Format(ATMAX / 100, "0.0%") + " complete (True = " + Format(SumCIval / 100, "0.0%") + ")" + vbCrLf
         TrendTextBox.Text = TrendTextBox.Text + "At the maximum value of X, " + FormatParameter(XData(HighIndex), 0, nsfX, nex) + ", the fractional completeness ranged from " + Format(AVENDM / 100, "0.0%") + " to " + Format(ATMAXM / 100, "0.0%") + " complete (True = " + Format(SumCIvalM / 100, "0.0%") + ")" + vbCrLf
 
-        TrendTextBox.Text = TrendTextBox.Text + "Initial error seed = " + Str(ienteriters) + " and last error value added = " + FormatParameter(FRANF(HighIndex), 0, nsfY, ney)
+        TrendTextBox.Text = TrendTextBox.Text + "Initial error seed = " + Str(iseed0) + " and last error value added = " + FormatParameter(FRANF(HighIndex), 0, nsfY, ney)
         If ienter Then
             TrendTextBox.Text = TrendTextBox.Text + " (using two deviations per point, one for the shift in X)"
         End If

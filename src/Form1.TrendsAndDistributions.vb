@@ -11,7 +11,7 @@ Partial Public Class Form1
 		Dim sig2L As Single, sig2H As Single, nlim As Integer
 		Dim tlim As String
 		Dim nparfittot, I, n1, n2, n As Integer
-		Dim sin2L, sin2H, lowlim As String
+		Dim sin2L, sin2H, cilabel As String
 		Dim varrg, xvar, xmid As Single
 		Dim sig2 As Single
 		Dim xsin() As Single
@@ -114,11 +114,11 @@ Partial Public Class Form1
 		' RMS of the residuals left after all harmonics are removed.
 		sig2 = CSng(Sqrt(sig2 / nfit))
 		tlim = Format(tval, "0.###")
-        lowlim = Format(100.0# * Val(CIVal.Text), "0.####") & "% confidence level"
+        cilabel = Format(100.0# * Val(CIVal.Text), "0.####") & "% confidence level"
 		If Len(Trim(sintrnd)) > 0 Then
             TrendTextBox.Text = "In a" & Str(2 * n) & " term Fourier series analysis of the residuals the following terms were significant" & vbCrLf
 			TrendTextBox.Text = TrendTextBox.Text & sintrnd
-			TrendTextBox.Text += "where T = " & tlim & " at the " & lowlim & vbCrLf
+			TrendTextBox.Text += "where T = " & tlim & " at the " & cilabel & vbCrLf
 			nlim = nfit - 2 * nparfittot
 			' A degree-of-freedom count below 1 is replaced by 1 before it reaches CHISQ.
 			If nlim < 1 Then nlim = 1
@@ -130,9 +130,9 @@ Partial Public Class Form1
 			' smaller limit and is printed first.
 			sin2H = FormatParameter(CSng(sig2 * Sqrt(nlim / sig2L)), 0.0#, 4, 0)
 			sin2L = FormatParameter(CSng(sig2 * Sqrt(nlim / sig2H)), 0.0#, 4, 0)
-            TrendTextBox.Text = TrendTextBox.Text & "This analysis suggests " & sin2H & " < σ < " & sin2L & " due to random error at the " & lowlim & vbCrLf
+            TrendTextBox.Text = TrendTextBox.Text & "This analysis suggests " & sin2H & " < σ < " & sin2L & " due to random error at the " & cilabel & vbCrLf
 		Else
-            TrendTextBox.Text = "A Fourier series analysis of the residuals showed no significant trend at the " & lowlim
+            TrendTextBox.Text = "A Fourier series analysis of the residuals showed no significant trend at the " & cilabel
 		End If
 		nparfit = nparfittot
 		' These menus stay disabled until resetfit runs the fit again.
@@ -159,18 +159,18 @@ Partial Public Class Form1
 		psin.Dispose()
 	End Sub
 	Private Sub resetfit()
-		Dim sigLO, sigHI As Single
+		Dim lowsave, highsave As Single
 		If nitr > 1 Then nitr = nitr - 1
 		' The fit must use the range it was made on. The displayed range is swapped for
 		' nlofit..nhifit during IterFit and then put back.
 		If HighIndex <> CInt(nhifit) Or LowIndex <> CInt(nlofit) Then
-			sigLO = LowIndex
-			sigHI = HighIndex
+			lowsave = LowIndex
+			highsave = HighIndex
 			LowIndex = CInt(nlofit)
 			HighIndex = CInt(nhifit)
 			IterFit(0)
-			LowIndex = CInt(sigLO)
-			HighIndex = CInt(sigHI)
+			LowIndex = CInt(lowsave)
+			HighIndex = CInt(highsave)
 		Else
 			setyaxis()
 			IterFit(0)
@@ -198,21 +198,21 @@ Partial Public Class Form1
     Public Function tvalcalc(ByVal ndf As Integer, ByVal target As Single) As Single
         'Finds the value of t for ndf degrees of freedom at the confidence level target,
         'using the incomplete Beta function.
-        Dim A, X, ci, floold, flo, fstep As Single
+        Dim A, X, tt, floold, flo, fstep As Single
         Dim f As Double
         Dim m As Integer
         A = CSng(ndf / 2.0#)
         X = 0.5!
         flo = 0.0!
-        ci = 0.0!
+        tt = 0.0!
         fstep = 1.0!
         m = 0
         ' Secant search on t that starts from 0, with the first trial at t=1. It stops when the
         ' step drops under 0.0005 or after 30 steps, and returns the last trial either way.
         Do While Math.Abs(fstep) > 0.0005
             floold = flo
-            ci = ci + fstep
-            f = ndf / (ndf + ci * ci)
+            tt = tt + fstep
+            f = ndf / (ndf + tt * tt)
             flo = 1.0! - betai(A, X, f)
             If f = 0.0# Then MsgBox("Continued Fraction evaluation of the incomplete" & vbCrLf & "Beta function did not converge when calculating the" & vbCrLf & "value of t for the selected confidence limit")
             fstep = fstep * (target - flo) / (flo - floold)
@@ -221,7 +221,7 @@ Partial Public Class Form1
                 MsgBox("Calculation of t value did not converge") : Exit Do
             End If
         Loop
-        tvalcalc = ci
+        tvalcalc = tt
     End Function
     Private Function Fcalc(ByVal ndf1 As Integer, ByVal ndf2 As Integer, ByVal ci As Single) As Single
         'could be used in finding the correct value for F for different ndf's.
@@ -530,22 +530,22 @@ Partial Public Class Form1
             MsgBox("The maximum value for the confidence level is 0.999 999")
             CIVal.Text = "0.999999" : CI = 0.999999!
         End If
-        Dim level As Integer
+        Dim ndf As Integer
         Dim tlim, slow, shi As Single
-        level = nfit + 1 - nparkeep
+        ndf = nfit + 1 - nparkeep
         tlim = CSng(Val(CIVal.Text))
-        tval = tvalcalc(level, tlim)
+        tval = tvalcalc(ndf, tlim)
         TVALBox.Text = Format(tval, "0.00##")
         ConfidenceLimitFactor = CINORM(tlim)
         NValBox.Text = Format(ConfidenceLimitFactor, "0.00##")
         parreport(2)
-        sh2 = CSng(level)
-        sl2 = CSng(level)
+        sh2 = CSng(ndf)
+        sl2 = CSng(ndf)
         ' sh2 receives the lower chi-square value and sl2 the upper, so slow, which divides by
         ' sl2, is the lower σ limit. 0.5 + CI/2 makes the limits two-sided.
-        CHISQ(level, CSng(0.5# + Val(CIVal.Text) / 2.0#), sh2, sl2)
-        slow = CType(FormatParameter(CSng(StandardDeviation * Sqrt(level / sl2)), 0.0!, 4, ney), Single)
-        shi = CType(FormatParameter(CSng(StandardDeviation * Sqrt(level / sh2)), 0.0!, 4, ney), Single)
+        CHISQ(ndf, CSng(0.5# + Val(CIVal.Text) / 2.0#), sh2, sl2)
+        slow = CType(FormatParameter(CSng(StandardDeviation * Sqrt(ndf / sl2)), 0.0!, 4, ney), Single)
+        shi = CType(FormatParameter(CSng(StandardDeviation * Sqrt(ndf / sh2)), 0.0!, 4, ney), Single)
         ChiSqBox.Text = slow & " < σ < " & shi
         ' The outlier test depends on ConfidenceLimitFactor, so outliers are identified again
         ' after it changes.

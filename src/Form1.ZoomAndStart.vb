@@ -12,10 +12,10 @@ Partial Public Class Form1
 #Region " Selection box help text "
 
     Private Sub SelBoxHelp()
-        ' HasEstimate starts True, so the first call always shows the help. After that, help
+        ' firstShow starts True, so the first call always shows the help. After that, help
         ' appears only while the trend box is empty.
-        Static HasEstimate As Boolean = True
-        If TrendTextBox.Text = "" Or HasEstimate Then
+        Static firstShow As Boolean = True
+        If TrendTextBox.Text = "" Or firstShow Then
             ' The current text is saved so selcancel can put it back when the box is erased.
             TRtbtxt = TrendTextBox.Text
             TrendTextBox.Text = "To select a region of data:" & ControlChars.CrLf _
@@ -33,7 +33,7 @@ Partial Public Class Form1
             & "See Help Menu:  'Selecting Data' for more information"
             TRtbLbl.Visible = True
             TrendTextBox.Visible = True
-            HasEstimate = False
+            firstShow = False
         End If
     End Sub
 
