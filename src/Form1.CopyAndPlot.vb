@@ -245,7 +245,7 @@ Partial Public Class Form1
 
         ' A graph copied without tick marks and axis values (gtype 1) skips them.
         If gtype = 1 And Not gcpy.ChkBoxTck.Checked Then Exit Sub
-        xi = Convert.ToSingle(ymax - ymin)
+        xi = ymax - ymin
         ' Scientific format exposes the power of ten of one tenth of the range, e.g. a range of 37
         ' gives 3.7 and exponent 0, so steps are tried as 1, 2 and 5 times that power.
         lys = Format(xi / 10, "E")
@@ -265,7 +265,7 @@ Partial Public Class Form1
         ' Int rounds toward minus infinity, so this is the multiple of the step at or below ymin
         ' even for negative values; the loop below raises it to the first multiple at or above
         ' ymin.
-        ytu = Int(Convert.ToSingle(ymin) / incr) * incr
+        ytu = Int(ymin / incr) * incr
         ytb = ytu
         While ytu < ymin : ytu += incr : End While
         YTM = ytu : YTinc = incr
@@ -305,7 +305,7 @@ Partial Public Class Form1
         Next i
 
         'set inc and associated variables for x axis
-        xi = Convert.ToSingle(xmax - xmin)
+        xi = xmax - xmin
         lys = Format(xi / 10, "E")
         loint = lys.IndexOf("E")
         exOfinc = Val(lys.Substring(loint + 1))
@@ -322,7 +322,7 @@ Partial Public Class Form1
         End While
         ' From here incTicX holds the chosen x step rather than the multiplier used in the search.
         incTicX = incr
-        xtu = Int(Convert.ToSingle(xmin) / incTicX) * incTicX
+        xtu = Int(xmin / incTicX) * incTicX
         xtb = xtu
         While xtu < xmin : xtu += incTicX : End While
         XTM = xtu : XTinc = incTicX

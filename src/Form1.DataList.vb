@@ -65,22 +65,22 @@ Partial Public Class Form1
         ' never affect the exponents.
         For i = 0 To nval
             If XStrings(i) = "NaN" Then Continue For
-            max = CSng(Math.Abs(XData(i))) : May = CSng(Math.Abs(YData(i))) : mxw = CSng(Math.Abs(Weights(i)))
+            max = Math.Abs(XData(i)) : May = Math.Abs(YData(i)) : mxw = Math.Abs(Weights(i))
             Exit For
         Next
         For i = 0 To nval
             If XStrings(i) = "NaN" Then Continue For
-            If Math.Abs(XData(i)) > max Then max = CSng(Math.Abs(XData(i)))
-            If Math.Abs(YData(i)) > May Then May = CSng(Math.Abs(YData(i)))
-            If Math.Abs(Weights(i)) > mxw Then mxw = CSng(Math.Abs(Weights(i)))
+            If Math.Abs(XData(i)) > max Then max = Math.Abs(XData(i))
+            If Math.Abs(YData(i)) > May Then May = Math.Abs(YData(i))
+            If Math.Abs(Weights(i)) > mxw Then mxw = Math.Abs(Weights(i))
         Next i
         ' Exponents count powers of 1000 and are taken from each column's largest absolute value.
         ' Example: 45000 gives Int(4.65 / 3) = 1, so values are divided by 1000 and shown with
         ' E+03. 0.002 gives Int(-0.9) = -1, shown as 2 with E-03. Here ney holds the Y
         ' exponent.
-        ney = CInt(Int(Math.Log10(May) / 3))
-        nex = CInt(Int(Math.Log10(max) / 3))
-        newt = CInt(Int(Math.Log10(mxw) / 3))
+        ney = Int(Math.Log10(May) / 3)
+        nex = Int(Math.Log10(max) / 3)
+        newt = Int(Math.Log10(mxw) / 3)
         ' Maxima strictly between 0.1 and 1 would otherwise get exponent -1. Example: 0.5 gives
         ' Int(-0.1) = -1, which this resets to 0.
         If max < 1 And max > 0.1 Then nex = 0
@@ -244,7 +244,7 @@ Partial Public Class Form1
 
         ' Adjust textbox1 and textbox2 and datalv position and size
         InputLabel.Top = TextBox1.Top - InputLabel.Height
-        TextBox1.Width = CInt(Me.Width / 3)
+        TextBox1.Width = Me.Width / 3
         TextBox1.Height = Me.Height - Me.Top - TextBox1.Top - 48
 
         UnparsedLV.Top = TextBox1.Top : DataLV.Top = UnparsedLV.Top
@@ -696,8 +696,8 @@ Partial Public Class Form1
             sbx1.X = dpt(isbxlo).X - idw : sbx2.X = dpt(isbxhi).X + idw
             ' Pixel to data X conversion. Example: PlotOriginX = 60, XScale = 50 pixels per unit
             ' and a pixel of 160 give xmin + 2.
-            xsbx1 = CSng(xmin + (sbx1.X - PlotOriginX) / XScale)
-            xsbx2 = CSng(xmin + (sbx2.X - PlotOriginX) / XScale)
+            xsbx1 = xmin + (sbx1.X - PlotOriginX) / XScale
+            xsbx2 = xmin + (sbx2.X - PlotOriginX) / XScale
             MenuViewSelectBox.Checked = True
             If idpton Then idpt_erase()
             selectbox()
@@ -749,7 +749,7 @@ Partial Public Class Form1
 
         ' Half the marker size. Example: idw = 7 gives p = 3, a 7-pixel circle centred on the
         ' point.
-        p = CInt((idw - 1) / 2)
+        p = (idw - 1) / 2
         If lgrph Then
 
             ' The previous crosshair is erased first, so only one is shown.
@@ -785,7 +785,7 @@ Partial Public Class Form1
         Dim erapen As Pen = New Pen(backcolor, igdpw)
         Dim clrpen As Pen = New Pen(Color.White, 1)
         Dim grpen As Pen = New Pen(backcolor, gpn.Width)
-        m = CInt(((idw - 1) / 2))
+        m = ((idw - 1) / 2)
 
         grph.FillRectangle(Brushes.White, Titlerec)
 

@@ -90,9 +90,9 @@ Partial Public Class Form1
         'the test on Pts3c serves to identify those cases for which the 
         'data are too noisy or contain to many missing points to provide 
         'a reliable method for determining Co and C1
-        indexPts3c = CInt(System.Math.Max(nxyin / 10, 4))
+        indexPts3c = System.Math.Max(nxyin / 10, 4)
         ni = System.Math.Min(i0pos, i0neg)
-        tol = CSng(System.Math.Max(System.Math.Sqrt(nxyin + 1), (nxyin - 1) / 10))
+        tol = System.Math.Max(System.Math.Sqrt(nxyin + 1), (nxyin - 1) / 10)
         ' If the points lie mostly on one side of the chord from the first point to the last, one
         ' asymptote is not reached. With nxyin = 100, tol = max(10.05, 9.9), so 10 or fewer points
         ' on the minority side mark a partial interface.
@@ -130,7 +130,7 @@ Partial Public Class Form1
             maxslope = 0.0#
             ' A sliding window of 2·ic + 1 points is used. For nxyin = 100, ic = 5, so it has 11
             ' points and k runs from 5 to 95.
-            ic = CInt(System.Math.Sqrt(nxyin) / 2)
+            ic = System.Math.Sqrt(nxyin) / 2
             For k = ic To nxyin - ic
                 xyline(k - ic, k + ic, ptc, im, wslope)
                 If Abs(wslope) > maxslope Then
@@ -141,9 +141,9 @@ Partial Public Class Form1
             ' A maximum at either end of the search range may lie further out, so it is pushed
             ' half a window outward. ic = 5 gives CInt(2.5) = 2 under banker's rounding.
             If imslope = ic Then
-                imslope = CInt(imslope - ic / 2)
+                imslope = imslope - ic / 2
             ElseIf imslope = nxyin - ic Then
-                imslope = CInt(imslope + ic / 2)
+                imslope = imslope + ic / 2
             End If
             ptc = XInput(imslope)
             indestype = 1
@@ -158,7 +158,7 @@ Partial Public Class Form1
         For k = 0 To nxyin
             If XInput(k) > ptc Then Exit For
         Next k
-        indexPts3c = CInt(System.Math.Sqrt(nxyin + 1))
+        indexPts3c = System.Math.Sqrt(nxyin + 1)
         ' An asymptote is averaged only with more than 2·√(nxyin + 1) points on its side, and
         ' never on the side flagged as missing.
         If k > 2 * indexPts3c And IFCHK(0) = 1 And iasymp <> 2 Then Coefficients(0) = AverageY(0, indexPts3c)
@@ -184,7 +184,7 @@ Partial Public Class Form1
         ' tolerance is the relative noise, capped at 1%. The loops below read XTransitionMin and
         ' XTransitionMax, so DELX must run first.
         IFC(3) = 1
-        StandardDeviation = CType(rmsin(), Single)
+        StandardDeviation = rmsin()
         tol = StandardDeviation / yspan
         If tol > 0.01 Then tol = 0.01
         DELX(tol, 0)
@@ -206,13 +206,13 @@ Partial Public Class Form1
             ' For noisy data with a wide transition (Do over a tenth of the X span) and at most
             ' two leading points, the first √nxyin points are used instead.
             If asymsign And (ni <= 2) And Coefficients(3) > (XInput(nxyin) - XInput(0)) / 10 Then
-                ni = CInt(System.Math.Sqrt(nxyin))
+                ni = System.Math.Sqrt(nxyin)
             End If
             ' With two or fewer points no line is fitted. The level is averaged and the existing
             ' slope coefficient is kept.
             If ni <= 2 Or IFCHK(5) = 0 Then
                 im = AverageY(0, ni)
-                slope = CSng(Coefficients(5))
+                slope = Coefficients(5)
             Else
                 xyline(0, ni, ptc, im, slope)
                 ' if the derivative is too small then set the deriviatve to 0
@@ -232,13 +232,13 @@ Partial Public Class Form1
         End If
         If iasymp <> 1 And (IFCHK(1) = 1 Or IFCHK(6) = 1) Then
             If asymsign And (nxyin - npts) < 2 And Coefficients(3) > (XInput(nxyin) - XInput(0)) / 10 Then
-                npts = CInt(nxyin - System.Math.Sqrt(nxyin))
+                npts = nxyin - System.Math.Sqrt(nxyin)
             End If
             ' Here the slope is fitted only when more than two points remain and ABStartbox is
             ' checked. Otherwise Coefficients(6) is kept.
             If (nxyin - npts) <= 2 Or Not (ABStartbox.Checked) Then
                 im = AverageY(npts, nxyin)
-                slope = CSng(Coefficients(6))
+                slope = Coefficients(6)
             Else
                 xyline(npts, nxyin, ptc, im, slope)
                 ' if the derivative is too small then set the deriviatve to 0
@@ -258,9 +258,9 @@ Partial Public Class Form1
         End If
         'improves the estimate of C2 and C3
         If asymsign And (Abs(Coefficients(5)) > 0 Or Abs(Coefficients(6)) > 0) Then
-            ptc = CSng(Coefficients(2))
-            bc = CSng(Coefficients(3))
-            StandardDeviation = CType(rmsin(), Single)
+            ptc = Coefficients(2)
+            bc = Coefficients(3)
+            StandardDeviation = rmsin()
             'trial and error xo udpate assuming a and b iare correct
             If IFCHK(2) = 1 Then Coefficients(2) = estimX0()
             If IFCHK(3) = 1 Then Coefficients(3) = EstimDo()
@@ -278,8 +278,8 @@ Partial Public Class Form1
         If iasymp > 0 And IFCHK(imp) = 1 Then
             ' tol is reused here as the fraction of the step completed at the end point on the
             ' missing side. The sign factor 1 - 2·imp is +1 when imp = 0 and -1 when imp = 1.
-            tol = CSng(((XInput(ilastin) - Coefficients(2)) / Coefficients(3)))
-            tol = CSng(1 / (1 + System.Math.Exp((1 - 2 * imp) * tol)))
+            tol = (XInput(ilastin) - Coefficients(2)) / Coefficients(3)
+            tol = 1 / (1 + System.Math.Exp((1 - 2 * imp) * tol))
             ' This solves Y = C(other) + (C(missing) - C(other))·f for the missing asymptote. With
             ' C0 = 0, Xo = 5, Do = 1 and a last point X = 6, Y = 0.5: f = 1/(1 + e^-1) = 0.731, so
             ' C1 = 0.684.
@@ -291,7 +291,7 @@ Partial Public Class Form1
         StandardDeviation = ComputeStatistics()
         ' The degrees of freedom are HighIndex - LowIndex, and the confidence level comes from
         ' CIVal. Val gives 0 for non-numeric text.
-        tval = tvalcalc(HighIndex - LowIndex, CSng(Val(CIVal.Text)))
+        tval = tvalcalc(HighIndex - LowIndex, Val(CIVal.Text))
         If IFCHK(3) = 1 Then
             If D0est > sD0est Then
                 Coefficients(3) = D0est
@@ -323,7 +323,7 @@ Partial Public Class Form1
         If rptest Then
             Try
                 ' TPBox holds a percentage, so 5 becomes 0.05.
-                tol = CSng(Val(TPBox.Text) / 100)
+                tol = Val(TPBox.Text) / 100
                 DELX(tol, 0)
                 Estimon = True
                 estimdraw()
@@ -351,7 +351,7 @@ Partial Public Class Form1
         '(Xin(isbxlo),Yin(isbxlo)) determines the x-axis intercept for the first line
 
         If isbxlo = 0 Then
-            a = CSng(YInput(0))
+            a = YInput(0)
             b = 0.0#
         Else
             xyline(0, isbxlo, ds, a, b)
@@ -363,10 +363,10 @@ Partial Public Class Form1
 
 
         If rptest Then
-            ScratchPoint.X = CInt(PlotOriginX + (XInput(0) - xmin) * XScale)
-            ScratchPoint.Y = CInt(PlotOriginY - (a + b * XInput(0) - ymin) * YScale)
-            pt2.X = CInt(PlotOriginX + (XInput(isbxlo) - xmin) * XScale)
-            pt2.Y = CInt(PlotOriginY - (a + b * XInput(isbxlo) - ymin) * YScale)
+            ScratchPoint.X = PlotOriginX + (XInput(0) - xmin) * XScale
+            ScratchPoint.Y = PlotOriginY - (a + b * XInput(0) - ymin) * YScale
+            pt2.X = PlotOriginX + (XInput(isbxlo) - xmin) * XScale
+            pt2.Y = PlotOriginY - (a + b * XInput(isbxlo) - ymin) * YScale
             grph.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
             TrendTextBox.Text = "C0 = " + Str(a) + "  C1 = " + Str(b)
         End If
@@ -378,7 +378,7 @@ Partial Public Class Form1
         'isbxhi, Yin(isbxhi) determines the x-axis intercept for the first line
 
         If isbxhi = nxyin Then
-            a = CSng(YInput(nxyin))
+            a = YInput(nxyin)
             b = 0.0#
         Else
             xyline(isbxhi, nxyin, ds, a, b)
@@ -391,10 +391,10 @@ Partial Public Class Form1
         IFCHK(6) = 1
 
         If rptest Then
-            ScratchPoint.X = CInt(PlotOriginX + (XInput(isbxhi) - xmin) * XScale)
-            ScratchPoint.Y = CInt(PlotOriginY - (a + b * XInput(isbxhi) - ymin) * YScale)
-            pt2.X = CInt(PlotOriginX + (XInput(nxyin) - xmin) * XScale)
-            pt2.Y = CInt(PlotOriginY - (a + b * XInput(nxyin) - ymin) * YScale)
+            ScratchPoint.X = PlotOriginX + (XInput(isbxhi) - xmin) * XScale
+            ScratchPoint.Y = PlotOriginY - (a + b * XInput(isbxhi) - ymin) * YScale
+            pt2.X = PlotOriginX + (XInput(nxyin) - xmin) * XScale
+            pt2.Y = PlotOriginY - (a + b * XInput(nxyin) - ymin) * YScale
             grph.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
             TrendTextBox.Text = TrendTextBox.Text + Chr(13) + Chr(10) + "C0 = " + Str(a) + "  C1 = " + Str(b)
         End If
@@ -402,14 +402,14 @@ Partial Public Class Form1
         'extrapolate the linear region in the transition using the selection box
         'find line joining selection box corners
         If isbxlo >= isbxhi Then
-            x1 = CSng(xmin + (selbox.Left - PlotOriginX) / XScale)
-            x2 = CSng(xmin + (selbox.Right - PlotOriginX) / XScale)
+            x1 = xmin + (selbox.Left - PlotOriginX) / XScale
+            x2 = xmin + (selbox.Right - PlotOriginX) / XScale
             If Coefficients(0) < Coefficients(1) Then
-                y1 = CSng(ymin + (PlotOriginY - selbox.Bottom) / YScale)
-                y2 = CSng(ymin + (PlotOriginY - selbox.Top) / YScale)
+                y1 = ymin + (PlotOriginY - selbox.Bottom) / YScale
+                y2 = ymin + (PlotOriginY - selbox.Top) / YScale
             Else
-                y1 = CSng(ymin + (PlotOriginY - selbox.Top) / YScale)
-                y2 = CSng(ymin + (PlotOriginY - selbox.Bottom) / YScale)
+                y1 = ymin + (PlotOriginY - selbox.Top) / YScale
+                y2 = ymin + (PlotOriginY - selbox.Bottom) / YScale
             End If
             b = CSng((y2 - y1) / (x2 - x1))
             a = y1 - b * x1
@@ -426,7 +426,7 @@ Partial Public Class Form1
         'maximum height of the derivative = steepness / (4*b) = 1/Do requires
         'knowlege of Do, find Xo from intersections of the two tangent with the steep line
 
-        ds = CSng((2 * a - Coefficients(0) - Coefficients(1)) / (Coefficients(5) + Coefficients(6) - 2 * b))
+        ds = (2 * a - Coefficients(0) - Coefficients(1)) / (Coefficients(5) + Coefficients(6) - 2 * b)
         Coefficients(0) = Coefficients(0) + Coefficients(5) * ds
         Coefficients(1) = Coefficients(1) + Coefficients(6) * ds
         Coefficients(2) = ds   ' x0= ds
@@ -434,10 +434,10 @@ Partial Public Class Form1
         ' as the lower index and ifithi as the upper. A box with five or fewer points is used whole.
         If isbxhi > isbxlo Then
             If isbxhi - isbxlo > 5 Then
-                x1 = CSng(Abs(XInput(isbxlo) - ds))
+                x1 = Abs(XInput(isbxlo) - ds)
                 ifithi = isbxlo
                 For x = isbxlo To isbxhi
-                    x2 = CSng(Abs(XInput(x) - ds))
+                    x2 = Abs(XInput(x) - ds)
                     If x2 < x1 Then
                         x1 = x2
                         ifithi = x
@@ -457,16 +457,16 @@ Partial Public Class Form1
         StandardDeviation = ComputeStatistics()
         'Draw a line depecting the transition midpoint
         If rptest Then
-            ScratchPoint.X = CInt(PlotOriginX + (XInput(0) - xmin) * XScale)
-            ScratchPoint.Y = CInt(PlotOriginY - (Coefficients(0) + Coefficients(5) * (XInput(0) - Coefficients(2)) - ymin) * YScale)
-            pt2.X = CInt(PlotOriginX + (Coefficients(2) - xmin) * XScale)
-            pt2.Y = CInt(PlotOriginY - (Coefficients(0) - ymin) * YScale)
+            ScratchPoint.X = PlotOriginX + (XInput(0) - xmin) * XScale
+            ScratchPoint.Y = PlotOriginY - (Coefficients(0) + Coefficients(5) * (XInput(0) - Coefficients(2)) - ymin) * YScale
+            pt2.X = PlotOriginX + (Coefficients(2) - xmin) * XScale
+            pt2.Y = PlotOriginY - (Coefficients(0) - ymin) * YScale
             grph.DrawLine(Pens.LightBlue, ScratchPoint, pt2)
 
-            ScratchPoint.X = CInt(PlotOriginX + (XInput(isbxlo) - xmin) * XScale)
-            ScratchPoint.Y = CInt(PlotOriginY - (a + b * (XInput(isbxlo) - ds) - ymin) * YScale)
-            pt2.X = CInt(PlotOriginX + (XInput(isbxhi) - xmin) * XScale)
-            pt2.Y = CInt(PlotOriginY - (a + b * (XInput(isbxhi) - ds) - ymin) * YScale)
+            ScratchPoint.X = PlotOriginX + (XInput(isbxlo) - xmin) * XScale
+            ScratchPoint.Y = PlotOriginY - (a + b * (XInput(isbxlo) - ds) - ymin) * YScale
+            pt2.X = PlotOriginX + (XInput(isbxhi) - xmin) * XScale
+            pt2.Y = PlotOriginY - (a + b * (XInput(isbxhi) - ds) - ymin) * YScale
             grph.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
             TrendTextBox.Text = TrendTextBox.Text + Chr(13) + Chr(10) + "Initial Estimates calculated from above lines with Xo=0 as origin"
         End If

@@ -38,15 +38,15 @@ Partial Public Class Form1
             gdo(k) = 2 * r(k) / fd
             gq(k) = -d(k) * d(k) * ex / fd
         Next
-        XTransitionMin = CSng(Coefficients(2) + d(0))
-        XTransitionMax = CSng(Coefficients(2) + d(1))
+        XTransitionMin = Coefficients(2) + d(0)
+        XTransitionMax = Coefficients(2) + d(1)
         w = d(1) - d(0)
-        DXTRI = CSng(w)
+        DXTRI = w
         ' η is the offset of the interval's centre from Xo as a fraction of its width,
         ' (Xmin + Xmax - 2·Xo)/(Xmax - Xmin): 0 for Q = 0, negative when the interval reaches
         ' further below Xo than above it (Q > 0).
-        ETA = CSng((d(1) + d(0)) / w)
-        QD0 = CSng(Coefficients(3) * Coefficients(4))
+        ETA = (d(1) + d(0)) / w
+        QD0 = Coefficients(3) * Coefficients(4)
 
         ' VCV rows and columns follow IPINDX, the fitted parameters of the last Ortho call. Do (3)
         ' and Q (4) count only while still fitted.
@@ -63,13 +63,13 @@ Partial Public Class Form1
         If i3 >= 0 And i4 >= 0 Then v34 = VCV(i3, i4)
         a3 = gdo(1) - gdo(0)
         a4 = gq(1) - gq(0)
-        UDXTRI = CSng(tval * Sqrt(a3 * a3 * v33 + 2 * a3 * a4 * v34 + a4 * a4 * v44))
+        UDXTRI = tval * Sqrt(a3 * a3 * v33 + 2 * a3 * a4 * v34 + a4 * a4 * v44)
         a3 = ((gdo(1) + gdo(0)) * w - (d(1) + d(0)) * a3) / (w * w)
         a4 = ((gq(1) + gq(0)) * w - (d(1) + d(0)) * a4) / (w * w)
-        UETA = CSng(tval * Sqrt(a3 * a3 * v33 + 2 * a3 * a4 * v34 + a4 * a4 * v44))
+        UETA = tval * Sqrt(a3 * a3 * v33 + 2 * a3 * a4 * v34 + a4 * a4 * v44)
         a3 = Coefficients(4)
         a4 = Coefficients(3)
-        UQD0 = CSng(tval * Sqrt(a3 * a3 * v33 + 2 * a3 * a4 * v34 + a4 * a4 * v44))
+        UQD0 = tval * Sqrt(a3 * a3 * v33 + 2 * a3 * a4 * v34 + a4 * a4 * v44)
 
         If icon = 2 Then
             TrendTextBox.Text = TrendTextBox.Text & "The interface is " & Format(tol, "0.##%") & " complete at X = " & FormatParameter(XTransitionMin, 0, 4, nex) & _
@@ -115,17 +115,17 @@ Partial Public Class Form1
         Try
             XVAL = XTransitionMin
             DERIV(-1)
-            y1 = CSng(PlotOriginY - (YCalculated - ymin) * YScale)
+            y1 = PlotOriginY - (YCalculated - ymin) * YScale
             XVAL = XTransitionMax
             DERIV(-1)
-            y2 = CSng(PlotOriginY - (YCalculated - ymin) * YScale)
+            y2 = PlotOriginY - (YCalculated - ymin) * YScale
             x1 = CSng(PlotOriginX + (XTransitionMin - xmin) * XScale)
             x2 = CSng(PlotOriginX + (XTransitionMax - xmin) * XScale)
             grph.SetClip(xyarea)
             grph.DrawRectangle(New Pen(colordr, 1), Min(x1, x2), Min(y1, y2), Abs(x2 - x1), Abs(y2 - y1))
             grph.SetClip(g_area)
             grph.FillRectangle(Brushes.White, Titlerec)
-            grph.DrawString("Initial estimate from the " & estype(indestype), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+            grph.DrawString("Initial estimate from the " & estype(indestype), xyfont, Brushes.Black, PlotOriginX, LbltextY)
         Catch
         End Try
     End Sub
@@ -134,12 +134,12 @@ Partial Public Class Form1
     ''' Draws the interval between the TPBox percentage and its complement, with its bounds and width.
     ''' </summary>
     Private Sub drawtr()
-        DELX(CSng(Val(TPBox.Text) / 100), 0)
+        DELX(Val(TPBox.Text) / 100, 0)
         estimdraw()
         Try
             grph.FillRectangle(Brushes.White, Titlerec)
             grph.DrawString("Interface from " & Trim(TPBox.Text) & "% to " & Trim(Str(100 - Val(TPBox.Text))) & "% complete:  X = " & FormatParameter(XTransitionMin, 0, 4, nex) & _
-                " to " & FormatParameter(XTransitionMax, 0, 4, nex) & ", width = " & FormatParameter(DXTRI, 0, 4, nex), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+                " to " & FormatParameter(XTransitionMax, 0, 4, nex) & ", width = " & FormatParameter(DXTRI, 0, 4, nex), xyfont, Brushes.Black, PlotOriginX, LbltextY)
         Catch
         End Try
     End Sub
@@ -155,7 +155,7 @@ Partial Public Class Form1
         Try
             grph.FillRectangle(Brushes.White, Titlerec)
             grph.DrawString("Statistically significant interface:  X = " & FormatParameter(xstattrm, 0, 4, nex) & " to " & FormatParameter(xstattrp, 0, 4, nex) & _
-                ", width = " & FormatParameter(statwdth, 0, 4, nex), xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+                ", width = " & FormatParameter(statwdth, 0, 4, nex), xyfont, Brushes.Black, PlotOriginX, LbltextY)
         Catch
         End Try
     End Sub

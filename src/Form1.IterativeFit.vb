@@ -129,7 +129,7 @@ Partial Public Class Form1
         Else
             ' The argument is 1 - 2(1 - c), so c = 0.95 passes 0.9. The t-value step inside
             ' the loop calls CINORM with c unchanged.
-            ConfidenceLimitFactor = CINORM(CSng(1 - 2 * (1 - Val(CIVal.Text))))
+            ConfidenceLimitFactor = CINORM(1 - 2 * (1 - Val(CIVal.Text)))
         End If
 
         If MenuToolsLog.Checked AndAlso Not restarted Then logresults(2)
@@ -138,8 +138,8 @@ Partial Public Class Form1
         ' them.
         istrlo = LowIndex + 2
         istrhi = HighIndex - 2
-        xstattrp = CSng(XData(istrhi))
-        xstattrm = CSng(XData(istrlo))
+        xstattrp = XData(istrhi)
+        xstattrm = XData(istrlo)
 
         ' sdio starts at the initial standard deviation and then tracks the lowest one seen.
         ' All three history levels start at the initial estimates, so an early rollback
@@ -176,7 +176,7 @@ Partial Public Class Form1
             ihi = HighIndex
             ilo = LowIndex
             ntested = 0
-            ctr = CSng((Coefficients(0) + Coefficients(1)) / 2)
+            ctr = (Coefficients(0) + Coefficients(1)) / 2
 
             'Find the data bracketing the midpoint of the interface
             If Coefficients(0) < Coefficients(1) Then
@@ -213,7 +213,7 @@ Partial Public Class Form1
             ' This is the noise as a fraction of the step height: s = 0.2 with A = 0 and B =
             ' 10 gives 0.02. It is passed to DELX, and the bounds are read back from
             ' XTransitionMax and XTransitionMin.
-            fval = CSng(Abs(StandardDeviation / (Coefficients(1) - Coefficients(0))))
+            fval = Abs(StandardDeviation / (Coefficients(1) - Coefficients(0)))
             DELX(fval, 0)
             xstattrp = XTransitionMax
             xstattrm = XTransitionMin
@@ -222,14 +222,14 @@ Partial Public Class Form1
             ntrvl = xstattrp - xstattrm
             ' The search half-width never falls below twice the spacing of the bracketing
             ' pair.
-            ntrvl = CSng(Max(ntrvl, 2 * Abs(XData(ihi) - XData(ilo))))
-            CHISQ(ndf, CSng(Val(CIVal.Text)), chisqlo, chisqhi)
-            ConfidenceLimitFactor = CINORM(CSng(1 - 2 * (1 - Val(CIVal.Text))))
+            ntrvl = Max(ntrvl, 2 * Abs(XData(ihi) - XData(ilo)))
+            CHISQ(ndf, Val(CIVal.Text), chisqlo, chisqhi)
+            ConfidenceLimitFactor = CINORM(1 - 2 * (1 - Val(CIVal.Text)))
             ' Umax scales the minimum standard deviation up to its chi-squared upper bound. A
             ' factor of 2 with sdio = 0.1, ndf = 20 and chisqlo = 10 gives 2 × 0.1 × √2 ≈ 0.28.
-            Umax = CSng(ConfidenceLimitFactor * sdio * Sqrt(ndf / chisqlo))
+            Umax = ConfidenceLimitFactor * sdio * Sqrt(ndf / chisqlo)
             'Prevent the limit from exceeding a quarter of the asymptote difference
-            If Umax > Abs((Coefficients(1) - Coefficients(0)) / 4) Then Umax = CSng(Abs((Coefficients(1) - Coefficients(0)) / 4))
+            If Umax > Abs((Coefficients(1) - Coefficients(0)) / 4) Then Umax = Abs((Coefficients(1) - Coefficients(0)) / 4)
 
             'Search for the first and last data in the interface
             ilo1 = 0
@@ -246,14 +246,14 @@ Partial Public Class Form1
                             ilo1 = ii
                         End If
                         'Test for significance of data
-                        yinc = CSng(Umax / Sqrt(Weights(ii)))
+                        yinc = Umax / Sqrt(Weights(ii))
 
                         ' Parameters 5 and 7 are the linear and quadratic slope terms of the
                         ' Coefficients(0) asymptote, and 6 and 8 those of the Coefficients(1)
                         ' asymptote, all measured from Xo.
-                        xoff = CSng(XData(ii) - Coefficients(2))
-                        aval = CSng(Coefficients(0) + Coefficients(5) * xoff + Coefficients(7) * xoff * xoff)
-                        bval = CSng(Coefficients(1) + Coefficients(6) * xoff + Coefficients(8) * xoff * xoff)
+                        xoff = XData(ii) - Coefficients(2)
+                        aval = Coefficients(0) + Coefficients(5) * xoff + Coefficients(7) * xoff * xoff
+                        bval = Coefficients(1) + Coefficients(6) * xoff + Coefficients(8) * xoff * xoff
 
                         ' And binds tighter than Or, so this is two complete tests: a point
                         ' counts only if it lies strictly between the two asymptote curves and
@@ -299,24 +299,24 @@ Partial Public Class Form1
             istrlo = jlo + 1
             istrhi = jhi - 1
 
-            statwdth = CSng(XData(jhi) - XData(jlo))
+            statwdth = XData(jhi) - XData(jlo)
 
             'Trap for statwdth = 0
-            If statwdth = 0 Then statwdth = CSng((XData(HighIndex) - XData(LowIndex)) / (HighIndex - LowIndex))
+            If statwdth = 0 Then statwdth = (XData(HighIndex) - XData(LowIndex)) / (HighIndex - LowIndex)
 
             'Change statwdth if incomplete interface and interface is to one side
             If partialif And nin > 1 Then
                 'Adjust for incomplete interface
                 If iasymp = 1 Then
-                    statwdth = CSng(2 * (XData(nctr) - XData(jlo)))
+                    statwdth = 2 * (XData(nctr) - XData(jlo))
                 ElseIf iasymp = 2 Then
-                    statwdth = CSng(2 * (XData(jhi) - XData(nctr)))
+                    statwdth = 2 * (XData(jhi) - XData(nctr))
                 End If
             End If
 
             'Calculate D0max based on the statistics of the fit
-            yinc = CSng(ConfidenceLimitFactor * sdio / Sqrt(Weights(nctr)))
-            fval = CSng((Coefficients(0) - Coefficients(1)) / yinc)
+            yinc = ConfidenceLimitFactor * sdio / Sqrt(Weights(nctr))
+            fval = (Coefficients(0) - Coefficients(1)) / yinc
             ' fval keeps its sign here. It is logged, and later reused in the Do log as
             ' 1/fval.
             ftest = fval
@@ -325,9 +325,9 @@ Partial Public Class Form1
             ' 20 ≈ 3.0, so D0max ≈ 0.17 × statwdth. Ratios below 2 would make the log zero or
             ' negative, so they are replaced by 1 + e, which gives ln e = 1 and D0max = 0.5 ×
             ' statwdth.
-            If ftest < 2 Then ftest = CSng(1 + Exp(1))
-            fx = CSng(1 / Log(ftest - 1))
-            D0max = CSng(0.5 * fx * statwdth)
+            If ftest < 2 Then ftest = 1 + Exp(1)
+            fx = 1 / Log(ftest - 1)
+            D0max = 0.5 * fx * statwdth
 
             If MenuToolsLog.Checked Then
                 'Print information to log file as requested
@@ -342,7 +342,7 @@ Partial Public Class Form1
             End If
             ntrvl = statwdth
             ntrvl += ntrvl / (HighIndex - LowIndex + 1)
-            rangetxt = " between " & FormatParameter(CSng(XData(jlo)), 0, 3, nex) & " and " & FormatParameter(CSng(XData(jhi)), 0, 3, nex)
+            rangetxt = " between " & FormatParameter(XData(jlo), 0, 3, nex) & " and " & FormatParameter(XData(jhi), 0, 3, nex)
 
             'Choose only those parameters that are currently being fit
             nparfit = 0
@@ -397,7 +397,7 @@ Partial Public Class Form1
             ndf = nfit + 1 - nparfit 'Number of degrees of freedom
 
             'Calculate tvalue at clfit confidence level
-            clfit = CSng(Val(CIVal.Text))
+            clfit = Val(CIVal.Text)
             tval = tvalcalc(ndf, clfit)
             ConfidenceLimitFactor = CINORM(clfit)
             residfit = False
@@ -410,7 +410,7 @@ Partial Public Class Form1
             ' iitr - 2. A non-positive GMDT leaves gram unchanged, which gives a ratio of 1
             ' and no warning.
             oldgram = gram
-            If GMDT > 0 Then gram = CSng(GMDT)
+            If GMDT > 0 Then gram = GMDT
             Ortho(bltest)
             Gmdtcor = gram / oldgram
 
@@ -506,7 +506,7 @@ Partial Public Class Form1
             If IFC(4) = 1 And Abs(Coefficients(4)) > 0 Then
                 ' QDtst is |Q·Do| after the pending corrections. Q = 2, dQ = 3, Do = 2.5 and
                 ' dDo = 0.5 give 5 × 3 = 15, above the limit of 10.
-                QDtst = CSng(Abs((Coefficients(4) + pdelta(4)) * (Coefficients(3) + pdelta(3))))
+                QDtst = Abs((Coefficients(4) + pdelta(4)) * (Coefficients(3) + pdelta(3)))
                 If QDtst > 10 And iitr > 0 And Abs(pdelta(4)) > Abs(Coefficients(4)) Then
                     qmsg = "The new value of | QDo | would be " & Format(QDtst, "#.##") & " following iteration" & Str(nitr)
                     If nabove = 0 Then
@@ -533,7 +533,7 @@ Partial Public Class Form1
                     End If
                     If Not ptest Then qmsg = qmsg & "Values of | QDo | > 10 raise the possibility of a runaway value for Q.  " & vbCrLf
                 ElseIf pdelta(4) / Coefficients(4) < -1 And iitr > 2 Then
-                    qmsg = "The magnitude of the correction to Q, " & FormatValue(CSng(Coefficients(4)), CSng(pdelta(4)), 3, -nex) & ", will change the sign of Q (=" & FormatParameter(CSng(Coefficients(4)), 0, 3, -nex) & ") on iteration" & Str(nitr) & ". "
+                    qmsg = "The magnitude of the correction to Q, " & FormatValue(Coefficients(4), pdelta(4), 3, -nex) & ", will change the sign of Q (=" & FormatParameter(Coefficients(4), 0, 3, -nex) & ") on iteration" & Str(nitr) & ". "
                     qmsg = qmsg & vbCrLf
                     dvrgtest = True
                 End If
@@ -547,12 +547,12 @@ Partial Public Class Form1
                 ' Do after correction must stay above a tenth of its confidence half-width. U
                 ' = 0.2 and tval = 2 give a floor of 0.04.
                 If Coefficients(3) + pdelta(3) < U(3) * tval / 10 Then
-                    domsg = "The magnitude of the correction to Do, " & FormatValue(CSng(Coefficients(3)), CSng(pdelta(3)), 3, nex) & ", rendered Do (=" & FormatParameter(CSng(Coefficients(3)), 0, 3, nex) & ") too close to or less than 0 on iteration " & Str(nitr) & ".  " & vbCrLf
+                    domsg = "The magnitude of the correction to Do, " & FormatValue(Coefficients(3), pdelta(3), 3, nex) & ", rendered Do (=" & FormatParameter(Coefficients(3), 0, 3, nex) & ") too close to or less than 0 on iteration " & Str(nitr) & ".  " & vbCrLf
                     dvrgtest = True
                     Dodivrg = True
                 ElseIf U(3) * tval > Coefficients(3) Then
                     'Do not significantly different from 0
-                    domsg = "The confidence Limits for Do, " & FormatValue(CSng(Coefficients(3)), tval * U(3), 3, nex) & ", were greater than Do (=" & FormatParameter(CSng(Coefficients(3)), 0, 3, nex) & ") on iteration" & Str(nitr) & "  " & vbCrLf
+                    domsg = "The confidence Limits for Do, " & FormatValue(Coefficients(3), tval * U(3), 3, nex) & ", were greater than Do (=" & FormatParameter(Coefficients(3), 0, 3, nex) & ") on iteration" & Str(nitr) & "  " & vbCrLf
                     dvrgtest = True
                     Dodivrg = True
                 ElseIf adjflag(3) = 1 Then
@@ -568,13 +568,13 @@ Partial Public Class Form1
                 ' and the spacing of the bracketing pair. Example: DXTRI = 3 with a spacing of
                 ' 0.5 gives 1.5.
                 Xodivrg = True
-                DELX(CSng(Val(TPBox.Text) / 100), 0)
-                halfwidth = CSng(Max(DXTRI / 2, XData(ihi) - XData(ilo)))
+                DELX(Val(TPBox.Text) / 100, 0)
+                halfwidth = Max(DXTRI / 2, XData(ihi) - XData(ilo))
                 If Abs(pdelta(2)) > halfwidth Then
-                    xomsg = "The change in Xo, " & FormatValue(CSng(Coefficients(2)), CSng(pdelta(2)), 3, nex) & ", was greater than the interface halfwidth, " & FormatParameter(halfwidth, 0, 3, nex) & ", on iteration" & Str(nitr) & vbCrLf
+                    xomsg = "The change in Xo, " & FormatValue(Coefficients(2), pdelta(2), 3, nex) & ", was greater than the interface halfwidth, " & FormatParameter(halfwidth, 0, 3, nex) & ", on iteration" & Str(nitr) & vbCrLf
                     dvrgtest = True
                 ElseIf U(2) * tval > halfwidth Then
-                    xomsg = "The confidence Limits for Xo, " & FormatValue(CSng(Coefficients(2)), tval * U(2), 3, nex) & ", were greater than the interface halfwidth, " & FormatParameter(halfwidth, 0, 3, nex) & ", on iteration" & Str(nitr) & vbCrLf
+                    xomsg = "The confidence Limits for Xo, " & FormatValue(Coefficients(2), tval * U(2), 3, nex) & ", were greater than the interface halfwidth, " & FormatParameter(halfwidth, 0, 3, nex) & ", on iteration" & Str(nitr) & vbCrLf
                     dvrgtest = True
                 ElseIf adjflag(2) = 1 Then
                     xomsg = varnames & vbCrLf
@@ -631,10 +631,10 @@ Partial Public Class Form1
                     IFCHK(4) = 0
                     IFC(4) = 0
                     If ptest And nin >= 3 Then
-                        Qest = CSng(Coefficients(4))
+                        Qest = Coefficients(4)
                         ' Qest goes through FormatParameter's text and back, so the held Q is
                         ' the formatted value rather than the full-precision one.
-                        Qest = CSng(Val(FormatParameter(Qest, 0, 1, npexp(4))))
+                        Qest = Val(FormatParameter(Qest, 0, 1, npexp(4)))
                         Coefficients(4) = Qest
                         IFCHK(4) = 1
                         qmsg = qmsg & "As a consequence, the magnitude of Q has been held fixed at " & FormatParameter(Qest, 0, 3, npexp(4)) & ", it's value from the previous iteration. The confidence limits of Do are most likely underestimated."
@@ -745,7 +745,7 @@ Partial Public Class Form1
                 If Not doAdjusted Then
                     Coefficients(3) = D0est
                     If Coefficients(3) > D0max / 2 And Coefficients(3) < D0max Then
-                        domsg = domsg & FormatParameter(CSng(Coefficients(3)), 0, 3, 0) & ", its value determined by varying Do alone at iteration" & Str(iitr) & "."
+                        domsg = domsg & FormatParameter(Coefficients(3), 0, 3, 0) & ", its value determined by varying Do alone at iteration" & Str(iitr) & "."
                     ElseIf Coefficients(3) >= D0max Then
                         If D0est > tval * sD0est Then
                             IFC(3) = 1
@@ -823,19 +823,19 @@ Partial Public Class Form1
                     For ii = LowIndex To jlo - 1
                         XVAL = XData(ii)
                         DERIV(0)
-                        yclo = CSng(yclo + (YData(ii) - YCalculated) * (YData(ii) - YCalculated))
+                        yclo = yclo + (YData(ii) - YCalculated) * (YData(ii) - YCalculated)
                     Next
                     If jlo - LowIndex - 1 > 1 Then yclo = yclo / (jlo - LowIndex - 1)
-                    yclo = CSng(Sqrt(yclo))
+                    yclo = Sqrt(yclo)
                     drlo = Str(jlo - LowIndex)
                     ychi = 0
                     For ii = jhi + 1 To HighIndex
                         XVAL = XData(ii)
                         DERIV(0)
-                        ychi = CSng(ychi + (YData(ii) - YCalculated) * (YData(ii) - YCalculated))
+                        ychi = ychi + (YData(ii) - YCalculated) * (YData(ii) - YCalculated)
                     Next
                     If HighIndex - jhi - 1 > 1 Then ychi = ychi / (HighIndex - jhi - 1)
-                    ychi = CSng(Sqrt(ychi))
+                    ychi = Sqrt(ychi)
                     drhi = Str(HighIndex - jhi)
                     ' A slope inside its confidence limits is rechecked with the limit scaled
                     ' by that side's RMS residual over s. Parameters 5 and 7 use the low side,
@@ -854,7 +854,7 @@ Partial Public Class Form1
                         End If
                         If Abs(Coefficients(il)) < pcrit Or nre < 2 Then
                             'Could be zero
-                            slopemsg = slopemsg & "The value of " & Trim(parname(il)) & ", " & FormatParameter(CSng(Coefficients(il)), tval * U(il), 0, npexp(il)) & " ± " & clval & ", was initially varied and found not to be significantly different from 0." & vbCrLf & _
+                            slopemsg = slopemsg & "The value of " & Trim(parname(il)) & ", " & FormatParameter(Coefficients(il), tval * U(il), 0, npexp(il)) & " ± " & clval & ", was initially varied and found not to be significantly different from 0." & vbCrLf & _
                                 "Consequently, " & Trim(parname(il)) & " was set = 0 and the iterations restarted.  To avoid this and to force inclusion of " & Trim(parname(il)) & " in the fit," & vbCrLf & _
                                 "check the box for " & Trim(parname(il)) & " and repeatedly click the [FIT (Step)] button until convergence is reached." & vbCrLf
                             Coefficients(il) = 0
@@ -880,7 +880,7 @@ Partial Public Class Form1
             End If
         Else
             'xtrp, xtrm and statwdth are recalculated for the last iteration values of the parameters
-            DELX(CSng(Abs(Umax / (Coefficients(1) - Coefficients(0)))), 0)
+            DELX(Abs(Umax / (Coefficients(1) - Coefficients(0))), 0)
             xstattrm = XTransitionMin
             xstattrp = XTransitionMax
             statwdth = xstattrp - xstattrm
@@ -974,7 +974,7 @@ Partial Public Class Form1
 
                 ' This is the chi-squared upper bound of s over the step height. s = 0.5, ndf
                 ' = 20, chisqlo = 10 and |B - A| = 5 give 14%, above the 10% limit.
-                fval = CSng(StandardDeviation * Sqrt(ndf / chisqlo) / Abs(Coefficients(1) - Coefficients(0)))
+                fval = StandardDeviation * Sqrt(ndf / chisqlo) / Abs(Coefficients(1) - Coefficients(0))
                 If fval > 0.1 Then
                     TrendTextBox.Text = TrendTextBox.Text & vbCrLf
                     TrendTextBox.Text = TrendTextBox.Text & "The ratio of the upper limit of the standard deviation from the chi squared distribution to the value of A-B, " & Format(fval, "0.0%") & ", may make the determination of Xo, Do, and Q problematic and possibly result in false, local minima." & vbCrLf
@@ -1001,7 +1001,7 @@ Partial Public Class Form1
                     'A minimum in sd has occured
                     TrendTextBox.Text = TrendTextBox.Text & "The minimum standard deviation, " & Str(sdio) & ", occured at interation number " & Str(ibst + 1) & vbCrLf
                 End If
-                fval = Fcalc(ndf, ndf3d, CSng(Val(CIVal.Text)))
+                fval = Fcalc(ndf, ndf3d, Val(CIVal.Text))
                 'F value for sd relative to 3 point scatter
                 ftest = StandardDeviation * StandardDeviation / (s3diff * s3diff)
                 msgtxt = "F(std/scatter) = " & Format(ftest, "#.00") & " compared to F(" & Trim(CIVal.Text) & ", ndf1 =" & Str(ndf) & ", ndf2 =" & Str(ndf3d) & ") = " & Format(fval, "#.000")
@@ -1017,11 +1017,11 @@ Partial Public Class Form1
                     ' The variance of the steps is the mean squared step minus the squared
                     ' mean step. For X = 0, 1, 3 the steps are 1 and 2: mean 1.5, mean square
                     ' 2.5, variance 0.25, sd 0.5, so the relative spread is 33%.
-                    distsd = CSng(distsd + (XInput(ii) - XInput(ii - 1)) ^ 2)
+                    distsd = distsd + (XInput(ii) - XInput(ii - 1)) ^ 2
                 Next
-                distmean = CSng((XInput(nxyin) - XInput(0)) / nxyin)
+                distmean = (XInput(nxyin) - XInput(0)) / nxyin
                 distsd = distsd / nxyin - distmean * distmean
-                distsd = CSng(Sqrt(distsd))
+                distsd = Sqrt(distsd)
                 pcrit = distsd / distmean
                 distsd = distsd / distmean
 
@@ -1048,17 +1048,17 @@ Partial Public Class Form1
                     If nin > 0 Then
                         TrendTextBox.Text = TrendTextBox.Text & rangetxt
                     End If
-                    TrendTextBox.Text = TrendTextBox.Text & " with | Y-Asymptote | > " & FormatParameter(CSng(Umax / Sqrt(Weights(nctr))), 0, 3, 0) & " appeared to fall in the statistically significant interface region" & vbCrLf
-                    TrendTextBox.Text = TrendTextBox.Text & Trim(Str(ntested)) & " possible interface values from X = " & FormatParameter(CSng(XData(ilo1)), 0, 3, nex) & " to X = " & FormatParameter(CSng(XData(ihi1)), 0, 3, nex) & ", were tested" & vbCrLf
+                    TrendTextBox.Text = TrendTextBox.Text & " with | Y-Asymptote | > " & FormatParameter(Umax / Sqrt(Weights(nctr)), 0, 3, 0) & " appeared to fall in the statistically significant interface region" & vbCrLf
+                    TrendTextBox.Text = TrendTextBox.Text & Trim(Str(ntested)) & " possible interface values from X = " & FormatParameter(XData(ilo1), 0, 3, nex) & " to X = " & FormatParameter(XData(ihi1), 0, 3, nex) & ", were tested" & vbCrLf
                     TrendTextBox.Text = TrendTextBox.Text & "Based on the statistics of the fit, the upper limit for Do was " & FormatParameter(D0max, 0, 3, 0) & vbCrLf & vbCrLf
                 End If
                 parreport(2)
                 StdDevBox.Text = "Residual Standard Deviation, s = " & FormatParameter(StandardDeviation, 0, 4, ney)
                 StdDevBox.Visible = True
                 'Recalculate Chi squared boundaries
-                CHISQ(ndf, CSng(0.5# + Val(CIVal.Text) / 2.0#), chisqlo, chisqhi)
-                ScatCL2 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / chisqhi)), 0, 4, ney)
-                ScatCL1 = FormatParameter(CSng(StandardDeviation * Sqrt(ndf / chisqlo)), 0, 4, ney)
+                CHISQ(ndf, 0.5# + Val(CIVal.Text) / 2.0#, chisqlo, chisqhi)
+                ScatCL2 = FormatParameter(StandardDeviation * Sqrt(ndf / chisqhi), 0, 4, ney)
+                ScatCL1 = FormatParameter(StandardDeviation * Sqrt(ndf / chisqlo), 0, 4, ney)
                 ChiSqBox.Text = ScatCL2 & " < σ < " & ScatCL1
                 ChiSqBox.Visible = True
                 If noutl = 0 Then
@@ -1069,7 +1069,7 @@ Partial Public Class Form1
                 End If
             End If
 
-            fval = CSng(Val(TPBox.Text) / 100)
+            fval = Val(TPBox.Text) / 100
             ' TPBox is a percentage and must be strictly between 0 and 100; anything else
             ' resets it to 16.
             If fval >= 1 Or fval <= 0 Then
@@ -1131,7 +1131,7 @@ Partial Public Class Form1
 
             ' This is the ratio of s to the Y resolution: s = 0.05, nprec(1) = 2 and
             ' ney = 0 give 0.05/0.01 = 5.
-            PVal2 = CSng(StandardDeviation / 10 ^ (-nprec(1) + 3 * ney))
+            PVal2 = StandardDeviation / 10 ^ (-nprec(1) + 3 * ney)
             TrendTextBox.Text = TrendTextBox.Text & "(Standard Deviation)/(Minimum precision of Y) = "
             If PVal2 < 99 And PVal2 > 0.01 Then
                 TrendTextBox.Text = TrendTextBox.Text & Format(PVal2, "#0.00")

@@ -700,14 +700,14 @@ Partial Public Class Form1
         dXt = MemDataShift
         ' A shift is applied only when the remembered X range lies wholly outside the current
         ' axis.
-        If Xr(nxyr) < CSng(xmin) Or Xr(0) > CSng(xmax) Then
+        If Xr(nxyr) < xmin Or Xr(0) > xmax Then
             If (memfitv And (Coefficients(2) > XData(LowIndex) And Coefficients(2) < XData(HighIndex))) And (Cmem(2) > Xr(0) And Cmem(2) < Xr(nxyr)) Then
                 ' For example Cmem(2) = 12 and Coefficients(2) = 5 give dXt = 7, so each
                 ' remembered X is drawn at X - 7.
                 dXt = Cmem(2) - Coefficients(2)
                 strdisplay = strdisplay & vbCrLf & "the interface midpoint of the remembered data" & vbCrLf & "to the interface midpoint of the current data"
             Else
-                dXt = Xr(0) - CSng(xmin)
+                dXt = Xr(0) - xmin
                 strdisplay = strdisplay & vbCrLf & "the X origin of the displayed graph"
             End If
         Else
@@ -727,7 +727,7 @@ Partial Public Class Form1
         Dim B, T, Y As Single 'used to center the memorized data
         ' If no remembered point falls inside the X axis, B and T stay 0.
         For i = 0 To nxyr
-            If (Xr(i) - dXt > CSng(xmin)) And (Xr(i) - dXt < CSng(xmax)) Then
+            If (Xr(i) - dXt > xmin) And (Xr(i) - dXt < xmax) Then
                 B = (Yr(i) + disp)
                 T = (Yr(i) + disp)
                 Exit For
@@ -735,17 +735,17 @@ Partial Public Class Form1
         Next i
         idxml = i + 1
         For i = idxml To nxyr
-            If Xr(i) - dXt > CSng(xmin) And Xr(i) - dXt < CSng(xmax) Then
+            If Xr(i) - dXt > xmin And Xr(i) - dXt < xmax Then
                 B = Math.Min(Yr(i) + disp, B)
                 T = Math.Max(Yr(i) + disp, T)
             End If
         Next i
         dYt = 0
         '\\\\\Now, make bottom >= ymin and Top <= ymax
-        If T < CSng(ymin) Then
-            dYt = CSng(ymax) - T
-        ElseIf B > CSng(ymax) Then
-            dYt = CSng(ymin) - B
+        If T < ymin Then
+            dYt = ymax - T
+        ElseIf B > ymax Then
+            dYt = ymin - B
         End If
         ' With idw = 5, dincr = 2 and the 5-pixel circle is centered on the point.
         dincr = (idw - 1) / 2.0R 'center display circle
@@ -755,8 +755,8 @@ Partial Public Class Form1
         Try
             For i = 0 To nxyr
                 '\\\\\When 0 <= Y0 < xyhgt, calculates the circle center
-                spoint(i).X = PlotOriginX + (Xr(i) - dXt - CSng(xmin)) * CSng(XScale)
-                spoint(i).Y = PlotOriginY - (Yr(i) + Y + mDoffset - CSng(ymin)) * CSng(YScale)
+                spoint(i).X = PlotOriginX + (Xr(i) - dXt - xmin) * XScale
+                spoint(i).Y = PlotOriginY - (Yr(i) + Y + mDoffset - ymin) * YScale
                 '\\\\\Defines a rectangle enclosing the circle, calling the center
                 '\\\\\with a color setting, and an opaque interior
                 cr = New System.Drawing.Rectangle(spoint(i).X - dincr, spoint(i).Y - dincr, idw, idw)

@@ -23,7 +23,7 @@ Partial Public Class Form1
         offset = MemShift
         ' The remembered curve is shifted only when its midpoint Cmem(2) lies outside the
         ' displayed X range; inside the range it is drawn unshifted.
-        If Cmem(2) < CDbl(xmin) Or Cmem(2) > CDbl(xmax) Then 'get offset to match inflection points
+        If Cmem(2) < xmin Or Cmem(2) > xmax Then 'get offset to match inflection points
             'prefer to center inflection point of current fcn with inflection point of remembered fcn BUT
             If fitvalid And (Cmem(2) <> Coefficients(2)) Then
                 offset = CSng(Cmem(2) - Coefficients(2))
@@ -46,10 +46,10 @@ Partial Public Class Form1
         ' at i-1.
         ReDim mempts(CInt(Aoff))
         For i = nfny To (PlotWidth - 1)
-            ScratchPoint.X = CInt(i + PlotOriginX)
+            ScratchPoint.X = i + PlotOriginX
             ' Pixel column to data X. With XScale = 50 pixels per unit and xmin = 2, column 100
             ' gives X = 4.
-            XVAL = CDbl((i / XScale) + xmin)
+            XVAL = (i / XScale) + xmin
             dt = XVAL - x1
             ex1 = Cmem(4) * dt
             evy = Exp(ex1)
@@ -68,9 +68,9 @@ Partial Public Class Form1
             YCalculated = y1 + yhigh
             ' ns becomes 1 once any point lies strictly between ymin and ymax; if it stays 0, the
             ' whole curve is off the graph.
-            If ns = 0 AndAlso (YCalculated > CDbl(ymin) And YCalculated < CDbl(ymax)) Then ns = ns + 1
+            If ns = 0 AndAlso (YCalculated > ymin And YCalculated < ymax) Then ns = ns + 1
             ' Screen Y grows downward, so the scaled height is subtracted from the origin.
-            ScratchPoint.Y = CInt(PlotOriginY - ((YCalculated - CDbl(ymin)) * CDbl(YScale)) - mCoffset)
+            ScratchPoint.Y = CInt(PlotOriginY - ((YCalculated - ymin) * YScale) - mCoffset)
             mempts(i - nfny) = ScratchPoint
         Next i
         'Test to ensure that the values from mempts are within scale of current graph
@@ -113,9 +113,9 @@ Partial Public Class Form1
             Ynh = y3dmax
             y3s = y3ds
         Else
-            Ynl = CSng(ymin)
-            Ynh = CSng(ymax)
-            y3s = CSng(YScale)
+            Ynl = ymin
+            Ynh = ymax
+            y3s = YScale
         End If
 
         If MenuToolsXYLine.Checked Then
@@ -181,7 +181,7 @@ Partial Public Class Form1
                 XYLpt2.Y = XYLpt1.Y
                 XYLpt2.X = PlotOriginX + PlotWidth
             ElseIf Single.IsInfinity(B) Or Trim(Str(B)) = "NaN" Then
-                XYLpt1.X = CInt(PlotOriginX + ((xOrigin - CSng(xmin)) * CSng(XScale)))
+                XYLpt1.X = CInt(PlotOriginX + ((xOrigin - xmin) * XScale))
                 XYLpt1.Y = PlotOriginY
                 XYLpt2.X = XYLpt1.X
                 XYLpt2.Y = PlotOriginY - PlotHeight
@@ -191,23 +191,23 @@ Partial Public Class Form1
                 XYLpt1.Y = PlotOriginY
                 ' X where the line meets the bottom edge Ynl: xOrigin + (Ynl - A)/B. If that falls
                 ' outside the plot, X is clamped to the edge and Y is evaluated there.
-                XYLpt1.X = CInt(PlotOriginX + ((xOrigin - CSng(xmin) + ((Ynl - A) / B)) * CSng(XScale)))
+                XYLpt1.X = CInt(PlotOriginX + ((xOrigin - xmin + ((Ynl - A) / B)) * XScale))
                 If XYLpt1.X < PlotOriginX Then
                     XYLpt1.X = PlotOriginX
-                    XYLpt1.Y = CInt(PlotOriginY - ((A + (B * (CSng(xmin) - xOrigin))) - Ynl) * y3s)
+                    XYLpt1.Y = CInt(PlotOriginY - ((A + (B * (xmin - xOrigin))) - Ynl) * y3s)
                 ElseIf XYLpt1.X > PlotOriginX + PlotWidth Then
                     XYLpt1.X = PlotOriginX + PlotWidth
-                    XYLpt1.Y = CInt(PlotOriginY - ((A + (B * (CSng(xmax) - xOrigin))) - Ynl) * y3s)
+                    XYLpt1.Y = CInt(PlotOriginY - ((A + (B * (xmax - xOrigin))) - Ynl) * y3s)
                 End If
                 XYLpt2.Y = PlotOriginY - PlotHeight
                 ' The same is done for the top edge Ynh.
-                XYLpt2.X = CInt(PlotOriginX + ((xOrigin - CSng(xmin) + ((Ynh - A) / B)) * CSng(XScale)))
+                XYLpt2.X = CInt(PlotOriginX + ((xOrigin - xmin + ((Ynh - A) / B)) * XScale))
                 If XYLpt2.X < PlotOriginX Then
                     XYLpt2.X = PlotOriginX
-                    XYLpt2.Y = CInt(PlotOriginY - ((A + (B * (CSng(xmin) - xOrigin))) - Ynl) * y3s)
+                    XYLpt2.Y = CInt(PlotOriginY - ((A + (B * (xmin - xOrigin))) - Ynl) * y3s)
                 ElseIf XYLpt2.X > PlotOriginX + PlotWidth Then
                     XYLpt2.X = PlotOriginX + PlotWidth
-                    XYLpt2.Y = CInt(PlotOriginY - ((A + (B * (CSng(xmax) - xOrigin))) - Ynl) * y3s)
+                    XYLpt2.Y = CInt(PlotOriginY - ((A + (B * (xmax - xOrigin))) - Ynl) * y3s)
                 End If
             End If
             drawxyline()
@@ -230,7 +230,7 @@ Partial Public Class Form1
         grph.DrawLine(Pens.DarkGray, XYLpt2, XYLpt1)
         grph.SetClip(g_area)
         grph.FillRectangle(Brushes.White, Titlerec)
-        grph.DrawString(XYL_lbl, xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+        grph.DrawString(XYL_lbl, xyfont, Brushes.Black, PlotOriginX, LbltextY)
         If clipWasPlotArea Then
             grph.SetClip(xyarea)
         End If

@@ -28,8 +28,8 @@ Partial Public Class Form1
         If lcalc Then drawcalc()
         ScratchPoint = sp
         ' The sides are set again from their X values, since zoom and resize change the scale.
-        sbx1.X = CInt(PlotOriginX + (xsbx1 - xmin) * XScale)
-        sbx2.X = CInt(PlotOriginX + (xsbx2 - xmin) * XScale)
+        sbx1.X = PlotOriginX + (xsbx1 - xmin) * XScale
+        sbx2.X = PlotOriginX + (xsbx2 - xmin) * XScale
         ' The box keeps one pixel inside the frame of xyarea, so erasing it leaves the frame.
         selbox = Rectangle.Intersect(New Rectangle(sbx1.X, xyarea.Top, sbx2.X - sbx1.X, xyarea.Height), Rectangle.Inflate(xyarea, -1, -1))
         grph.DrawRectangle(sbxp, selbox)

@@ -34,11 +34,11 @@ Partial Public Class Form1
         'To handle possible periodicity in the residuals, sin(m*w*(x-Xo)) and cos(m*w*(x-Xo))
         'terms are fit to the residuals, where m=1,2,3.. and Xo = Coefficients(2).
         'Terms whose t value exceeds tval are listed in the trend box.
-		xmid = CSng(Coefficients(2))
+		xmid = Coefficients(2)
 		' varrg maps the end of the displayed range farther from Coefficients(2) to a phase of π.
 		' Example: xmin=0, xmax=10 and a center of 4 give π/6 per unit, putting x=10 at π.
-		varrg = System.Math.Max(xmid - CSng(xmin), CSng(xmax) - xmid)
-		varrg = CSng(PI / varrg)
+		varrg = System.Math.Max(xmid - xmin, xmax - xmid)
+		varrg = PI / varrg
 		nparfittot = nparfit
 		n = nparfit
 		' At least 5 harmonics are tested, and more when the model has more parameters.
@@ -52,8 +52,8 @@ Partial Public Class Form1
 				I = I + 1
 				XVAL = XData(n1)
 				DERIV(0)
-				xsin(I) = CSng(XVAL)
-				ysin(I) = CSng(YData(n1) - YCalculated)
+				xsin(I) = XVAL
+				ysin(I) = YData(n1) - YCalculated
 				ys1(I) = ysin(I)
 			End If
 		Next n1
@@ -63,14 +63,14 @@ Partial Public Class Form1
 		ReDim xtrend(PlotWidth)
 		ReDim ytrend(PlotWidth)
 		For n1 = 0 To PlotWidth
-			xtrend(n1) = CSng(xmin + n1 / XScale)
+			xtrend(n1) = xmin + n1 / XScale
 			ytrend(n1) = 0.0#
 		Next n1
 		sintrnd = ""
 		For n2 = 1 To n
 			For n1 = 0 To nfit
 				XVAL = xsin(n1)
-				xvar = CSng(varrg * (XVAL - xmid))
+				xvar = varrg * (XVAL - xmid)
 				DesignMatrix(0, n1) = Sin(n2 * xvar)
 				DesignMatrix(1, n1) = Cos(n2 * xvar)
 				' Each harmonic is fit against the original residuals in ysin. ys1 separately
@@ -86,23 +86,23 @@ Partial Public Class Form1
 			End If
 			' A correction divided by its standard error is the t statistic of that term. Only
 			' terms beyond tval are reported.
-			xvar = CSng(Corrections(0) / StandardErrors(0))
+			xvar = Corrections(0) / StandardErrors(0)
 			If Abs(xvar) > tval Then
 				sintrnd = sintrnd & "T(sin(" & sintrnddeg & "x) term) = " & Format(xvar, "0.000") & vbCrLf
 			End If
-			xvar = CSng(Corrections(1) / StandardErrors(1))
+			xvar = Corrections(1) / StandardErrors(1)
 			If Abs(xvar) > tval Then
 				sintrnd = sintrnd & "T(cos(" & sintrnddeg & "x) term) = " & Format(xvar, "0.000") & vbCrLf
 			End If
 			For n1 = 0 To nfit
 				sig2 = varrg * (xsin(n1) - xmid)
-				ys1(n1) = CSng(ys1(n1) - Corrections(0) * Sin(n2 * sig2))
-				ys1(n1) = CSng(ys1(n1) - Corrections(1) * Cos(n2 * sig2))
+				ys1(n1) = ys1(n1) - Corrections(0) * Sin(n2 * sig2)
+				ys1(n1) = ys1(n1) - Corrections(1) * Cos(n2 * sig2)
 			Next n1
 			For n1 = 0 To PlotWidth
 				sig2 = varrg * (xtrend(n1) - xmid)
-				ytrend(n1) = CSng(ytrend(n1) + Corrections(0) * Sin(n2 * sig2))
-				ytrend(n1) = CSng(ytrend(n1) + Corrections(1) * Cos(n2 * sig2))
+				ytrend(n1) = ytrend(n1) + Corrections(0) * Sin(n2 * sig2)
+				ytrend(n1) = ytrend(n1) + Corrections(1) * Cos(n2 * sig2)
 			Next n1
 		Next n2
 		' nfit, DesignMatrix and Corrections were overwritten, so the fit is marked invalid.
@@ -112,7 +112,7 @@ Partial Public Class Form1
 			sig2 = CSng(sig2 + ys1(n1) * ys1(n1))
 		Next n1
 		' RMS of the residuals left after all harmonics are removed.
-		sig2 = CSng(Sqrt(sig2 / nfit))
+		sig2 = Sqrt(sig2 / nfit)
 		tlim = Format(tval, "0.###")
         cilabel = Format(100.0# * Val(CIVal.Text), "0.####") & "% confidence level"
 		If Len(Trim(sintrnd)) > 0 Then
@@ -125,11 +125,11 @@ Partial Public Class Form1
 			' 0.5 + CI/2 makes the limits two-sided: CI = 0.95 searches at 0.975 and 0.025.
 			' CHISQ's third argument receives the lower chi-square value, so sig2H holds the lower
 			' value and sig2L the upper.
-			CHISQ(nlim, CSng(0.5# + Val(CIVal.Text) / 2.0#), sig2H, sig2L)
+			CHISQ(nlim, 0.5# + Val(CIVal.Text) / 2.0#, sig2H, sig2L)
 			' Dividing by the larger chi-square value gives the lower σ bound, so sin2H is the
 			' smaller limit and is printed first.
-			sin2H = FormatParameter(CSng(sig2 * Sqrt(nlim / sig2L)), 0.0#, 4, 0)
-			sin2L = FormatParameter(CSng(sig2 * Sqrt(nlim / sig2H)), 0.0#, 4, 0)
+			sin2H = FormatParameter(sig2 * Sqrt(nlim / sig2L), 0.0#, 4, 0)
+			sin2L = FormatParameter(sig2 * Sqrt(nlim / sig2H), 0.0#, 4, 0)
             TrendTextBox.Text = TrendTextBox.Text & "This analysis suggests " & sin2H & " < σ < " & sin2L & " due to random error at the " & cilabel & vbCrLf
 		Else
             TrendTextBox.Text = "A Fourier series analysis of the residuals showed no significant trend at the " & cilabel
@@ -153,7 +153,7 @@ Partial Public Class Form1
 		For n = 0 To PlotWidth
 			ptrend(n).X = PlotOriginX + n
             ' Screen y grows downward, so the height above ymin is subtracted from the origin row.
-            ptrend(n).Y = CInt(PlotOriginY - (ytrend(n) - CSng(ymin)) * CSng(YScale))
+            ptrend(n).Y = PlotOriginY - (ytrend(n) - ymin) * YScale
         Next n
 		grph.DrawLines(psin, ptrend)
 		psin.Dispose()
@@ -163,14 +163,14 @@ Partial Public Class Form1
 		If nitr > 1 Then nitr = nitr - 1
 		' The fit must use the range it was made on. The displayed range is swapped for
 		' nlofit..nhifit during IterFit and then put back.
-		If HighIndex <> CInt(nhifit) Or LowIndex <> CInt(nlofit) Then
+		If HighIndex <> nhifit Or LowIndex <> nlofit Then
 			lowsave = LowIndex
 			highsave = HighIndex
-			LowIndex = CInt(nlofit)
-			HighIndex = CInt(nhifit)
+			LowIndex = nlofit
+			HighIndex = nhifit
 			IterFit(0)
-			LowIndex = CInt(lowsave)
-			HighIndex = CInt(highsave)
+			LowIndex = lowsave
+			HighIndex = highsave
 		Else
 			setyaxis()
 			IterFit(0)
@@ -188,8 +188,8 @@ Partial Public Class Form1
     ''' </summary>
     Private Function fraccom() As Single
         DERIV(1)
-        fraccom = CSng(Abs((YCalculated - Coefficients(0) - Coefficients(5) * (XVAL - Coefficients(2))) / (Coefficients(1) + Coefficients(6) * (XVAL - Coefficients(2)) - Coefficients(0) - Coefficients(5) * (XVAL - Coefficients(2)))))
-        fraccom = CSng(Round(100.0# * fraccom, 2))
+        fraccom = Abs((YCalculated - Coefficients(0) - Coefficients(5) * (XVAL - Coefficients(2))) / (Coefficients(1) + Coefficients(6) * (XVAL - Coefficients(2)) - Coefficients(0) - Coefficients(5) * (XVAL - Coefficients(2))))
+        fraccom = Round(100.0# * fraccom, 2)
     End Function
     ''' <summary>
     ''' 1 - betai(ndf/2, 1/2, ndf/(ndf+t²)) is the two-sided probability P(|T| &lt; t), so target is
@@ -201,7 +201,7 @@ Partial Public Class Form1
         Dim A, X, tt, floold, flo, fstep As Single
         Dim f As Double
         Dim m As Integer
-        A = CSng(ndf / 2.0#)
+        A = ndf / 2.0#
         X = 0.5!
         flo = 0.0!
         tt = 0.0!
@@ -233,8 +233,8 @@ Partial Public Class Form1
         Dim coutl As Single
         Dim fx As Double
         coutl = 1.0! - ci
-        X1 = CSng(ndf1 / 2.0#)
-        X2 = CSng(ndf2 / 2.0#)
+        X1 = ndf1 / 2.0#
+        X2 = ndf2 / 2.0#
         X = 1.0!
         lndf1 = LogGamma(X1 + X2) - LogGamma(X1) - LogGamma(X2)
         f1 = X1 / X2
@@ -245,10 +245,10 @@ Partial Public Class Form1
             fx = 1.0! / (1.0! + f1 * X)
             df1 = betai(X2, X1, CSng(fx))
             Dim exponet As Single
-            exponet = CSng(lndf1 + (X2 - 1.0!) * Log(fx) + (X1 - 1.0!) * Log(1.0# - fx))
+            exponet = lndf1 + (X2 - 1.0!) * Log(fx) + (X1 - 1.0!) * Log(1.0# - fx)
             ' f2 is the derivative of the tail probability with respect to X: the beta density at
             ' fx times dfx/dX = -f1*fx².
-            f2 = CSng(-f1 * fx * fx * Exp(exponet))
+            f2 = -f1 * fx * fx * Exp(exponet)
             ' Newton step toward the tail probability 1-ci. It starts from X=1 and stops when the
             ' step is under 1e-6 or after 21 steps.
             df1 = (coutl - df1) / f2
@@ -281,7 +281,7 @@ Partial Public Class Form1
             t = t + 1
             ser = ser + cof(j) / t
         Next j
-        LogGamma = CSng(fpf + Math.Log(stp * ser / X))
+        LogGamma = fpf + Math.Log(stp * ser / X)
     End Function
     ''' <summary>
     ''' FPMIN replaces any near-zero value before it is divided by, so no step can divide by zero.
@@ -298,25 +298,25 @@ Partial Public Class Form1
         QAP = A + 1.0!
         QAM = A - 1.0!
         AM = 1.0!
-        BP = CSng(1.0# - QAB * XX / QAP)
+        BP = 1.0# - QAB * XX / QAP
         If Abs(BP) < FPMIN Then BP = FPMIN
-        BP = CSng(1.0# / BP)
+        BP = 1.0# / BP
         APP = BP
         For m = 1 To ITMAX
             m2 = 2 * m
             AP = m * (B - m) * XX / ((QAM + m2) * (A + m2))
-            BP = CSng(1.0# + AP * BP)
+            BP = 1.0# + AP * BP
             If Abs(BP) < FPMIN Then BP = FPMIN
-            AM = CSng(1.0# + AP / AM)
+            AM = 1.0# + AP / AM
             If Abs(AM) < FPMIN Then AM = FPMIN
-            BP = CSng(1.0# / BP)
+            BP = 1.0# / BP
             APP = APP * BP * AM
             AP = -(A + m) * (QAB + m) * XX / ((A + m2) * (QAP + m2))
-            BP = CSng(1.0# + AP * BP)
+            BP = 1.0# + AP * BP
             If Abs(BP) < FPMIN Then BP = FPMIN
-            AM = CSng(1.0# + AP / AM)
+            AM = 1.0# + AP / AM
             If Abs(AM) < FPMIN Then AM = FPMIN
-            BP = CSng(1.0# / BP)
+            BP = 1.0# / BP
             AZ = BP * AM
             APP = APP * AZ
             If Abs(AZ - 1.0#) < EPS Then Exit For
@@ -335,7 +335,7 @@ Partial Public Class Form1
         If xx = 0.0! Or xx = 1.0! Then 'check for special cases
             BT = 0.0!
         Else
-            BT = CSng(Exp(LogGamma(a + b) - LogGamma(a) - LogGamma(b) + a * Math.Log(xx) + b * Math.Log(1.0! - xx)))
+            BT = Exp(LogGamma(a + b) - LogGamma(a) - LogGamma(b) + a * Math.Log(xx) + b * Math.Log(1.0! - xx))
         End If 'Using the front factor BT, the continued fraction evaluation
         ' The fraction converges quickly only below (a+1)/(a+b+2). Above that point the symmetry
         ' I_x(a,b) = 1 - I_(1-x)(b,a) is used.
@@ -363,18 +363,18 @@ Partial Public Class Form1
             dummy = CINORM(cilim)
             ' Above 1000 degrees of freedom the form (z ± sqrt(2*ndf-1))²/2 replaces the search,
             ' with z taken from CINORM.
-            chisqhi = CSng((dummy + Sqrt(2 * ndf - 1)) ^ 2 / 2.0#)
-            chisqlo = CSng((-dummy + Sqrt(2 * ndf - 1)) ^ 2 / 2.0#)
+            chisqhi = (dummy + Sqrt(2 * ndf - 1)) ^ 2 / 2.0#
+            chisqlo = (-dummy + Sqrt(2 * ndf - 1)) ^ 2 / 2.0#
             Exit Sub
         End If
         'Find the upper chisq value
         ci = cilim
-        dummy = CSng(ndf / 2)
-        ATRIAL = CSng(ndf)
+        dummy = ndf / 2
+        ATRIAL = ndf
         TRIAL = GAMMP(dummy, ATRIAL / 2)
         ' The search starts at ndf, near the middle of the distribution. The first step is
         ' 2*sqrt(ndf), about 1.4 standard deviations, since the variance is 2*ndf.
-        [step] = CSng(2 * Sqrt(ATRIAL))
+        [step] = 2 * Sqrt(ATRIAL)
         nloop = 0
         Do While Math.Abs([step]) > 0.0001
             OLDTRIAL = TRIAL
@@ -398,8 +398,8 @@ Partial Public Class Form1
         chisqhi = ATRIAL
         'Now repeat the process for the lower value with the target 1-ci
         ci = 1 - ci
-        ATRIAL = CSng(ndf)
-        [step] = CSng(2 * Sqrt(ATRIAL))
+        ATRIAL = ndf
+        [step] = 2 * Sqrt(ATRIAL)
         Do While [step] >= ATRIAL
             [step] = [step] / 2 'Make step<ATRIAL on the first pass through the loop in case ndf is small
         Loop
@@ -479,7 +479,7 @@ Partial Public Class Form1
                 If Math.Abs(DEL) < Math.Abs(SUM) * EPS Then Exit For
             Next m
             If m >= ITMAX Then MsgBox("Iterative procedure did not converge in GSER while calculating t" & "In general this occurs for very large degrees of freedom and can be ignored")
-            GAMSER = CSng(SUM * Exp(-Z + A * Log(Z) - GLN))
+            GAMSER = SUM * Exp(-Z + A * Log(Z) - GLN)
         End If
     End Sub
     ''' <summary>
@@ -517,11 +517,11 @@ Partial Public Class Form1
             If G = 0.0# Then MsgBox("G=0")
         Next m
         If m >= ITMAX Then Console.WriteLine("Iterative procedure did not converge in GCF for isetno =" & Str(isetno))
-        GAMMCF = CSng(Exp(-Z + A * Log(Z) - GLN) * G)
+        GAMMCF = Exp(-Z + A * Log(Z) - GLN) * G
     End Sub
     Private Sub CIVal_TextChanged(ByVal sender As System.Object, ByVal eventArgs As System.EventArgs) Handles CIVal.TextChanged
         Dim CI, sl2, sh2 As Single
-        CI = CSng(Val(CIVal.Text))
+        CI = Val(CIVal.Text)
         ' Text outside (0,1) is ignored until a valid level is typed. This includes partial
         ' entries such as "0.", which Val reads as 0.
         If CI <= 0.0 Or CI >= 1.0 Then Exit Sub
@@ -533,19 +533,19 @@ Partial Public Class Form1
         Dim ndf As Integer
         Dim tlim, slow, shi As Single
         ndf = nfit + 1 - nparkeep
-        tlim = CSng(Val(CIVal.Text))
+        tlim = Val(CIVal.Text)
         tval = tvalcalc(ndf, tlim)
         TVALBox.Text = Format(tval, "0.00##")
         ConfidenceLimitFactor = CINORM(tlim)
         NValBox.Text = Format(ConfidenceLimitFactor, "0.00##")
         parreport(2)
-        sh2 = CSng(ndf)
-        sl2 = CSng(ndf)
+        sh2 = ndf
+        sl2 = ndf
         ' sh2 receives the lower chi-square value and sl2 the upper, so slow, which divides by
         ' sl2, is the lower σ limit. 0.5 + CI/2 makes the limits two-sided.
-        CHISQ(ndf, CSng(0.5# + Val(CIVal.Text) / 2.0#), sh2, sl2)
-        slow = CType(FormatParameter(CSng(StandardDeviation * Sqrt(ndf / sl2)), 0.0!, 4, ney), Single)
-        shi = CType(FormatParameter(CSng(StandardDeviation * Sqrt(ndf / sh2)), 0.0!, 4, ney), Single)
+        CHISQ(ndf, 0.5# + Val(CIVal.Text) / 2.0#, sh2, sl2)
+        slow = CType(FormatParameter(StandardDeviation * Sqrt(ndf / sl2), 0.0!, 4, ney), Single)
+        shi = CType(FormatParameter(StandardDeviation * Sqrt(ndf / sh2), 0.0!, 4, ney), Single)
         ChiSqBox.Text = slow & " < σ < " & shi
         ' The outlier test depends on ConfidenceLimitFactor, so outliers are identified again
         ' after it changes.
@@ -593,29 +593,29 @@ Partial Public Class Form1
         Dim stringformat As StringFormat
         ReDim pt(PlotWidth)
         I = PlotOriginY
-        XVAL = CDec(xmin)
+        XVAL = xmin
         DERIV(0)
         Dim dydc As Single
-        dydc = CSng(Gradients(ibtn))
+        dydc = Gradients(ibtn)
         Dim dymin, dymax, dys As Single
         dymin = dydc
         dymax = dydc
         For ix = 1 To PlotWidth
             ' Pixel column ix maps to x = xmin + ix/XScale. With xmin=0 and XScale=50, column 100
             ' is x=2.
-            XVAL = CDec(xmin + ix / XScale)
+            XVAL = xmin + ix / XScale
             DERIV(0)
-            dydc = CSng(Gradients(ibtn))
+            dydc = Gradients(ibtn)
             If dydc < dymin Then dymin = dydc
             If dydc > dymax Then dymax = dydc
         Next ix
         dys = CSng(PlotHeight / (dymax - dymin))
-        If dymax <= dymin Then dys = CSng(1.0#) 'To prevent a drawing error in a rare case
+        If dymax <= dymin Then dys = 1.0# 'To prevent a drawing error in a rare case
         For ix = 0 To PlotWidth
             ScratchPoint.X = PlotOriginX + ix
-            XVAL = CDec(xmin + ix / XScale)
+            XVAL = xmin + ix / XScale
             Call DERIV(0)
-            ScratchPoint.Y = CInt(PlotOriginY - (Gradients(ibtn) - dymin) * dys)
+            ScratchPoint.Y = PlotOriginY - (Gradients(ibtn) - dymin) * dys
             pt(ix) = ScratchPoint
         Next ix
         Try
@@ -631,7 +631,7 @@ Partial Public Class Form1
             stringformat = New StringFormat
             stringformat.Alignment = StringAlignment.Far
             grph.FillRectangle(Brushes.White, Titlerec)
-            grph.DrawString(title, xyfont, Brushes.Black, CSng(PlotOriginX + PlotWidth), LbltextY, stringformat)
+            grph.DrawString(title, xyfont, Brushes.Black, PlotOriginX + PlotWidth, LbltextY, stringformat)
         End If
         derivon = True
     End Sub
@@ -657,16 +657,16 @@ Partial Public Class Form1
         Dim pn As System.Drawing.Pen
         pn = New Pen(colorb, 1)
         Ioldy = PlotOriginY
-        dh = CSng(PlotHeight / 2)
+        dh = PlotHeight / 2
         For ix = 0 To PlotWidth
             ScratchPoint.X = PlotOriginX + ix
-            XVAL = CDec(xmin + ix / XScale)
-            ydy = CSng(Coefficients(4) * (XVAL - Coefficients(2)))
+            XVAL = xmin + ix / XScale
+            ydy = Coefficients(4) * (XVAL - Coefficients(2))
             ' Clamping the exponent to ±12 keeps Exp finite. At 12, D/Do is about 1.2e-5.
             If ydy > 12.0! Then ydy = 12.0!
             If ydy < -12.0! Then ydy = -12.0!
-            dd = CSng(2.0# / (1.0# + Exp(ydy)))
-            ScratchPoint.Y = CInt(Ioldy - dd * dh)
+            dd = 2.0# / (1.0# + Exp(ydy))
+            ScratchPoint.Y = Ioldy - dd * dh
             pt(ix) = ScratchPoint
         Next ix
         Try
@@ -678,11 +678,11 @@ Partial Public Class Form1
         grph.FillRectangle(Brushes.White, Titlerec)
         titlefinal = "In the graph below, D ranges from "
         If MenuViewInterval.Checked Or MenuViewMSI.Checked Then
-            ydy = CSng(Coefficients(4) * (XTransitionMin - Coefficients(2)))
-            dd = CSng(2.0# / (1.0# + Exp(ydy)))
+            ydy = Coefficients(4) * (XTransitionMin - Coefficients(2))
+            dd = 2.0# / (1.0# + Exp(ydy))
             titlefinal = titlefinal & Format(dd, "0.000")
-            ydy = CSng(Coefficients(4) * (XTransitionMax - Coefficients(2)))
-            dd = CSng(2.0# / (1.0# + Exp(ydy)))
+            ydy = Coefficients(4) * (XTransitionMax - Coefficients(2))
+            dd = 2.0# / (1.0# + Exp(ydy))
             titlefinal = titlefinal & "Do to " & Format(dd, "0.000") & "Do in the displayed transition interval"
         Else
             ' Without a transition interval, the end values are read back from integer pixel rows,
@@ -691,7 +691,7 @@ Partial Public Class Form1
             dd = (Ioldy - pt(PlotWidth).Y) / dh
             titlefinal = titlefinal & Format(dstart, "0.000") & "Do to " & Format(dd, "0.000") & "Do"
         End If
-        grph.DrawString(titlefinal & " (Display scale = 0 to 2Do)", xyfont, Brushes.Black, CSng(PlotOriginX), CSng(LbltextY))
+        grph.DrawString(titlefinal & " (Display scale = 0 to 2Do)", xyfont, Brushes.Black, PlotOriginX, LbltextY)
         drawDon = True
     End Sub
 

@@ -80,8 +80,8 @@ Partial Public Class Form1
             ptb = sbx1 : sbx1 = sbx2 : sbx2 = ptb
         End If
         'reset X values
-        xsbx1 = CSng(xmin + (sbx1.X - PlotOriginX) / XScale)
-        xsbx2 = CSng(xmin + (sbx2.X - PlotOriginX) / XScale)
+        xsbx1 = xmin + (sbx1.X - PlotOriginX) / XScale
+        xsbx2 = xmin + (sbx2.X - PlotOriginX) / XScale
 
         'normal select for estimate draw: reset selection box data pt index
         If lastact = 0 Then
@@ -145,14 +145,14 @@ Partial Public Class Form1
     Private Sub zoominsetup()
         LowIndex = isbxlo
         HighIndex = isbxhi
-        xmin = CDec(xsbx1)
-        xmax = CDec(xsbx2)
+        xmin = xsbx1
+        xmax = xsbx2
         XScale = PlotWidth / (xmax - xmin)
         ' The marker width idw comes from the pixels available per point and is always odd, at
         ' most 7. For example, 600 pixels over 50 points gives 12, √12/2 ≈ 1.73 rounds to 2, and
         ' idw = 5.
-        idw = CInt(PlotWidth / (HighIndex - LowIndex + 1))
-        idw = CInt(Math.Sqrt(idw) / 2)
+        idw = PlotWidth / (HighIndex - LowIndex + 1)
+        idw = Math.Sqrt(idw) / 2
         idw = (2 * idw) + 1
         If idw > 7 Then idw = 7
         MenuViewInterval.Checked = False
@@ -170,7 +170,7 @@ Partial Public Class Form1
     Private Sub MenuViewZoomOut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewZoomOut.Click
         Dim i As Integer, xadd As Single
         ' Each side is widened by a tenth of the span. For example, 0..10 becomes -1..11.
-        xadd = CSng((xmax - xmin) / 10)
+        xadd = (xmax - xmin) / 10
         xmax = CSng(xmax) + xadd
         xmin = CSng(xmin) - xadd
         XScale = PlotWidth / (xmax - xmin)
@@ -187,8 +187,8 @@ Partial Public Class Form1
             HighIndex = i
         Next i
         ' idw uses the LowIndex..HighIndex range the loops above found.
-        idw = CInt(PlotWidth / (HighIndex - LowIndex + 1))
-        idw = CInt(Math.Sqrt(idw) / 2)
+        idw = PlotWidth / (HighIndex - LowIndex + 1)
+        idw = Math.Sqrt(idw) / 2
         idw = (2 * idw) + 1
         If idw > 7 Then idw = 7
         MenuViewRestore.Enabled = True  ' always possible to restore the zoomout cuz doesn't change points
@@ -328,9 +328,9 @@ Partial Public Class Form1
             ' selects nothing.
             If icon = 0 Then
                 For i = 0 To nval
-                    d = CInt(Math.Sqrt((dpt(i).X - clickpt.X) _
+                    d = Math.Sqrt((dpt(i).X - clickpt.X) _
                     * (dpt(i).X - clickpt.X) + (dpt(i).Y - clickpt.Y) _
-                    * (dpt(i).Y - clickpt.Y)))
+                    * (dpt(i).Y - clickpt.Y))
                     If d < dpmin Then
                         dpmin = d : ipdmin = i
                     End If
@@ -377,12 +377,12 @@ Partial Public Class Form1
         Dim sgn As Integer, xstd As Single
         Dim Yscat As String, Yval As Single
         If dsel = True Then
-            XVAL = XData(ival) : Yval = CSng(YData(ival))
+            XVAL = XData(ival) : Yval = YData(ival)
         Else
             ' Crosshair pixels are converted back to data units. Screen Y grows downward, so Y is
             ' measured up from PlotOriginY.
-            XVAL = CDbl(xmin + ((idpt.X - PlotOriginX) / XScale))
-            Yval = CSng(ymin + ((PlotOriginY - idpt.Y) / YScale))
+            XVAL = xmin + ((idpt.X - PlotOriginX) / XScale)
+            Yval = ymin + ((PlotOriginY - idpt.Y) / YScale)
         End If
 
         DERIV(iitr)
@@ -390,13 +390,13 @@ Partial Public Class Form1
         ' point index ival to xylbl
         grph.SetClip(g_area)
         If dsel = True And lcalc = True Then Yval -= YCalculated
-        xylbl = strxyc(CSng(XVAL), Yval, dsel)
+        xylbl = strxyc(XVAL, Yval, dsel)
 
         If drawDon Then
             Dim dv As Single
             ' At XVAL = Coefficients(2) the exponent is 0 and D equals Coefficients(3). As
             ' Coefficients(4)·(X - Coefficients(2)) grows large and positive, D falls toward 0.
-            dv = CSng(2 * Coefficients(3) / (1 + Math.Exp(Coefficients(4) * (XVAL - Coefficients(2)))))
+            dv = 2 * Coefficients(3) / (1 + Math.Exp(Coefficients(4) * (XVAL - Coefficients(2))))
             parval = FormatParameter(dv, tval * U(3), 0, 0)
             xylbl &= " D = " & parval
         Else
@@ -405,21 +405,21 @@ Partial Public Class Form1
                 Dim ipar As Integer
                 ipar = ParListView.SelectedIndices(0)
                 DERIV(iitr)
-                xylbl = xylbl & " dY/d" & Trim(parname(idderiv)) & " = " & FormatParameter(CSng(Gradients(ipar)), 0, 3, npexp(ipar))
+                xylbl = xylbl & " dY/d" & Trim(parname(idderiv)) & " = " & FormatParameter(Gradients(ipar), 0, 3, npexp(ipar))
             ElseIf dsel = True And iitr > 0 And fitvalid And lcalc = True Then
                 sgn = 1 - 2 * infit(ival)
                 ' sgn is -1 for an included point and +1 for an excluded one. A fitted point's
                 ' residual variance is the weighted scatter minus the curve's variance; an
                 ' excluded point's is the sum of the two. Abs keeps the root real when uyc²
                 ' exceeds the first term.
-                xstd = CSng(Math.Sqrt(Math.Abs(Weights(ival) * StandardDeviation * StandardDeviation + sgn * uyc * uyc)))
+                xstd = Math.Sqrt(Math.Abs(Weights(ival) * StandardDeviation * StandardDeviation + sgn * uyc * uyc))
                 Yscat = FormatParameter(Yval, xstd, 0, ney)
                 xylbl = xylbl & " ± " & clval
                 If ifout(ival) = 0 And MenuViewOutliers.Checked Then
                     Dim z As Single
                     ' This uses YData rather than Yval because Yval already has YCalculated
                     ' subtracted when lcalc is set.
-                    z = CSng(Math.Abs((YData(ival) - YCalculated) / xstd))
+                    z = Math.Abs((YData(ival) - YCalculated) / xstd)
                     Dim pct As Single
                     ' This is the two-sided tail area in percent. For example, z = 1.96 gives
                     ' about 5 and z = 3 gives about 0.27.
@@ -428,8 +428,8 @@ Partial Public Class Form1
                     TrendTextBox.Text = TrendTextBox.Text & ControlChars.CrLf & xylbl
                 End If
             ElseIf fitvalid Then
-                Yscat = FormatParameter(CSng(YCalculated), CSng(uyc * tval), 0, ney)
-                xylbl = xylbl & " Y(calc) = " & FormatParameter(CSng(YCalculated), CSng(uyc), 0, ney) & " ± " & clval
+                Yscat = FormatParameter(YCalculated, uyc * tval, 0, ney)
+                xylbl = xylbl & " Y(calc) = " & FormatParameter(YCalculated, uyc, 0, ney) & " ± " & clval
             End If
         End If
         Dim offst As Integer
@@ -437,7 +437,7 @@ Partial Public Class Form1
         XYLblsize = grph.MeasureString(xylbl, xyfont)
         ' The label is shifted left so it ends at the right edge of the plot area.
         If offst + XYLblsize.Width > xyarea.Left + xyarea.Width Then
-            offst = CInt(xyarea.Left + xyarea.Width - XYLblsize.Width)
+            offst = xyarea.Left + xyarea.Width - XYLblsize.Width
         End If
         grph.FillRectangle(Brushes.White, Titlerec)
         grph.DrawString(xylbl, xyfont, Brushes.Black, offst, LbltextY)
@@ -447,9 +447,9 @@ Partial Public Class Form1
         Dim xstr As String, ystr As String, rxs As Single, rys As Single
         ' The data span per pixel is passed as the uncertainty, so X and Y are formatted to screen
         ' resolution.
-        rxs = CSng((xmax - xmin) / xyarea.Width)
+        rxs = (xmax - xmin) / xyarea.Width
         xstr = FormatParameter(Xrpt, rxs, 0, nex)
-        rys = CSng((ymax - ymin) / xyarea.Height)
+        rys = (ymax - ymin) / xyarea.Height
         ystr = FormatParameter(Yrpt, rys, 0, ney)
         If MenuViewScatter.Checked Then
             strxyc = " X = " + xstr + ", 3rd Difference = " + ystr
@@ -672,7 +672,7 @@ Partial Public Class Form1
         Dim dy As Single, dy3 As Single
         sum = 0 : dymax = 0
         For i = 1 To nxyin
-            dy = CSng(YInput(i) - YInput(i - 1))
+            dy = YInput(i) - YInput(i - 1)
             If Math.Abs(dy) > dymax Then dymax = Math.Abs(dy) : k = i
             If i > 2 Then
                 ' The coefficients 1, -3, 3, -1 have squares summing to 20, so for independent
@@ -680,15 +680,15 @@ Partial Public Class Form1
                 ' per term recovers σ². For example, with unit weights and σ = 0.1, each dy3²
                 ' averages 0.2, and 0.2/20 = 0.01 = σ². Each Y is scaled by √w first, so weighted
                 ' points enter with unit variance.
-                dy3 = CSng(YInput(i) * Math.Sqrt(Win(i)) - 3 * YInput(i - 1) * Math.Sqrt(Win(i - 1)) _
-                + 3 * YInput(i - 2) * Math.Sqrt(Win(i - 2)) - YInput(i - 3) * Math.Sqrt(Win(i - 3)))
+                dy3 = YInput(i) * Math.Sqrt(Win(i)) - 3 * YInput(i - 1) * Math.Sqrt(Win(i - 1)) _
+                + 3 * YInput(i - 2) * Math.Sqrt(Win(i - 2)) - YInput(i - 3) * Math.Sqrt(Win(i - 3))
                 sum += dy3 ^ 2
             End If
         Next i
         If nxyin > 3 Then
             ' The i > 2 branch adds one term for each i from 3 to nxyin, which is nxyin - 2 terms.
             ' That count is both the divisor and the degrees of freedom.
-            s3diff = CSng(Math.Sqrt(sum / (20 * (nxyin - 2))))
+            s3diff = Math.Sqrt(sum / (20 * (nxyin - 2)))
             ndf3d = nxyin - 2
         Else
             s3diff = 0
@@ -701,14 +701,14 @@ Partial Public Class Form1
             ' k is the point after the largest first difference. The windows ending at k through
             ' k+3 all contain YInput(k), so a single jump there cannot inflate this second sum.
             If i < k Or i > k + 3 Then
-                dy3 = CSng(YInput(i) * Math.Sqrt(Win(i)) - 3 * YInput(i - 1) * Math.Sqrt(Win(i - 1)) _
-                    + 3 * YInput(i - 2) * Math.Sqrt(Win(i - 2)) - YInput(i - 3) * Math.Sqrt(Win(i - 3)))
+                dy3 = YInput(i) * Math.Sqrt(Win(i)) - 3 * YInput(i - 1) * Math.Sqrt(Win(i - 1)) _
+                    + 3 * YInput(i - 2) * Math.Sqrt(Win(i - 2)) - YInput(i - 3) * Math.Sqrt(Win(i - 3))
                 sum3 += dy3 ^ 2
                 nn += 1
             End If
         Next i
         If nn > 3 Then
-            dy3 = CSng(Math.Sqrt(sum3 / (20 * nn)))
+            dy3 = Math.Sqrt(sum3 / (20 * nn))
             ' The scatter is replaced only when dropping those windows more than halves it. That
             ' happens when one jump dominated the first sum.
             If dy3 / s3diff < 0.5 Then
