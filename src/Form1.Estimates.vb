@@ -67,8 +67,8 @@ Partial Public Class Form1
             Exit Sub
         End If
         If yspan < s3diff Then
-            MsgBox("Cannot estimate initial values of parameters from the data alone" + Chr(13) + Chr(10) + _
-            "Use the Data Selection box to identify the interface region and while it is" + Chr(13) + Chr(10) + _
+            MsgBox("Cannot estimate initial values of parameters from the data alone" + vbCrLf + _
+            "Use the Data Selection box to identify the interface region and while it is" + vbCrLf + _
             "displayed, click ""Start""")
             unstable = True
             Exit Sub
@@ -110,10 +110,10 @@ Partial Public Class Form1
                 iasymp = 1
             End If
             estrpt = "Warning!!  The interface region appears to be incomplete.  The " + parname(2 - iasymp) + _
-            " asymptote is not reached" + Chr(13) + Chr(10)
+            " asymptote is not reached" + vbCrLf
             If IFCHK(7 - iasymp) = 1 Then
-                estrpt = estrpt + "  " + parname(7 - iasymp) + " and Q are highly correlated and cannot be simultaneously determined" + Chr(13) + Chr(10) + _
-                "  Consequently " + parname(7 - iasymp) + " and Q are initially set to 0.  Furthermore " + parname(7 - iasymp) + " will not be varied in the least squares fit " + Chr(13) + Chr(10) + Chr(13) + Chr(10)
+                estrpt = estrpt + "  " + parname(7 - iasymp) + " and Q are highly correlated and cannot be simultaneously determined" + vbCrLf + _
+                "  Consequently " + parname(7 - iasymp) + " and Q are initially set to 0.  Furthermore " + parname(7 - iasymp) + " will not be varied in the least squares fit " + vbCrLf + vbCrLf
             End If
             ' The warning above tests IFCHK before it is cleared here, so these two steps must
             ' stay in this order.
@@ -147,7 +147,7 @@ Partial Public Class Form1
             End If
             ptc = XInput(imslope)
             indestype = 1
-            estrpt = estrpt + "Xo = " + Str(ptc) + " from maximum slope method for a partial interface" + Chr(13) + Chr(10)
+            estrpt = estrpt + "Xo = " + Str(ptc) + " from maximum slope method for a partial interface" + vbCrLf
         Else
             ptc = estimX0()
         End If
@@ -168,15 +168,15 @@ Partial Public Class Form1
 
         'complete set of initial values C0 ... C6
         If IFCHK(3) = 1 Then Coefficients(3) = EstimDo()
-        estrpt = estrpt + "Initial estimates:" + Chr(13) + Chr(10)
+        estrpt = estrpt + "Initial estimates:" + vbCrLf
         For k = 0 To 3
-            estrpt = estrpt + parname(k) + " = " + Str(CSng(Coefficients(k))) + Chr(13) + Chr(10)
+            estrpt = estrpt + parname(k) + " = " + Str(CSng(Coefficients(k))) + vbCrLf
         Next k
 
         If partialif And IFCHK(2) = 1 Then
             ptc = estimX0()
             estrpt = estrpt + "With the first estimate of Do = " + Str(CSng(Coefficients(3))) + _
-            ", re-estimate of Xo using the trial and error method = " + Str(ptc) + Chr(13) + Chr(10)
+            ", re-estimate of Xo using the trial and error method = " + Str(ptc) + vbCrLf
             Coefficients(2) = ptc
         End If
 
@@ -228,7 +228,7 @@ Partial Public Class Form1
             If Abs(slope) > 0 Then
                 estrpt = estrpt + " " + parname(5) + " = " + Str(slope)
             End If
-            estrpt = estrpt + Chr(13) + Chr(10)
+            estrpt = estrpt + vbCrLf
         End If
         If iasymp <> 1 And (IFCHK(1) = 1 Or IFCHK(6) = 1) Then
             If asymsign And (nxyin - npts) < 2 And Coefficients(3) > (XInput(nxyin) - XInput(0)) / 10 Then
@@ -254,7 +254,7 @@ Partial Public Class Form1
             If Abs(slope) > 0 Then
                 estrpt = estrpt + " " + parname(6) + " = " + Str(slope)
             End If
-            estrpt = estrpt + Chr(13) + Chr(10)
+            estrpt = estrpt + vbCrLf
         End If
         'improves the estimate of C2 and C3
         If asymsign And (Abs(Coefficients(5)) > 0 Or Abs(Coefficients(6)) > 0) Then
@@ -268,8 +268,8 @@ Partial Public Class Form1
                 Coefficients(2) = ptc
                 Coefficients(3) = bc
             Else
-                estrpt = estrpt + "Because the data are noisy, re-estimate Xo and Do from scratch with new values for A and B" + Chr(13) + Chr(10) + _
-                "Xo = " + Str(CSng(Coefficients(2))) + "  Do = " + Str(CSng(Coefficients(3))) + Chr(13) + Chr(10)
+                estrpt = estrpt + "Because the data are noisy, re-estimate Xo and Do from scratch with new values for A and B" + vbCrLf + _
+                "Xo = " + Str(CSng(Coefficients(2))) + "  Do = " + Str(CSng(Coefficients(3))) + vbCrLf
             End If
         End If
       
@@ -285,7 +285,7 @@ Partial Public Class Form1
             ' C1 = 0.684.
             Coefficients(imp) = Coefficients(1 - imp) + (YInput(ilastin) - Coefficients(1 - imp)) / tol
             estrpt = estrpt + "Because " + parname(imp) + "is ill determined, recalculate " + _
-            parname(imp) + " = " + Str(CSng(Coefficients(imp))) + " from the fractional completeness, " + Format(tol, "0.00") + ", at X = " + Str(XData(ilastin)) + " based on the current values of Do and Xo" + Chr(13) + Chr(10)
+            parname(imp) + " = " + Str(CSng(Coefficients(imp))) + " from the fractional completeness, " + Format(tol, "0.00") + ", at X = " + Str(XData(ilastin)) + " based on the current values of Do and Xo" + vbCrLf
         End If
 
         StandardDeviation = ComputeStatistics()
@@ -295,10 +295,10 @@ Partial Public Class Form1
         If IFCHK(3) = 1 Then
             If D0est > sD0est Then
                 Coefficients(3) = D0est
-                estrpt = estrpt + "Refined value for D0 = " + Str(CSng(Coefficients(3))) + " ± " + Str(sD0est) + " determined by fitting all the data to Y-Y(Do)=(dY/dDo)δDo " + Chr(13) + Chr(10)
+                estrpt = estrpt + "Refined value for D0 = " + Str(CSng(Coefficients(3))) + " ± " + Str(sD0est) + " determined by fitting all the data to Y-Y(Do)=(dY/dDo)δDo " + vbCrLf
                 StandardDeviation = ComputeStatistics()
             Else
-                estrpt = estrpt + "Do could not be further refined by fitting the data because " + " the estimate of its confidence limit was larger than Do" + Chr(13) + Chr(10)
+                estrpt = estrpt + "Do could not be further refined by fitting the data because " + " the estimate of its confidence limit was larger than Do" + vbCrLf
             End If
         End If
         If IFCHK(4) = 1 Then
@@ -306,10 +306,10 @@ Partial Public Class Form1
             ' both asymptotes are reached.
             If Abs(Qest) > sQest And D0est > sD0est * tval And iasymp = 0 Then
                 Coefficients(4) = Qest
-                estrpt = estrpt + "Initial value of Q = " + Str(Qest) + " ± " + Str(sQest) + " determined by fitting all the data to Y = (dY/dQ)Q" + Chr(13) + Chr(10)
+                estrpt = estrpt + "Initial value of Q = " + Str(Qest) + " ± " + Str(sQest) + " determined by fitting all the data to Y = (dY/dQ)Q" + vbCrLf
             Else
                 Coefficients(4) = 0
-                estrpt = estrpt + "Initial value of Q could not be estimated without refinement of parameter values." + Chr(13) + Chr(10)
+                estrpt = estrpt + "Initial value of Q could not be estimated without refinement of parameter values." + vbCrLf
             End If
         End If
 
@@ -396,7 +396,7 @@ Partial Public Class Form1
             pt2.X = PlotOriginX + (XInput(nxyin) - xmin) * XScale
             pt2.Y = PlotOriginY - (a + b * XInput(nxyin) - ymin) * YScale
             grph.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
-            TrendTextBox.Text = TrendTextBox.Text + Chr(13) + Chr(10) + "C0 = " + Str(a) + "  C1 = " + Str(b)
+            TrendTextBox.Text = TrendTextBox.Text + vbCrLf + "C0 = " + Str(a) + "  C1 = " + Str(b)
         End If
 
         'extrapolate the linear region in the transition using the selection box
@@ -418,7 +418,7 @@ Partial Public Class Form1
         End If
 
         If rptest Then
-            TrendTextBox.Text = TrendTextBox.Text + Chr(13) + Chr(10) + "C0 = " + Str(a) + "  C1 = " + Str(b)
+            TrendTextBox.Text = TrendTextBox.Text + vbCrLf + "C0 = " + Str(a) + "  C1 = " + Str(b)
         End If
 
         'Now calculate C2, the displacement midpoint
@@ -468,7 +468,7 @@ Partial Public Class Form1
             pt2.X = PlotOriginX + (XInput(isbxhi) - xmin) * XScale
             pt2.Y = PlotOriginY - (a + b * (XInput(isbxhi) - ds) - ymin) * YScale
             grph.DrawLine(Pens.LightBlue, pt2, ScratchPoint)
-            TrendTextBox.Text = TrendTextBox.Text + Chr(13) + Chr(10) + "Initial Estimates calculated from above lines with Xo=0 as origin"
+            TrendTextBox.Text = TrendTextBox.Text + vbCrLf + "Initial Estimates calculated from above lines with Xo=0 as origin"
         End If
 
         ' The box path marks C0 to C4 for fitting and always starts Q at 0.

@@ -240,7 +240,7 @@ Partial Public Class Form1
             Case 0
                 ParListView.Clear()
                 ParListView.CheckBoxes = True
-                For i = 0 To 8
+                For i = 0 To npar
                     ParListView.Items.Add(parname(i))
                     ParListView.Items(i).Checked = False
                     ParListView.Items(i).SubItems.Add("")
@@ -259,7 +259,7 @@ Partial Public Class Form1
                 ParListView.Width = ParListView.Columns(0).Width + 2
             Case 1
                 tempop = "="
-                For i = 0 To 8
+                For i = 0 To npar
                     ' Terms above C3 that are zero are shown blank.
                     If Coefficients(i) = 0 And i > 3 Then
                         tempop = ""
@@ -278,7 +278,7 @@ Partial Public Class Form1
                 parlvwidth = ParListView.Columns(0).Width + ParListView.Columns(1).Width
                 ParListView.Width = parlvwidth + ParListView.Columns(2).Width
             Case 2
-                For i = 0 To 8
+                For i = 0 To npar
                     tempop = "="
                     Dim op2 As String
                     If IFC(i) = 1 Then

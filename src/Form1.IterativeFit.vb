@@ -931,7 +931,7 @@ Partial Public Class Form1
                     TrendTextBox.Text = TrendTextBox.Text & vbCrLf
                 End If
 
-                For ii = 5 To 8
+                For ii = 5 To npar
                     If IFC(ii) = 1 And Abs(Coefficients(ii)) > 0 And Not MenuViewResiduals.Checked Then
                         MenuViewBaseline.Checked = True
                         TrendTextBox.Text = TrendTextBox.Text & "Because the slopes of the asymptotes have been varied in the fit, the asymptotes have been drawn on the graph.  They can be erased by unchecking the 'asymptotes' item in the view menu" & vbCrLf

@@ -404,12 +404,12 @@ Partial Public Class Form1
                 sr1 = New StreamReader(myfile1) 'sr1 is the steamreader pointer to lflist
                 c1 = Trim(sr1.ReadLine()) 'read first string in lflist = formatted as 'idcolX,Y,W, path
                 idcolY = 0 : idcolW = 0 : idcolX = 0
-                i = InStr(c1, Chr(9)) 'find first (tab = chr(9))
+                i = InStr(c1, vbTab) 'find first tab
                 If i > 0 Then 'found, there are 4 columns= idcolX, Y, W,and path
                     idcolX = Val(Microsoft.VisualBasic.Strings.Left(c1, i - 1)) 'extract idcolX from first column
                     len1 = Len(c1) 'truncate idcowW and put in c1 removing idcolX
                     c1 = Microsoft.VisualBasic.Strings.Right(c1, len1 - i)
-                    i = InStr(c1, Chr(9)) 'find next tab
+                    i = InStr(c1, vbTab) 'find next tab
                     If i > 0 Then 'present second tab
                         len1 = Len(c1) 'locate next tab
                         idcolY = Val(Microsoft.VisualBasic.Strings.Left(c1, i - 1)) 'extract idcolY from column one (column 2)
@@ -437,10 +437,10 @@ Partial Public Class Form1
                     oforder(J) = c1 'put line (path of data file J) into oforder(J)
                     len1 = Len(c1) 'delete leading columns from c1 buy shifting tab rightward in c1
                     'len = length of c1
-                    i = InStr(c1, Chr(9)) 'tab is flag that is to be used for overifying filename
+                    i = InStr(c1, vbTab) 'tab is flag that is to be used for overifying filename
                     While i > 0 'there is a tab flag
                         c1 = Microsoft.VisualBasic.Strings.Right(c1, (len1 - i))
-                        i = InStr(c1, Chr(9))
+                        i = InStr(c1, vbTab)
                         len1 = Len(c1)
                     End While
                     'cols(i) can only give name of menu item in ofmc(i)

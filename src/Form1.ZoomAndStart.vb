@@ -489,7 +489,7 @@ Partial Public Class Form1
         ParListView.Items(6).Checked = ABStartbox.Checked
         If ABStartbox.Checked = False Then
             Dim ipar As Integer, j As Integer
-            For ipar = 5 To 8
+            For ipar = 5 To npar
                 Coefficients(ipar) = 0
                 For j = 1 To 4
                     ParListView.Items(ipar).SubItems(j).Text = ""
