@@ -94,7 +94,6 @@ Partial Public Class Form1
     Private Sub SaveGrph(ByRef saveit As Boolean, ByRef iftype As ImageFormat, ByRef gfname As String)
 
         'Display the file save browser and flag return code
-        Dim result As DialogResult
         Dim dialog As SaveFileDialog = Nothing
         Dim gftype, fpath As String
         iftype = ImageFormat.Png
@@ -135,9 +134,8 @@ Partial Public Class Form1
             .RestoreDirectory = True
             .FileName = gfname
         End With
-        result = dialog.ShowDialog()
         ' saveit is only set to True on OK; otherwise it keeps the value the caller passed in.
-        If result = DialogResult.OK Then gfname = dialog.FileName : saveit = True
+        If dialog.ShowDialog() = DialogResult.OK Then gfname = dialog.FileName : saveit = True
 
     End Sub
 

@@ -14,9 +14,8 @@ Partial Public Class Form1
         Dim max As Single
         Dim May As Single
         Dim mxw As Single
-        Dim lo As Integer = 0
         Dim Zi As Double
-        For i = lo To nval
+        For i = 0 To nval
             ' Column ids are 1-based. An idcolW of 0, or the -1 kept for a list of two columns,
             ' means no weight column, and every weight is then 1.
             XData(i) = datacol(idcolX - 1, i) : YData(i) = datacol(idcolY - 1, i)
@@ -58,8 +57,6 @@ Partial Public Class Form1
         ' the maximum absolute value for x and y in each variable determines the exponent
         ' set exponents so that numbers lie between 0.1 and 1000. Do not use exponent for 0.1 to 1
         ' Program will accept, but handle poorly numbers outside range 1e-18 to 1e18
-        Dim nsfold As Integer = 1 : Dim km As Integer = 1
-        Dim k0 As Integer = 1
 
         ' The maxima are seeded from the first row whose X string is not "NaN". Rows marked "NaN"
         ' never affect the exponents.
@@ -283,11 +280,7 @@ Partial Public Class Form1
     ' Reassignment of X, Y, and W
 
     Private Sub MenuEditIXY_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuEditIXY.Click
-        Dim q As MsgBoxStyle
-        Dim res As MsgBoxResult
-        q = MsgBoxStyle.YesNo
-        res = MsgBox("Do you want to interchange X and Y?", q)
-        If res = MsgBoxResult.No Then Exit Sub
+        If MsgBox("Do you want to interchange X and Y?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
         SwapXY()
     End Sub
 
@@ -499,7 +492,6 @@ Partial Public Class Form1
         Dim lookup(nval) As Integer
         Dim k As Integer
         Dim reply As Boolean
-        Dim mx As MsgBoxStyle
         Dim k1 As Integer
         Dim nw As String
         Dim dev(nval) As Double
@@ -509,7 +501,6 @@ Partial Public Class Form1
         Dim strq(nval) As String
         Dim strd(nval) As String
 
-        mx = MsgBoxStyle.YesNo
 
         ' Build a look-up table of the new order of the data pairs
         Dim res As MsgBoxResult
@@ -536,7 +527,7 @@ Partial Public Class Form1
                 ' never shows the prompt.
                 If reply Then
                     dontpaint = True
-                    res = MsgBox(nw, mx, "Sort Data?")
+                    res = MsgBox(nw, MsgBoxStyle.YesNo, "Sort Data?")
                     reply = False
                     dontpaint = False
                     If res = MsgBoxResult.No Then Exit Sub
@@ -678,10 +669,8 @@ Partial Public Class Form1
     End Sub
 
     Private Sub UnparsedLV_click(ByVal sender As Object, ByVal e As System.EventArgs) Handles UnparsedLV.Click
-        Dim i As Integer
         ' The same index is selected in DataLV, so both lists must share row order.
-        i = UnparsedLV.SelectedIndices(0)
-        DataLV.Items(i).Selected = True
+        DataLV.Items(UnparsedLV.SelectedIndices(0)).Selected = True
     End Sub
 
     Private Sub DataLV_Mouseup(ByVal sender As Object, ByVal e As MouseEventArgs) Handles DataLV.MouseUp
@@ -737,8 +726,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub DataLV_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataLV.DoubleClick
-        Dim k As Integer = DataLV.SelectedIndices(0)
-        igdatum(k)
+        igdatum(DataLV.SelectedIndices(0))
     End Sub
 
     Private Sub HighlightPoint(ByVal listval As Integer)
@@ -780,12 +768,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub idpt_erase()
-        Dim backcolor As Color = Color.FromArgb(255, 255, 255)
-        Dim m As Integer
-        Dim erapen As Pen = New Pen(backcolor, igdpw)
         Dim clrpen As Pen = New Pen(Color.White, 1)
-        Dim grpen As Pen = New Pen(backcolor, gpn.Width)
-        m = ((idw - 1) / 2)
 
         grph.FillRectangle(Brushes.White, Titlerec)
 
@@ -805,9 +788,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub UnparsedLV_DoubleClick1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UnparsedLV.DoubleClick
-        Dim i As Integer
-        i = UnparsedLV.SelectedIndices(0)
-        igdatum(i)
+        igdatum(UnparsedLV.SelectedIndices(0))
     End Sub
 
     Private Sub Form1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.DoubleClick
@@ -816,7 +797,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub igdatum(ByVal ic As Integer)
-        Dim strsq(nval) As String
         Dim i As Integer
         Dim m0 As Integer
         Dim m1 As Integer

@@ -23,10 +23,8 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Form1_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Dim I As Integer, iscx As Integer, iscy As Integer
-        Dim coml(5) As String
+        Dim I As Integer
         Dim myfile1 As FileStream
-        Dim gpen As Pen, dashpen As Pen
         FBpath = My.Computer.FileSystem.SpecialDirectories.MyDocuments + "\PELSALIO\TALDEMEX"
         My.Computer.FileSystem.CreateDirectory(FBpath)
         ' The trailing backslash is added after CreateDirectory so that file names can be appended
@@ -65,10 +63,8 @@ Partial Public Class Form1
         IdGroupBoxes(2) = WGroupBox
         lfstatus = 0
         Location = New Point(50, 50)
-        iscx = Screen.PrimaryScreen.Bounds.Width
-        iscy = Screen.PrimaryScreen.Bounds.Height
         ' For example, a 1080-pixel screen gives 0.67 × 1080 ≈ 724.
-        iformh = Max(0.67 * iscy, 600) 'default form height 67% of screen height but not smaller than 600
+        iformh = Max(0.67 * Screen.PrimaryScreen.Bounds.Height, 600) 'default form height 67% of screen height but not smaller than 600
         ' The width is the height times the golden ratio (√5+1)/2 ≈ 1.618. For example, 724 gives
         ' about 1171.
         iformw = (Sqrt(5) + 1) / 2 * iformh
@@ -157,8 +153,6 @@ Partial Public Class Form1
         colordr = Color.DarkRed
         colorb = Color.Blue
         colordg = Color.DarkGray
-        dashpen = New Pen(Color.FromArgb(212, 212, 212), Drawing.Drawing2D.DashStyle.Dash)
-        dashpen.DashStyle = Drawing.Drawing2D.DashStyle.Dash
         dpbrush = Brushes.Black
         dpbrushr = Brushes.Red
         idcount = 0
@@ -214,7 +208,6 @@ Partial Public Class Form1
         'Datafile open flag set to 0 =no file open, new window or empty
         gperase = New Pen(Color.White, igpnw)
         igpnw = 2
-        gpen = New Pen(gpnc, igpnw)
         Clrwndw() 'clear window
         FMTInput() 'load
         logctrl = 0

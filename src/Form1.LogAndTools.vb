@@ -248,7 +248,6 @@ Partial Public Class Form1
 	Private Sub MenuToolsSmooth_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuToolsSmooth.Click
 		Dim t1 As String
 		Dim ans As MsgBoxResult
-		Dim MType As MsgBoxStyle
 		Dim fiv As Boolean 'TRUE for usual LS fit.
 		
 		t1 = "This will perform a 7 point quadratic fit of the data, replacing" & vbCrLf & _
@@ -259,8 +258,7 @@ Partial Public Class Form1
 "can be performed as often as desired, and can be undone by clicking ""restore"" " & vbCrLf & _
 "on the Tools menu."
 		
-		MType = MsgBoxStyle.YesNo
-		ans = MsgBox(t1, MType)
+		ans = MsgBox(t1, MsgBoxStyle.YesNo)
 		If ans = MsgBoxResult.No Then Exit Sub
 		
 		Dim i, j As Integer 'Loop control variables
@@ -446,7 +444,6 @@ Partial Public Class Form1
         Dim i As Integer
         Dim rms, rmsprev As Single
         Dim dDo As Single 'increment in Do tested
-        Dim Dopred As Single
 
         'Start at the center of the data
         Dofinal = (XInput(nxyin) - XInput(0)) / 1000.0R 'Sets the final resolution of Xo
@@ -475,8 +472,7 @@ Partial Public Class Form1
         Next i
         rmsprev = rms
         Coefficients(3) = Coefficients(3) - dDo
-        Dopred = Coefficients(3)
-        EstimDo = Dopred
+        EstimDo = Coefficients(3)
         Coefficients(3) = dum 'Restores the original value
     End Function
 
@@ -679,7 +675,6 @@ Partial Public Class Form1
         Dim spoint(nxyr) As Point
         Dim i As Integer 'Loop index
         Dim cr As Rectangle 'Used to draw the circle
-        Dim dwidth As Integer
         Dim dincr As Integer
         Dim disp As Single
         Dim idxml As Integer
@@ -688,8 +683,7 @@ Partial Public Class Form1
         Dim strdisplay As String
 
         If nxyr = 0 Then Exit Sub '\\\\\ Avoids possible divide by zero errors if there are no remembered data after an MSI
-        dwidth = 2
-        Dim curpen As New Pen(colorr, dwidth)
+        Dim curpen As New Pen(colorr, igdpw)
         Dim lpen As New Pen(colorr, 1)
 
         'first, adjust the x positions of the memory data if they are outside the current

@@ -14,7 +14,7 @@ Partial Public Class Form1
 
     Private Sub DrawMemCalc()
         Dim msg As String, mempts() As Point, dt, x1, ex1, a, b, yhigh As Double
-        Dim evy, y1 As Double, i, ns As Integer, offset, Aoff As Single, nfny As Integer
+        Dim evy, y1 As Double, i, ns As Integer, offset As Single, nfny As Integer
         Dim denHigh, denLow, dtRatio As Double
         'Do not draw memcalc when xresids are drawn
         If MenuViewResiduals.Checked Then Exit Sub
@@ -39,12 +39,10 @@ Partial Public Class Form1
         x1 = Cmem(2) - offset
         'lowest index in pixels
         nfny = 1
-        ns = PlotWidth - 1
-        Aoff = ns - nfny
         ns = 0
         ' mempts holds PlotWidth-1 points, one per pixel column from 1 to PlotWidth-1, stored
         ' at i-1.
-        ReDim mempts(CInt(Aoff))
+        ReDim mempts(PlotWidth - 1 - nfny)
         For i = nfny To (PlotWidth - 1)
             ScratchPoint.X = i + PlotOriginX
             ' Pixel column to data X. With XScale = 50 pixels per unit and xmin = 2, column 100
@@ -279,9 +277,8 @@ Partial Public Class Form1
 
     Private Sub StepBtn_Mouseup(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles StepBtn.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            Dim k As Integer = -1
             ' A right click passes -1 to IterFit, which reverts the last iteration.
-            IterFit(k)
+            IterFit(-1)
             TrendTextBox.Text = "Last iteration has been cancelled and parameters returned to their values on the previous iteration."
         End If
     End Sub

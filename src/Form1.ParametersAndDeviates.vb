@@ -16,14 +16,13 @@ Partial Public Class Form1
 
         Dim xpb(PlotWidth), xpc(PlotWidth) As Point
         Dim i, iIO, iIA As Integer
-        Dim X1, Y0, YA, Y2 As Single
+        Dim X1, Y0, Y2 As Single
         Dim gdp As Pen = New Pen(System.Drawing.Color.DarkGray, 1)
 
         ' Coefficients(2) is the x of the join: left of it the line uses Coefficients 0, 5 and 7,
         ' right of it 1, 6 and 8, each quadratic in the distance from the join.
         XVAL = Coefficients(2)
         DERIV(0)
-        YA = YCalculated
 
         ' Pixel column of the join, clamped to the plot; xmin 10, XScale 2 and a join at 15 give
         ' column 10.
@@ -129,8 +128,7 @@ Partial Public Class Form1
     Private Sub ntrparval(ByVal ival As Integer)
         'enter parameter values for parameters
 
-        Dim C, tpar As String
-        tpar = parname(ival)
+        Dim C As String
         pdlg1.Label1.Tag = Str(ival)
         If ParListView.SelectedItems.Count = 0 Then Exit Sub
         C = ParListView.SelectedItems(0).SubItems(2).Text
@@ -141,7 +139,7 @@ Partial Public Class Form1
         End If
 
         pdlg1.Label1.Text = "Enter value for " & parname(ival)
-        pdlg1.Text = tpar
+        pdlg1.Text = parname(ival)
         pdlg1.TextBox1.Text = C
         pdlg1.TextBox1.SelectAll()
         pdlg1.TextBox1.Select()

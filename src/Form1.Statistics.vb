@@ -5,7 +5,6 @@ Partial Public Class Form1
         ' Static, so the seed survives between runs unless errorrestart resets it to -1. A
         ' positive value makes CheckBox1 visible.
         Static _errorSeed As Integer = -1
-        Dim dnow As Date
         Dim dblaps As TimeSpan
         Dim dbltime As Double
         Dim ienter As Boolean
@@ -24,7 +23,6 @@ Partial Public Class Form1
         Dim ParSum(8), ParSdevSum(8), ParMin(8), ParMax(8) As Single
         Dim tpar(8) As Double
         Dim CorrSum(npar, npar) As Single
-        Dim ABStart As Boolean
         Dim Ttemp2, xspacing, YBAR1, TEMP, YERR, XAVE, AutoCorr, RmsAdded As Single
         Dim AVEND, ATMAX, AVENDM, ATMAXM, SumCIval, SumCIvalM As Single
         Dim WidthMin, WidthMax, EtaMin, EtaMax, WidthSum, WidthSdevSum, EtaSum, EtaSdevSum As Single
@@ -35,7 +33,6 @@ Partial Public Class Form1
         Dim sumDo2, sumdo2Sq, Ychiaverr2 As Single
         Dim SUMSTD, sumerror4, SUMCASQ, sumdifsq As Double
         Dim answer As MsgBoxResult
-        Dim Buttons As MsgBoxStyle
         Dim descript, descript2, iunst As String
         Dim JFI, JFB, JPAR, JPAR2, JTST As Integer
         Dim kj, iseed0, nlo1, nhi1, bintervallo, bintervalhi, setIndex, infitSign, n2, nits1 As Integer
@@ -109,7 +106,6 @@ Partial Public Class Form1
             ' nISUa holds the user's free/fixed choice for the whole run.
             IFCHK(JFI) = IIf(ParListView.Items(JFI).Checked, 1, 0)
             nISUa(JFI) = IFCHK(JFI)
-            ABStart = ABStartbox.Checked
         Next
 
         tdlg1.CheckBox1.Visible = True
@@ -121,7 +117,6 @@ Partial Public Class Form1
         ' The file is tried in outpath first and then in FBpath. tempdir keeps whichever
         ' succeeded, for the summary message.
         If saveresults Then
-            Fname = tempdir + "\results.txt"
             Try
                 fstreamr = New System.IO.FileStream(Fname, System.IO.FileMode.Create, System.IO.FileAccess.Write)
             Catch ex As Exception
@@ -270,8 +265,7 @@ Partial Public Class Form1
         For setIndex = 0 To nsets
             isetno = setIndex
             If isetno = 50 Then
-                dnow = Now
-                dblaps = dnow.Subtract(starttime)
+                dblaps = Now.Subtract(starttime)
                 ' The estimate is elapsed milliseconds × nsets / 50 sets / 1000. For example, 2000
                 ' ms with nsets 1000 gives 40 seconds.
                 dbltime = dblaps.TotalMilliseconds * nsets / 50000
@@ -287,7 +281,6 @@ Partial Public Class Form1
                         ' ascending after the shift. When the inner loop runs out without Exit
                         ' For, JFB is left at LowIndex and the point goes to the front.
                         dataf(JFI) = dataX(JFI) + ds * GASDEV(_errorSeed)
-                        'New code to sort 
                         For JFB = JFI To LowIndex + 1 Step -1
                             If dataf(JFI) <= dataf(istrid(JFB - 1)) Then
                                 istrid(JFB) = istrid(JFB - 1)
@@ -623,7 +616,7 @@ Partial Public Class Form1
                         WidthMax = Math.Max(DXTRI, WidthMax)
 
                         ' UDXTRI/tval acts as the standard deviation here, the same value written
-                        ' out and summed at 544. This gives a t statistic against the reference
+                        ' to descript and summed into WidthSdevSum. This gives a t statistic against the reference
                         ' width DTRIIFQ.
                         TEMP = tval * (DXTRI - DTRIIFQ) / UDXTRI
                         For JFB = 0 To 3
@@ -754,8 +747,7 @@ Partial Public Class Form1
         '
         ' Completed analysis
         '
-        dnow = Now()
-        dblaps = dnow.Subtract(starttime)
+        dblaps = Now.Subtract(starttime)
         dbltime = dblaps.TotalMilliseconds / 1000
         Dim buffer As String
         buffer = Str(nsets) + " sets of data have been analyzed in " + Str(Int(dbltime)) + " seconds based on "
@@ -783,8 +775,7 @@ Partial Public Class Form1
         buffer = buffer + "to the clipboard to paste, if desired, in another application." + vbCrLf
         buffer = buffer + vbCrLf & "You can now restore the original data to keep working with it" & vbCrLf & "or you can replace the original data with the last synthetic data set analyzed." & vbCrLf & vbCrLf & "Do you wish to restore the original data?"
 
-        Buttons = MsgBoxStyle.YesNo
-        answer = MsgBox(buffer, Buttons, "TALDEMEX Analysis of Statistics")
+        answer = MsgBox(buffer, MsgBoxStyle.YesNo, "TALDEMEX Analysis of Statistics")
 
         ' Yes restores the original data and the true parameters. parreport runs with every
         ' parameter unflagged, and then the user's flags are restored. A refit happens only when

@@ -143,12 +143,10 @@ Partial Public Class Form1
 	End Sub
 	Private Sub drawtrnd()
 		Dim n As Integer
-		Dim colors As System.Drawing.Color
 		Dim psin As System.Drawing.Pen
 		Dim ptrend() As System.Drawing.Point
-		colors = System.Drawing.Color.FromArgb(0, 0, 224)
 		If Not MenuViewTrends.Checked Then Exit Sub
-		psin = New Pen(colors, 1)
+		psin = New Pen(System.Drawing.Color.FromArgb(0, 0, 224), 1)
 		ReDim ptrend(PlotWidth)
 		For n = 0 To PlotWidth
 			ptrend(n).X = PlotOriginX + n
@@ -531,16 +529,13 @@ Partial Public Class Form1
             CIVal.Text = "0.999999" : CI = 0.999999!
         End If
         Dim ndf As Integer
-        Dim tlim, slow, shi As Single
+        Dim slow, shi As Single
         ndf = nfit + 1 - nparkeep
-        tlim = Val(CIVal.Text)
-        tval = tvalcalc(ndf, tlim)
+        tval = tvalcalc(ndf, CI)
         TVALBox.Text = Format(tval, "0.00##")
-        ConfidenceLimitFactor = CINORM(tlim)
+        ConfidenceLimitFactor = CINORM(CI)
         NValBox.Text = Format(ConfidenceLimitFactor, "0.00##")
         parreport(2)
-        sh2 = ndf
-        sl2 = ndf
         ' sh2 receives the lower chi-square value and sl2 the upper, so slow, which divides by
         ' sl2, is the lower σ limit. 0.5 + CI/2 makes the limits two-sided.
         CHISQ(ndf, 0.5# + Val(CIVal.Text) / 2.0#, sh2, sl2)
@@ -583,16 +578,13 @@ Partial Public Class Form1
     ''' PlotHeight. The absolute size of the derivative is not shown.
     ''' </summary>
     Sub DerivDraw(ByVal ibtn As Integer)
-        Dim ix, I, isel As Integer
+        Dim ix, isel As Integer
         Dim pt() As Point
         Dim title As String
         Dim pen As System.Drawing.Pen
-        Dim color As System.Drawing.Color
-        color = colordr
-        pen = New Pen(color, 1)
+        pen = New Pen(colordr, 1)
         Dim stringformat As StringFormat
         ReDim pt(PlotWidth)
-        I = PlotOriginY
         XVAL = xmin
         DERIV(0)
         Dim dydc As Single

@@ -44,7 +44,6 @@ Partial Public Class Form1
     Private Sub selboxXset()
         Dim i As Integer, ipt1 As Integer
         Dim ptb As Point
-        Dim penb As Pen = New Pen(Color.FromArgb(212, 212, 212))
         If lgrph = False Then Exit Sub
         MenuViewInterval.Checked = False
         MenuViewMSI.Checked = False
@@ -305,7 +304,7 @@ Partial Public Class Form1
     Private Sub selecting(ByVal icon As Integer) 'from mousedown or keydown
         'click to set dragable pointer for selection box or show vertical line
         ' icon  =0 from mouse down; =1 from keyboard selection
-        Dim i As Integer, d As Integer, dpmin As Integer, ipdmin As Integer, isel2 As Integer
+        Dim i As Integer, d As Integer, dpmin As Integer, ipdmin As Integer
         If lgrph = False Then Exit Sub
         If MenuViewSelectBox.Checked And icon = 0 Then
             selboxXset()
@@ -341,7 +340,6 @@ Partial Public Class Form1
             End If
 
             ' Reset idpt position...if point clicked is within idw of a point
-            isel2 = -1
             ' The hit radius is three marker widths, so with idw = 5 a click must land within 15
             ' pixels. Keyboard selection sets dpmin to 0, so it always selects.
             If dpmin < 3 * idw Then
@@ -353,7 +351,7 @@ Partial Public Class Form1
                 clickpt = dpt(ipdmin)
             Else
                 dsel = False
-                HighlightPoint(isel2)     'erase id, isel2 = -1
+                HighlightPoint(-1)     'erase id
             End If
 
             'set selection box right limit again if active... always at end
