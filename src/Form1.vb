@@ -255,7 +255,7 @@ Partial Public Class Form1
     Private nsfX As Integer
     Private nsfY As Integer
     Private nsfW As Integer
-    Private iDataLV As Integer      ' number of data lists in ListView
+    Private iDataLV As Integer      ' current row of the data list
     Private isel As Integer
     Private isel2 As Integer
     Private idpton As Boolean
@@ -311,10 +311,10 @@ Partial Public Class Form1
     Public nval As Integer      ' length of unfitted data set
     Public nvalkeep As Integer  ' length of unfitted data set
     Public nfit As Integer      ' number of points in fit
-    Public ndisp As Integer     ' number of points below x-axis if enabled
-    Public nin As Integer       ' smoothing interval input variable
-    Public nctr As Integer      ' center point of smoothing interval
-    Public ntested As Integer   ' total number of smoothings tested
+    Public ndisp As Integer     ' number of rows shown in the unparsed list
+    Public nin As Integer       ' number of points in the interface
+    Public nctr As Integer      ' point nearest the interface midpoint
+    Public ntested As Integer   ' number of points tested for the interface
     ''' <summary>
     ''' IFC and IFCHK have nine slots, index 0 to 8, the same bound as Coefficients, Corrections,
     ''' Gradients, IPINDX, npexp and each side of VCV.
